@@ -1,0 +1,19 @@
+using System.ComponentModel;
+
+namespace WeldeMex.Aceit.AceEngine;
+
+/// <summary>
+/// Base for case configuration wrappers; subclasses raise property changes through the protected
+/// method.
+/// </summary>
+public class CaseConfigurationBase : INotifyPropertyChanged
+{
+  protected unsafe RawRecordAj* m_InternalRef;
+
+  public virtual event PropertyChangedEventHandler PropertyChanged;
+
+  protected virtual void raise_PropertyChanged(object sender, PropertyChangedEventArgs e)
+  {
+    PropertyChanged?.Invoke(sender, e);
+  }
+}

@@ -1,0 +1,18 @@
+using System.ComponentModel;
+
+namespace WeldeMex.Aceit.AceEngine;
+
+/// <summary>
+/// Base for case results wrappers; subclasses raise property changes through the protected method.
+/// </summary>
+public class CaseResultsBase : INotifyPropertyChanged
+{
+  protected unsafe RawRecordBb* m_InternalRef;
+
+  public virtual event PropertyChangedEventHandler PropertyChanged;
+
+  protected virtual void raise_PropertyChanged(object sender, PropertyChangedEventArgs e)
+  {
+    PropertyChanged?.Invoke(sender, e);
+  }
+}

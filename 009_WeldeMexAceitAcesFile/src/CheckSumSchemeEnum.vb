@@ -1,0 +1,3 @@
+Public Enum CheckSumSchemeEnum
+   ThirtyTwoBitCRC = 0
+End Enum

@@ -1,0 +1,4 @@
+Public Enum CompressionSchemeEnum
+   NoCompression = 0
+   Standard
+End Enum

@@ -1,0 +1,5 @@
+Public Enum EncryptionSchemeEnum
+   NoEncryption = 0
+   DES
+   RIJNDAEL 'AES
+End Enum

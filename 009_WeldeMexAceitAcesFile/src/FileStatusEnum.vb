@@ -1,0 +1,6 @@
+Public Enum FileStatusEnum
+   NewFile = 0
+   Modified
+   Deleted
+   Original
+End Enum

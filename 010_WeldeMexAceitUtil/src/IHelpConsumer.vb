@@ -1,0 +1,12 @@
+Option Strict On
+Option Explicit On
+
+''' <summary>
+''' Represents a class which uses a Microsoft Help API object such as a Form to access the help file.
+''' </summary>
+Public Interface IHelpConsumer
+  ''' <summary>
+  ''' Accesses the application Help button.
+  ''' </summary>
+  Function GetHelpButton() As System.Windows.Forms.Button
+End Interface

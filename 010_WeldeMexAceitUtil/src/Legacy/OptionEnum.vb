@@ -1,0 +1,11 @@
+Option Strict On
+Option Explicit On
+
+Namespace Legacy
+  ''' <summary>
+  ''' The sole member has value 0, which is also the default.
+  ''' </summary>
+  Public Enum OptionEnum
+    CustomSharedDb
+  End Enum
+End Namespace

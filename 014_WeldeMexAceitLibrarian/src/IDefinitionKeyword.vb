@@ -1,0 +1,9 @@
+''' <exclude />
+Public Interface IDefinitionKeyword
+
+	''' <summary>
+	''' Holds one definition keyword as a settable String.
+	''' </summary>
+	Property Value() As String
+
+End Interface

@@ -1,0 +1,7 @@
+namespace Melnoro.PlugIn {
+	public enum LANVEMEXState {
+		INPUT,
+		OUTPUT,
+		GROUP
+	}
+}

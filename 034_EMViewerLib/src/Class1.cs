@@ -1,0 +1,9 @@
+namespace EMViewerLib
+{
+    /// <summary>
+    /// Declares no members.
+    /// </summary>
+    public class Class1
+    {
+    }
+}

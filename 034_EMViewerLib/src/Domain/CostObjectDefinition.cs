@@ -1,0 +1,7 @@
+namespace EMViewerLib.Domain
+{
+    public class CostObjectDefinition
+    {
+        public string Name { get; set;  }
+    }
+}

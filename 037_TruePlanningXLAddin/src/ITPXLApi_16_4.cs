@@ -1,0 +1,178 @@
+using Microsoft.Office.Interop.Excel;
+using System.Runtime.InteropServices;
+using TruePlanningXLAddin.DAL;
+using TruePlanningXLDAL;
+using TruePlanningXLDomain;
+using TruePlanningXLDomain.Interfaces;
+using TruePlanningXLDomain.Modules.BackEnd;
+using TruePlanningXLDomain.Modules.Common;
+using TruePlanningXLDomain.Modules.FrontEnd.Disconnected;
+using TruePlanningXLDomain.Modules.FrontEnd.Interfaces;
+using TruePlanningXLDomain.Modules.FrontEnd.SelfContained;
+using TruePlanningXLDomain.Modules.FrontEnd.Selection;
+using TruePlanningXLVM;
+using TruePlanningXLVM.Interfaces;
+using WinForms = System.Windows.Forms;
+
+using Application = Microsoft.Office.Interop.Excel.Application;
+
+namespace TruePlanningXLAddin
+{
+    /// <summary>
+    /// COM-visible interface; its first members are the filter and pivot operations not found in
+    /// ITPXLApi, followed by the same members ITPXLApi declares.
+    /// </summary>
+    [ComVisible(true)]
+    public interface ITPXLApi_16_4
+    {
+        /// <summary>
+        /// New members were placed ahead of the shared ones, so the vtable order differs from
+        /// ITPXLApi and the two interfaces cannot be swapped for early-bound callers.
+        /// </summary>
+        void PivotData();
+        void LaunchFilterPbsSelect();
+        void FilterPbs_OK();
+        void FilterPbs_Cancel();
+        /// <summary>
+        /// Gives the names that FilterPbs_SetInputViewName can take.
+        /// </summary>
+        string[] FilterPbs_GetInputViewNames();
+        void FilterPbs_SetInputViewName(string inputViewName);
+        /// <summary>
+        /// Gives the options that FilterPbs_SetFilterOption can take.
+        /// </summary>
+        string[] FilterPbs_GetFilterOptions();
+        void FilterPbs_SetFilterOption(string filterOption);
+
+        /// <summary>
+        /// From this point the members repeat ITPXLApi, in the same order and with the same
+        /// signatures.
+        /// </summary>
+        void RunModelCenterProject();
+        void OpenProject(string projectPath
+                        , bool calculate
+                        , string saveDialogOption
+                        , string saveAsFileName);
+        void CloseApplication(string workbookFileName
+                            , bool calculate
+                            , bool saveWorkbook
+                            , string saveDialogOption
+                            , string saveAsFileName);
+        void SaveProject(bool calculate);
+        void SaveAsProject(bool calculate, string fileName);
+        /// <summary>
+        /// The optional flags default to false when a caller omits them.
+        /// </summary>
+        void CreateProject(string countryName, string escName, string pppYear, string fileName, bool isMetricDefault = false, bool isEscalationDefault = false);
+        void SetupCalibration2(string co_A,
+                              string inputA,
+                              string coMetric,
+                              string metric,
+                              double tolerance,
+                              int maxTries,
+                              bool doubleCalib,
+                              bool applyCalibrations);
+        void SetupCalibration(string co_A,
+                              string inputA,
+                              string coMetric,
+                              string metric,
+                              double tolerance,
+                              int maxTries,
+                              bool updateSheet,
+                              bool doubleCalib,
+                              bool highlightFailures,
+                              bool applyCalibrations);
+        /// <summary>
+        /// Default true means worksheet sets are treated as changed unless the caller says
+        /// otherwise.
+        /// </summary>
+        void RunCalibration(bool worksheetSetsChanged = true);
+        void Calculate(bool worksheetSetsChanged = true);
+        void RunCalculators();
+        string[] LookUpValueInputValues(string sheetName,
+            int row,
+            int col);
+        string[] LookUpValueInputInfo(string sheetName,
+           int row,
+           int col);
+        void LookUpValueSelectValue(string sheetName,
+            int row,
+            int col,
+            string value);
+        void SelectProjectData(bool projectProperties,
+            bool worksheetSets,
+            bool escalations,
+            bool uncertainty,
+            bool attributes,
+            bool notes,
+            bool activities,
+            bool resources,
+            bool findingsActResMultipliers);
+        void InputDiff();
+        void GenerateFindingsSheet();
+        void SetUpMCOptimizer();
+        void DetailedMCResults();
+        /// <summary>
+        /// textOnly defaults to false; a two-dimensional array reaches COM as a SAFEARRAY.
+        /// </summary>
+        object[,] GetSheetData(string sheetName, bool textOnly = false);
+        object[,] GetColumn(int column, string sheetName, bool textOnly = false);
+        object[,] GetRow(int row, string sheetName, bool textOnly = false);
+
+        // Input and Metric Selector
+        void LaunchInputMetricSelector();
+        void SelectInputsMetrics_ImportFromPBS();
+        /// <summary>
+        /// Picks the column that the later SelectInputsMetrics column calls act on.
+        /// </summary>
+        void SelectInputsMetrics_SetCurrentColumn(int colNumb);
+        void SelectInputsMetrics_ClearCurrentColumn();
+        void SelectInputsMetrics_RemoveCurrentColumn();
+        void SelectInputsMetrics_RemoveAllColumns();
+        void SelectInputsMetrics_AddColumn();
+        void SelectInputsMetrics_AddUnit();
+        void SelectInputsMetrics_SetColumnData(string value, string type);
+        object[,] SelectInputsMetrics_GetColumnData();
+        object[,] SelectInputsMetrics_GetTreeData(string path);
+        void SelectInputsMetrics_OK();
+        void SelectInputsMetrics_Cancel();
+        void SelectInputsMetrics_IncludeAllInputs(bool includeAllInputs);
+        void SelectInputsMetrics_OnlyUpdateOutputsOnCalculate(bool onlyUpdate);
+        void SelectInputsMetrics_OnlyUpdateOutputsOnOpen(bool onlyUpdate);
+        void CreateInputViewSheet(string inputViewName, string filterName);
+
+        // Calculator Selector
+        void LaunchCalculatorSelector();
+        void SelectCalculators_OK();
+        void SelectCalculators_Clear();
+        void SelectCalculators_SelectForAdd(string calculator);
+        void SelectCalculators_SelectForRemoval(string calculator);
+        void SelectCalculators_Add();
+        void SelectCalculators_Remove();
+        void SelectCalculators_Cancel();
+        object[,] SelectCalculators_GetSelectedCalculators();
+        object[,] SelectCalculators_GetTreeData(string path);
+        
+        // Temporal Selector
+        void LaunchTemporalSelector();
+        void SelectTemporals_OK();
+        void SelectTemporals_Clear();
+        void SelectTemporals_SelectForAdd(string temporal);
+        void SelectTemporals_SelectForRemoval(string temporal);
+        void SelectTemporals_Add();
+        void SelectTemporals_Remove();
+        void SelectTemporals_Cancel();
+        object[,] SelectTemporals_GetSelectedTemporals();
+        object[,] SelectTemporals_GetTreeData(string path);
+        string GetCurrentProject();
+        bool GetCalculatedFlag();
+        bool GetProjectSavedFlag();
+        object[,] GetButtonStates();
+        string GetAPIMessage();
+        /// <summary>
+        /// row and favoriteName pick the report that is returned as a two-dimensional array.
+        /// </summary>
+        object[,] GetReport(int row, string favoriteName);
+        void SetDisplayErrorMsgs(bool displayErrorMsgs);
+    }
+}

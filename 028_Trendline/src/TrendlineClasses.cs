@@ -657,16 +657,16 @@ namespace Trendline
                 m_avgX = Trendline.Globals.CalculateAverage(m_X);
                 m_avgY = Trendline.Globals.CalculateAverage(m_Y);
 
-                Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(m_X, m_Y, m_avgX, m_avgY, out m_slope, out m_yIntercept);
-                Trendline.TrendlineEngine.ComputeR2(m_X, m_Y, m_avgX, m_avgY, out m_r2);
-                Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_avgY, m_r2, TrendLineType.Linear, out m_standardError);
+                Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(m_X, m_Y, m_avgX, m_avgY, ref m_slope, ref m_yIntercept);
+                Trendline.TrendlineEngine.ComputeR2(m_X, m_Y, m_avgX, m_avgY, ref m_r2);
+                Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_avgY, m_r2, TrendLineType.Linear, ref m_standardError);
                 m_equationForm = GenerateEquationForm();
                 m_coefficients.Add((double)m_slope);
                 m_coefficients.Add((double)m_yIntercept);
                 // This runs last so that the trend line points come from SolveForYValue using the
                 // slope and intercept just set. On any failure the catch clears every output and
                 // marks the fit invalid.
-                Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, out m_trendlineX, out m_trendlineY);
+                Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, ref m_trendlineX, ref m_trendlineY);
             }
             catch
             {
@@ -832,26 +832,26 @@ namespace Trendline
                 // The flag is overwritten with the result of taking the natural log of every y.
                 // When it is false the fit is skipped and the coefficients, trend line data and
                 // equation stay at their defaults.
-                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_Y, out this.m_LOGY, System.Math.E);
+                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_Y, ref this.m_LOGY, System.Math.E);
                 if (m_isCalculationValid)
                 { 
                     m_avgX = Trendline.Globals.CalculateAverage(m_X);
                     m_avgLOGY = Trendline.Globals.CalculateAverage(m_LOGY);
 
-                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(m_X, m_LOGY, m_avgX, m_avgLOGY, out m_slope, out m_yIntercept);
+                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(m_X, m_LOGY, m_avgX, m_avgLOGY, ref m_slope, ref m_yIntercept);
                     // The intercept of the line fitted to ln(y) is ln(c), so c = e^intercept. For
                     // example, an intercept of 0.6931 gives c of about 2.
                     m_c = System.Math.Exp((double)m_yIntercept);
-                    Trendline.TrendlineEngine.ComputeR2(m_X, m_LOGY, m_avgX, m_avgLOGY, out m_r2);
+                    Trendline.TrendlineEngine.ComputeR2(m_X, m_LOGY, m_avgX, m_avgLOGY, ref m_r2);
                     // R² is measured in log space (ln y against x), but the standard error is
                     // passed the raw y values and their mean, so the two statistics describe
                     // different scales.
-                    Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_Y.Average(), m_r2, TrendLineType.Exponential, out m_standardError);
+                    Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_Y.Average(), m_r2, TrendLineType.Exponential, ref m_standardError);
                     m_equationForm = GenerateEquationForm();
                     m_coefficients.Add(m_c);
                     m_coefficients.Add((double)m_slope);
 
-                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, out m_trendlineX, out m_trendlineY);
+                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, ref m_trendlineX, ref m_trendlineY);
                 }
             }
             catch
@@ -972,20 +972,20 @@ namespace Trendline
             {
                 // Only x is logged here, since the model is y = slope * ln(x) + yIntercept. If any
                 // x cannot be logged the whole fit is skipped and the flag stays false.
-                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_X, out this.m_LOGX, System.Math.E);
+                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_X, ref this.m_LOGX, System.Math.E);
                 if (m_isCalculationValid)
                 {
                     m_avgLOGX = Trendline.Globals.CalculateAverage(m_LOGX);
                     m_avgY = Trendline.Globals.CalculateAverage(m_Y);
 
-                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(this.m_LOGX, this.m_Y, m_avgLOGX, m_avgY, out this.m_slope, out this.m_yIntercept);
-                    Trendline.TrendlineEngine.ComputeR2(this.m_LOGX, this.m_Y, this.m_avgLOGX, this.m_avgY, out m_r2);
-                    Trendline.TrendlineEngine.ComputeStandardError(this.m_Y, m_avgY, m_r2, TrendLineType.Logarithmic, out m_standardError);
+                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(this.m_LOGX, this.m_Y, m_avgLOGX, m_avgY, ref this.m_slope, ref this.m_yIntercept);
+                    Trendline.TrendlineEngine.ComputeR2(this.m_LOGX, this.m_Y, this.m_avgLOGX, this.m_avgY, ref m_r2);
+                    Trendline.TrendlineEngine.ComputeStandardError(this.m_Y, m_avgY, m_r2, TrendLineType.Logarithmic, ref m_standardError);
                     m_coefficients.Add(m_slope);
                     m_coefficients.Add(m_yIntercept);
                     m_equationForm = GenerateEquationForm();
 
-                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, out m_trendlineX, out m_trendlineY);
+                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, ref m_trendlineX, ref m_trendlineY);
                 }
             }
             catch
@@ -1144,29 +1144,29 @@ namespace Trendline
         {
             try
             {
-                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_X, out this.m_LOGX, System.Math.E);
+                this.m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_X, ref this.m_LOGX, System.Math.E);
                 if (m_isCalculationValid)
                 {
-                    m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_Y, out this.m_LOGY, System.Math.E);
+                    m_isCalculationValid = Trendline.TrendlineEngine.GetLogValues(this.m_Y, ref this.m_LOGY, System.Math.E);
                 }
                 if (m_isCalculationValid)
                 {
                     m_avgLOGX = Trendline.Globals.CalculateAverage(m_LOGX);
                     m_avgLOGY = Trendline.Globals.CalculateAverage(m_LOGY);
 
-                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(this.m_LOGX, this.m_LOGY, m_avgLOGX, m_avgLOGY, out this.m_slope, out this.m_yIntercept);
+                    Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(this.m_LOGX, this.m_LOGY, m_avgLOGX, m_avgLOGY, ref this.m_slope, ref this.m_yIntercept);
                     // As in the exponential fit, the intercept is ln(c). For example, an intercept
                     // of 0 gives c = 1, which the equation text then shows as a bare x^slope.
                     m_c = System.Math.Exp((double)this.m_yIntercept);
-                    Trendline.TrendlineEngine.ComputeR2(this.m_LOGX, this.m_LOGY, this.m_avgLOGX, this.m_avgLOGY, out m_r2);
+                    Trendline.TrendlineEngine.ComputeR2(this.m_LOGX, this.m_LOGY, this.m_avgLOGX, this.m_avgLOGY, ref m_r2);
                     // The standard error uses the raw y values and their plain average, while R²
                     // above is computed on ln(x) and ln(y).
-                    Trendline.TrendlineEngine.ComputeStandardError(this.m_Y, m_Y.Average(), m_r2, TrendLineType.Power, out m_standardError);
+                    Trendline.TrendlineEngine.ComputeStandardError(this.m_Y, m_Y.Average(), m_r2, TrendLineType.Power, ref m_standardError);
                     m_equationForm = GenerateEquationForm();
                     m_coefficients.Add(m_c);
                     m_coefficients.Add(m_slope);
 
-                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, out m_trendlineX, out m_trendlineY);
+                    Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, ref m_trendlineX, ref m_trendlineY);
                 }
             }
             catch

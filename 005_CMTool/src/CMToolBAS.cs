@@ -277,7 +277,7 @@ namespace CMTool
                                 // other value except "LocalMachine" makes the call return without
                                 // doing anything or printing.
                                 cm.CopyRegistryKey(argProps["SrcRootRegistryName"], argProps["SrcRegistryKeyPath"],
-                                    argProps["DestRootRegistryName"], argProps["DestRegistryPath"]);
+                                    argProps["DestRootRegistryName"], argProps["DestRegistryKeyPath"]);
                             }
                         }
                         catch (System.Exception ce)
@@ -606,7 +606,7 @@ namespace CMTool
                         } break;
                     case ('D'):
                         {
-                            argProperties["DestRegistryPath"] = pair.Value;
+                            argProperties["DestRegistryKeyPath"] = pair.Value;
                         } break;
                 }
             }

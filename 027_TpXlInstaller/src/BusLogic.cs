@@ -367,7 +367,7 @@ namespace TpXlInstaller
             bool found = false;
             for (int i = 0; i < addInList.Length; ++i)
             {
-                if (addInList[i] == KeyName)
+                if (string.Equals(addInList[i], KeyName, StringComparison.OrdinalIgnoreCase))
                 {
                     found = true;
                 }
@@ -416,7 +416,7 @@ namespace TpXlInstaller
             bool found = false;
             for (int i = 0; i < addInList.Length; ++i)
             {
-                if (addInList[i] == KeyName)
+                if (string.Equals(addInList[i], KeyName, StringComparison.OrdinalIgnoreCase))
                 {
                     found = true;
                 }

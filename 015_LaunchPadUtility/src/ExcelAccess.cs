@@ -56,10 +56,9 @@ namespace LaunchPadUtility
                 const string outputCaption = "Output";
                 var strFileName = fileName;
 
-                // Creates the automation server from its class ID. The instance must be quit and
-                // released on every path, or the process stays running.
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                // Creates the automation server (as ExcelHandler does; no COM activation by class
+                // ID here). The instance must be quit and released on every path.
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {
@@ -162,8 +161,7 @@ namespace LaunchPadUtility
                 // Verification occurs in proxy layer so fileName extension will be something recognized by Excel
                 var strFileName = fileName;
 
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {
@@ -253,8 +251,7 @@ namespace LaunchPadUtility
             {
                 var strFileName = fileName;
 
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {
@@ -445,8 +442,7 @@ namespace LaunchPadUtility
             {
                 var strFileName = fileName;
 
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {
@@ -565,8 +561,7 @@ namespace LaunchPadUtility
             {
                 var strFileName = fileName;
 
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {
@@ -704,8 +699,7 @@ namespace LaunchPadUtility
             {
                 var strFileName = fileName;
 
-                xlApp = (Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(
-                    new Guid("00024500-0000-0000-C000-000000000046")));
+                xlApp = new Application();
 
                 if (xlApp == null)
                 {

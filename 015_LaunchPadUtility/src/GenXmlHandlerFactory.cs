@@ -189,6 +189,15 @@ namespace LaunchPadUtility
                             case "ExternalProductSave":
                                 curLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.ExternalProductSave;
                                 break;
+                            case "TargetInOutModule":
+                                curLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.TargetInOutModule;
+                                break;
+                            case "QDVTPMLoad":
+                                curLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.QDVTPMLoad;
+                                break;
+                            case "TPMSaveToTPM":
+                                curLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.TPMSaveToTPM;
+                                break;
                             default:
                                 curLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.Undefined;
                                 break;

@@ -6,17 +6,18 @@ namespace LaunchPadUtility
         {
             Undefined,
             Test,
-            Prod
+            Prod,
+            DotNetZip
         }
 
         /// <summary>
-        /// Only Prod returns a handler; Test and Undefined return null.
+        /// Prod and DotNetZip return the System.IO.Compression handler; Test and Undefined return null.
         /// </summary>
         public static IZipHandler GetZipHandler(HandlerType type)
         {
             IZipHandler retVal = null;
 
-            if (type == HandlerType.Prod)
+            if (type == HandlerType.Prod || type == HandlerType.DotNetZip)
             {
                 retVal = new DotNetZip();
             }

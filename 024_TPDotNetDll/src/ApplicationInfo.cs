@@ -133,7 +133,7 @@ namespace TPDotNetDll
         /// </summary>
         public string GetApplicationInAppDataPath()
         {
-            return GetAppDataPath() + @"\" + GetTruePlanningName();
+            return Path.Combine(GetAppDataPath(), GetTruePlanningName());
         }
 
         private uint GetCountryCode()

@@ -8,8 +8,16 @@ using Microsoft.Win32;
 
 namespace TPDotNetDll
 {
-    public class Utility
+    public static class Utility
     {
+        /// <summary>
+        /// Extension form of Image.SetButtonImage, as GalvaNo calls it (with using static TPDotNetDll.Utility).
+        /// </summary>
+        public static void SetButtonImage(this Button button, System.Drawing.Image imgToResize, Size size)
+        {
+            Image.SetButtonImage(button, imgToResize, size);
+        }
+
         /// <summary>
         /// Starts fileName through the shell, and WindowStyle takes effect because UseShellExecute
         /// is true. Throws ApplicationException when no process is returned, when the wait exceeds
@@ -28,7 +36,7 @@ namespace TPDotNetDll
                 CreateNoWindow = false,
                 UseShellExecute = true,
                 WindowStyle = windowStyle,
-                WorkingDirectory = directory == System.String.Empty ? System.String.Empty : directory + @"\"
+                WorkingDirectory = directory == System.String.Empty ? System.String.Empty : directory + Path.DirectorySeparatorChar
             });
             // Process.Start returns null when the shell hands the request to an existing process,
             // so this also fires in that case.

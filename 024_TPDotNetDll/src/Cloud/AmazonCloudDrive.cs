@@ -93,7 +93,14 @@ namespace TPDotNetDll.Cloud
         {
             if (_bucketToConfigDict.ContainsKey(this.CloudBucketName))
             {
-                return _bucketToConfigDict[this.CloudBucketName];
+                AmazonS3Config config = _bucketToConfigDict[this.CloudBucketName];
+                // The SDK sends every call to the endpoint set in AWS_ENDPOINT_URL_S3 (such as the local S3
+                // replacement, see README), which can't be combined with the accelerate endpoint.
+                if (!string.IsNullOrEmpty(Environment.GetEnvironmentVariable("AWS_ENDPOINT_URL_S3")))
+                {
+                    config.UseAccelerateEndpoint = false;
+                }
+                return config;
             }
 
             throw new Exception("Null Amazon config!!!!");

@@ -97,7 +97,7 @@ namespace TPDotNetDll.Database
 
             // The file has the same name as its folder and gets no extension. dbName "Proj" gives
             // <app data path>\Proj\Proj.
-            _sqliteDBFile = _applicationInfo.GetApplicationInAppDataPath() + "\\" + dbName + "\\" + dbName;
+            _sqliteDBFile = System.IO.Path.Combine(_applicationInfo.GetApplicationInAppDataPath(), dbName, dbName);
             _connectionString = "DataSource = " + _sqliteDBFile;
         }
 

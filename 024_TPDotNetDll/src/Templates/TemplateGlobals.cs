@@ -18,7 +18,7 @@ namespace TPDotNetDll.Templates
         /// and an optional item tree.
         /// </summary>
         public enum TEMPLATES_TYPE { FEATURED, PERSONAL };
-        public enum TEMPLATE_TYPE { DOWNLOADED, USERCREATE, BLANK, ONLINE }
+        public enum TEMPLATE_TYPE { DOWNLOADED, USERCREATE, BLANK, ONLINE, CATEGORY_SUMMARY, MONTECARLO, INTERNAL, FEATURED, COMMON, CLOUD_TEMPLATE }
 
         public static string TemplateExtension = ".tpprt";
         public static string ImageExtension = ".png";

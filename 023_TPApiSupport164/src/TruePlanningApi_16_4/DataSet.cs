@@ -7,8 +7,7 @@ namespace TruePlanningApi_16_4 {
     /// gaps in the numbering are members not declared here.
     /// </summary>
     [ComImport, Guid("034501ED-76BE-4A8E-A340-252E06308198")]
-    [TypeIdentifier]
-    public interface DataSet {
+    public partial interface DataSet {
         [DispId(1)]
         int GetDataGridCount();
 

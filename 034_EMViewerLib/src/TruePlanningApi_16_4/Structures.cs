@@ -1,13 +1,12 @@
 using System;
 namespace TruePlanningApi_16_4 {
     /// <summary>
-    /// Every interface here is an embedded interop type. ComImport together with TypeIdentifier
-    /// lets the runtime match it by guid against the application's own type library, so each guid
-    /// must stay exactly as given.
+    /// Every interface here is an interop type of the suite's one TruePlanningApi_16_4 assembly.
+    /// ComImport lets the runtime match it by guid against the application's own type library, so
+    /// each guid must stay exactly as given.
     /// </summary>
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("C301766F-A153-4C67-9096-A2D580EECE1B")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface Activity {
         /// <summary>
         /// DispIds are the dispatch numbers the application publishes for each member; a wrong
@@ -73,7 +72,6 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("E5D11197-1106-4B85-8623-F1FF2CB006F0")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface ActivityDefinition {
         [System.Runtime.InteropServices.DispIdAttribute(1)]
         string Name {
@@ -98,7 +96,6 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("79B8552E-EE0B-4AAB-A383-1FB75BEC0C43")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface ActivityType {
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         string InternalName {
@@ -109,11 +106,9 @@ namespace TruePlanningApi_16_4 {
     }
 
     /// <summary>
-    /// The type identifier pairs the type library's scope guid with the full enum name, so this
-    /// local enum is treated as equivalent to the one in the interop assembly. Renaming the enum or
-    /// its namespace breaks that equivalence at run time.
+    /// The enum mirrors the type library's enum by its full name and values. Renaming the enum or
+    /// its namespace breaks that match.
     /// </summary>
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("33d70460-14b2-4c16-9cbe-6bc2a850507f", "TruePlanningApi_16_4.ActivityTypeEnum")]
     public enum ActivityTypeEnum {
         Development = 0,
         OperationAndSupport = 1,
@@ -127,7 +122,6 @@ namespace TruePlanningApi_16_4 {
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("875166A3-FBE3-4F08-9F24-0B47A7F0D860")]
     [System.Reflection.DefaultMemberAttribute("Item")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface ActivityTypes : System.Collections.IEnumerable {
         /// <summary>
         /// The argument is one of the ActivityTypeEnum values, for example Production, which is 2.
@@ -139,7 +133,6 @@ namespace TruePlanningApi_16_4 {
     
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("A5E8866A-12DE-4459-8D06-0726EA21B5F9")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface Connection {
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         string Name {
@@ -178,7 +171,6 @@ namespace TruePlanningApi_16_4 {
     /// </summary>
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("13098F9A-3CCE-40A9-9F27-DFCD88C1B550")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface Connections : System.Collections.IEnumerable {
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
@@ -209,7 +201,6 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("36E6CEF4-2D13-43B0-BCD7-EBC174017E9B")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface CostObject {
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         string Name {
@@ -294,8 +285,7 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("06840076-D684-4BB7-9439-A46979651CCA")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
-    public interface CostObjectDefinition {
+    public partial interface CostObjectDefinition {
         [System.Runtime.InteropServices.DispIdAttribute(1)]
         string Name {
             [System.Runtime.InteropServices.DispIdAttribute(1)]
@@ -325,7 +315,6 @@ namespace TruePlanningApi_16_4 {
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("4BC4C09C-13C8-43D9-A15A-3972D6DDAE9E")]
     [System.Reflection.DefaultMemberAttribute("Item")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface CostObjectDefinitions : System.Collections.IEnumerable {
         /// <summary>
         /// DispId -4 is the standard COM enumerator slot; the custom marshaler wraps the returned
@@ -342,9 +331,7 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("54B5772B-3BD9-4EBE-8318-096150EB1273")]
-    [System.Reflection.DefaultMemberAttribute("Item")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
-    public interface CostObjects : System.Collections.IEnumerable {
+    public partial interface CostObjects : System.Collections.IEnumerable {
         /// <summary>
         /// As with the other collections, this redeclared enumerator at DispId -4 is what makes
         /// foreach over cost objects work through the EnumeratorToEnumVariantMarshaler; removing
@@ -367,8 +354,7 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("6C7A5066-0E5C-450F-A9E9-DA77E385A5C6")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
-    public interface Country {
+    public partial interface Country {
         [System.Runtime.InteropServices.DispIdAttribute(3)]
         string CurrencySymbol {
             [System.Runtime.InteropServices.DispIdAttribute(3)]
@@ -377,10 +363,9 @@ namespace TruePlanningApi_16_4 {
         }
     }
     /// <summary>
-    /// Like ActivityTypeEnum, this enum is matched to the type library by scope guid and full name,
-    /// so the namespace and name have to stay as written.
+    /// Like ActivityTypeEnum, this enum is matched to the type library by full name, so the
+    /// namespace and name have to stay as written.
     /// </summary>
-    [System.Runtime.InteropServices.TypeIdentifierAttribute("33d70460-14b2-4c16-9cbe-6bc2a850507f", "TruePlanningApi_16_4.DataTypes")]
     public enum DataTypes {
         Text = 0,
         Long = 1,
@@ -430,8 +415,7 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("3F5E72C6-12C2-47FE-ACD1-1C7179A3AB15")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
-    public interface IApplication {
+    public partial interface IApplication {
         /// <summary>
         /// ConnectionString is optional and passed as a VARIANT; when it is left out, the interop
         /// layer sends a missing-argument marker rather than null, so the application's own default
@@ -474,6 +458,13 @@ namespace TruePlanningApi_16_4 {
                     [System.Runtime.InteropServices.OptionalAttribute()]
                     [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object connString);
 
+        /// <summary>
+        /// Creates grid options for a named grid type, such as the project element data item grid.
+        /// </summary>
+        [System.Runtime.InteropServices.DispIdAttribute(25)]
+        [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
+        GridOptions NewGridOptions([System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.BStr)] string GridType);
+
         [System.Runtime.InteropServices.DispIdAttribute(30)]
         ActivityTypes ActivityTypes {
             [System.Runtime.InteropServices.DispIdAttribute(30)]
@@ -491,7 +482,6 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("733C52D9-74EB-4B0B-B9DE-FA679AE0EED0")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface Input {
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         string Name {
@@ -558,7 +548,6 @@ namespace TruePlanningApi_16_4 {
 
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("4DA7C1B5-9C18-4A75-BC62-EB9E40998687")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface InputDefinition {
         [System.Runtime.InteropServices.DispIdAttribute(1)]
         string Name {
@@ -584,7 +573,6 @@ namespace TruePlanningApi_16_4 {
     [System.Runtime.InteropServices.ComImport()]
     [System.Runtime.InteropServices.GuidAttribute("2628193A-EDE5-4561-AD92-FCF9906F1F80")]
     [System.Reflection.DefaultMemberAttribute("Item")]
-    [System.Runtime.InteropServices.TypeIdentifierAttribute()]
     public interface Inputs : System.Collections.IEnumerable {
         /// <summary>
         /// Enumeration of inputs goes through DispId -4 and the standard enumerator marshaler, the

@@ -10,19 +10,9 @@ namespace TruePlanningApi_16_4
     /// <summary>
     /// Only the members used here are declared; the DispIds tie each one to the COM type.
     /// </summary>
-    [Guid("A5E8866A-12DE-4459-8D06-0726EA21B5F9"), TypeIdentifier]
+    [Guid("4CE28B25-95B4-4A9F-AA92-37E321AFFD25")]
     [ComImport]
-    public interface Connection
-    {
-
-        [DispId(2)]
-        string Name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(2)]
-        [return: MarshalAs(UnmanagedType.BStr)]
-        get; }
-    }
-    [Guid("4CE28B25-95B4-4A9F-AA92-37E321AFFD25"), TypeIdentifier]
-    [ComImport]
-    public interface GridOptions
+    public partial interface GridOptions
     {
         /// <summary>
         /// Features are named string settings, such as ProjectToken set to a project Id.
@@ -33,36 +23,9 @@ namespace TruePlanningApi_16_4
         [return: MarshalAs(UnmanagedType.BStr)]
         string GetFeatureList([In, MarshalAs(UnmanagedType.BStr)] string featureListName);
     }
-    [Guid("3F5E72C6-12C2-47FE-ACD1-1C7179A3AB15"), TypeIdentifier]
+    [Guid("2BBC974E-16FD-47D7-9675-AC075A6A810F")]
     [ComImport]
-    public interface IApplication
-    {
-        /// <summary>
-        /// Returns a session whose project list stays readable until Logout.
-        /// </summary>
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(1)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        Session Login([In, Optional, MarshalAs(UnmanagedType.Struct)] object ConnectionString);
-        [DispId(2)]
-        Connections Connections { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(2)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        get; }
-        /// <summary>
-        /// Owner and connection are optional; passing null opens a local file project.
-        /// </summary>
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(21)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        Project OpenProject([In, MarshalAs(UnmanagedType.BStr)] string filePath, [In, Optional, MarshalAs(UnmanagedType.Struct)] object OwnerName, [In, Optional, MarshalAs(UnmanagedType.Struct)] object connString);
-        /// <summary>
-        /// Creates grid options for a named grid type, such as the project element data item grid.
-        /// </summary>
-        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(25)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        GridOptions NewGridOptions([In, MarshalAs(UnmanagedType.BStr)] string GridType);
-    }
-    [Guid("2BBC974E-16FD-47D7-9675-AC075A6A810F"), TypeIdentifier]
-    [ComImport]
-    public interface Project
+    public partial interface Project
     {
         [DispId(2)]
         string Name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(2)]
@@ -93,10 +56,10 @@ namespace TruePlanningApi_16_4
         [return: MarshalAs(UnmanagedType.BStr)]
         string RunIteration([In, MarshalAs(UnmanagedType.BStr)] string inputXml);
     }
-    [Guid("5AB726F4-C949-4395-BF9C-2BC40282FC4F"), TypeIdentifier]
+    [Guid("5AB726F4-C949-4395-BF9C-2BC40282FC4F")]
     [DefaultMember("Item")]
     [ComImport]
-    public interface Projects : IEnumerable
+    public partial interface Projects : IEnumerable
     {
         /// <summary>
         /// DispId -4 is the standard COM enumerator, which lets foreach walk the collection.
@@ -105,7 +68,7 @@ namespace TruePlanningApi_16_4
         [return: MarshalAs(UnmanagedType.CustomMarshaler, MarshalType="System.Runtime.InteropServices.CustomMarshalers.EnumeratorToEnumVariantMarshaler, CustomMarshalers, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")]
         new IEnumerator GetEnumerator();
     }
-    [Guid("E14A697B-5CF6-4BD4-AA55-E48FBFD44E61"), TypeIdentifier]
+    [Guid("E14A697B-5CF6-4BD4-AA55-E48FBFD44E61")]
     [ComImport]
     public interface Session
     {

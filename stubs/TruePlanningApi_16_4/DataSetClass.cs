@@ -1,0 +1,154 @@
+// Plain stand-in of the cost tool's grid data engine: one grid over the project's file, as the callers
+// read it (sparse cells, column and row descriptors) and write it back. Called members only.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Xml.Linq;
+
+namespace TruePlanningApi_16_4
+{
+    /// <summary>
+    /// Grid types whose name holds "DataItem" have one row per Input and Metric of each cost object;
+    /// "Metric" or "Output" grids one row per cost object with its metrics as columns; any other grid one
+    /// row per cost object with its inputs as columns. The "ColumnInfo" list (names joined by ";") picks
+    /// the columns. A cell is the row element's attribute of the column's name without spaces, else the
+    /// value of the cost object's input or metric of that name, else the cost object's attribute; "Row",
+    /// "Indent", "Full Path", "Item Name", "IOType" and "CostOject Row" are worked out.
+    /// </summary>
+    public class DataSetClass : DataSet
+    {
+        readonly ProjectClass _project;
+        readonly string _gridName;
+        readonly bool _items;
+        readonly List<CostObjectClass> _costObjects;
+        readonly List<XElement> _rows;
+        readonly string[] _columns;
+        bool _cleared;
+        DataSetClass _units;
+        bool _isUnits;
+
+        public DataSetClass(ProjectClass project, GridOptionsClass options)
+        {
+            _project = project;
+            _gridName = options.GetFeatureValue("GridName") ?? options.GridType;
+            _items = options.GridType.Contains("DataItem");
+            string child = options.GridType.Contains("Metric") || options.GridType.Contains("Output") ? "Metric" : "Input";
+            _costObjects = project.AllCostObjects.ToList();
+            _rows = _items ? _costObjects.SelectMany(c => c.Element.Elements().Where(e => e.Name == "Input" || e.Name == "Metric")).ToList()
+                           : _costObjects.Select(c => c.Element).ToList();
+            string columnInfo = options.GetFeatureList("ColumnInfo");
+            _columns = columnInfo != "" ? columnInfo.Split(';').Where(c => c != "").ToArray()
+                : _items ? new[] { "Item Name", "Full Path", "IOType", "Value", "Unit" }
+                : new[] { "Name", "Indent" }.Concat(_rows.SelectMany(r => r.Elements(child)).Select(e => (string)e.Attribute("Name")).Distinct()).ToArray();
+        }
+
+        public int GetDataGridCount() => _cleared ? 0 : 1;
+        public int GetRowCount(int gridIndex) => Grid(gridIndex)._rows.Count;
+        public int GetColumnCount(int gridIndex) => Grid(gridIndex)._columns.Length;
+        public string GetGridName(int gridIndex) => Grid(gridIndex)._gridName;
+
+        /// <summary>One row per column: [i, 0] is its caption.</summary>
+        public Array GetColumnDescriptor(int gridIndex)
+        {
+            var descriptor = new object[Grid(gridIndex)._columns.Length, 1];
+            for (int i = 0; i < _columns.Length; i++) descriptor[i, 0] = _columns[i];
+            return descriptor;
+        }
+
+        /// <summary>One row per grid row: [j, 0] the Id, [j, 1] the name, [j, 2] the cost object's level.</summary>
+        public Array GetRowDescriptor(int gridIndex)
+        {
+            var descriptor = new object[Grid(gridIndex)._rows.Count, 3];
+            for (int j = 0; j < _rows.Count; j++)
+            {
+                descriptor[j, 0] = (string)_rows[j].Attribute("Id");
+                descriptor[j, 1] = (string)_rows[j].Attribute("Name");
+                descriptor[j, 2] = CostObjectOf(j).Level;
+            }
+            return descriptor;
+        }
+
+        /// <summary>The cells that hold a value, one per row as (row, column, value); none once the data is cleared.</summary>
+        public Array GetGrid(int gridIndex)
+        {
+            var cells = new List<object[]>();
+            for (int j = 0; j < (Grid(gridIndex)._cleared ? 0 : _rows.Count); j++)
+                for (int i = 0; i < _columns.Length; i++)
+                {
+                    object value = Grid(gridIndex).Cell(j, i);
+                    if (value != null) cells.Add(new[] { j, i, value });
+                }
+            var grid = new object[cells.Count, 3];
+            for (int k = 0; k < cells.Count; k++)
+                for (int n = 0; n < 3; n++) grid[k, n] = cells[k][n];
+            return grid;
+        }
+
+        public Value GetValue(int gridIndex, int rowIndex, int columnIndex) => new ValueClass(Grid(gridIndex).Cell(rowIndex, columnIndex));
+        public void SetString(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, string pVal) => Grid(gridIndex).Write(rowIndex, columnIndex, pVal);
+        public void SetValue(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, Value pVal) => Grid(gridIndex).Write(rowIndex, columnIndex, ((ValueClass)pVal).Data);
+
+        /// <summary>Writes each (row, column, value) of the array into the project.</summary>
+        public void SetGrid(int gridIndex, GridOptions GridOptions, Array pVal)
+        {
+            var cells = (object[,])pVal;
+            for (int k = 0; k < cells.GetLength(0); k++)
+                Grid(gridIndex).Write(Convert.ToInt32(cells[k, 0]), Convert.ToInt32(cells[k, 1]), cells[k, 2]);
+        }
+
+        public void ClearData() => _cleared = true;
+        public void ClearDataButKeepThisGrid(string gridName) => _cleared = gridName != _gridName;
+
+        /// <summary>Grid 1 holds the units of grid 0's inputs and metrics.</summary>
+        DataSetClass Grid(int gridIndex)
+        {
+            if (gridIndex == 1 && !_isUnits)
+            {
+                if (_units == null) { _units = (DataSetClass)MemberwiseClone(); _units._isUnits = true; }
+                return _units;
+            }
+            if (gridIndex != 0) throw new COMException("No grid " + gridIndex);
+            return this;
+        }
+
+        CostObjectClass CostObjectOf(int row) => _costObjects.First(c => c.Element == (_items ? _rows[row].Parent : _rows[row]));
+
+        object Cell(int row, int column)
+        {
+            XElement target = Target(row, column, out string attribute);
+            if (target != null) return _isUnits ? (attribute == "Value" ? (string)target.Attribute("Unit") : null) : (string)target.Attribute(attribute);
+            CostObjectClass co = CostObjectOf(row);
+            switch (_columns[column])
+            {
+                case "Row": return row + 1;
+                case "Indent": return co.Level;
+                case "Full Path": return co.Path;
+                case "Item Name": return (string)_rows[row].Attribute("Name");
+                case "IOType": return _rows[row].Name == "Metric" ? 1 : 0;
+                case "CostOject Row": return co.Row + 1;
+                default: return null;
+            }
+        }
+
+        void Write(int row, int column, object value)
+        {
+            XElement target = Target(row, column, out string attribute) ?? _rows[row];
+            target.SetAttributeValue(attribute, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+            _project.MarkDirty();
+        }
+
+        /// <summary>The element and attribute that hold a cell, or null when no element holds it.</summary>
+        XElement Target(int row, int column, out string attribute)
+        {
+            string name = _columns[column];
+            attribute = name.Replace(" ", "");
+            XElement element = _rows[row];
+            if (element.Attribute(attribute) != null) return element;
+            XElement item = CostObjectOf(row).Element.Elements().FirstOrDefault(e => (e.Name == "Input" || e.Name == "Metric") && (string)e.Attribute("Name") == name);
+            if (item != null) { attribute = "Value"; return item; }
+            XElement parent = _items ? element.Parent : null;
+            return parent?.Attribute(attribute) != null ? parent : null;
+        }
+    }
+}

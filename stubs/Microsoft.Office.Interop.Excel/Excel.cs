@@ -376,9 +376,14 @@ namespace Microsoft.Office.Interop.Excel
         public dynamic Color { get { return System.Drawing.ColorTranslator.ToOle(_color); } set { _color = Ole.From(value); Draw(); } }
         public dynamic LineStyle { get { return _lineStyle; } set { _lineStyle = (XlLineStyle)Convert.ToInt32(value); Draw(); } }
 
+        // Excel's weights: 1 hairline, 2 thin, -4138 medium, 4 thick.
+        public dynamic Weight { get { return _weight; } set { _weight = Convert.ToInt32(value); Draw(); } }
+        private int _weight = 2;
+
         private void Draw()
         {
-            var style = _lineStyle == XlLineStyle.xlContinuous ? ExcelBorderStyle.Thin : ExcelBorderStyle.None;
+            var style = _lineStyle != XlLineStyle.xlContinuous ? ExcelBorderStyle.None : _weight == 1 ? ExcelBorderStyle.Hair
+                : _weight == 4 ? ExcelBorderStyle.Thick : _weight == -4138 ? ExcelBorderStyle.Medium : ExcelBorderStyle.Thin;
             foreach (var item in new[] { _style.Border.Top, _style.Border.Bottom, _style.Border.Left, _style.Border.Right })
             {
                 item.Style = style;
@@ -558,6 +563,17 @@ namespace Microsoft.Office.Interop.Excel
                 return string.IsNullOrEmpty(cell.Formula) ? Convert.ToString(cell.Value, CultureInfo.CurrentCulture) ?? "" : "=" + cell.Formula;
             }
             set { WriteAll(value); }
+        }
+
+        // Naming a range defines a workbook name that refers to it.
+        public dynamic Name
+        {
+            get
+            {
+                var named = Sheet.Workbook.Names.FirstOrDefault(n => n.Worksheet == Sheet && n.Start.Row == _r1 && n.Start.Column == _c1 && n.End.Row == _r2 && n.End.Column == _c2);
+                return named == null ? null : new XlName((XlWorkbook)_sheet.Parent, named);
+            }
+            set { Sheet.Workbook.Names.Add(Convert.ToString(value), Excel); }
         }
 
         public dynamic NumberFormat { get { return Excel.Style.Numberformat.Format; } set { Excel.Style.Numberformat.Format = (string)value; } }

@@ -120,6 +120,7 @@ namespace Microsoft.Office.Interop.Excel
         void set_Value(object RangeValueDataType = null, object value = null);
         dynamic Text { get; }
         dynamic Formula { get; set; }
+        dynamic Name { get; set; }
         dynamic NumberFormat { get; set; }
         dynamic Style { get; set; }
         dynamic WrapText { get; set; }
@@ -159,6 +160,7 @@ namespace Microsoft.Office.Interop.Excel
     {
         dynamic Color { get; set; }
         dynamic LineStyle { get; set; }
+        dynamic Weight { get; set; }
     }
 
     public interface Names : IEnumerable

@@ -194,7 +194,7 @@ Public Class Packager
     End Sub
 
     Public Function Open(ByVal fullName As String) As FileSource
-        Return Open(fullName, SourceTypeEnum.Undefined)
+        Return Open(fullName, Nothing)
     End Function
 
     Public Function Open(ByVal fullName As String, ByVal type As SourceTypeEnum) As FileSource
@@ -210,7 +210,7 @@ Public Class Packager
 
         If file Is Nothing Then
             ' Undefined selects the constructor that takes no type.
-            If type = SourceTypeEnum.Undefined Then
+            If type = Nothing Then
                 file = New FileSource(name, path)
             Else
                 file = New FileSource(name, path, type)

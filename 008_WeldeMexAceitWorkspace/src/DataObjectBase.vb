@@ -42,7 +42,7 @@ Partial Public MustInherit Class DataObjectBase : Inherits ModifiedObjectBase
   ''' <param name="source">The source on which the initial data is based, or Nothing for default.</param>
   Public Sub New(ByVal source As SourceBase)
     ' Don't listen for modifications by default.
-    SetSource(source, Not DeferLoadingSource)
+    SetSource(source, Not DeferLoadingSource, False)
   End Sub
 
   ''' <summary>
@@ -197,7 +197,7 @@ Partial Public MustInherit Class DataObjectBase : Inherits ModifiedObjectBase
   Private Sub OnSourceModified(ByVal sender As Object, ByVal e As BroadcastArgs)
     ' Only content changes of the current source count; broadcasts from a previously attached
     ' source are ignored.
-    If e.Type = BroadcastTypeFlags.Content AndAlso sender Is mSource Then
+    If e.Type = BroadcastTypeFlags.Modify AndAlso sender Is mSource Then
       If Not mIsModifying Then
         Me.HandleModifiedSource(e.Timestamp)
       Else
@@ -240,11 +240,11 @@ Partial Public MustInherit Class DataObjectBase : Inherits ModifiedObjectBase
 
   Private Sub SetSource(ByVal source As SourceBase, ByVal load As Boolean, ByVal listenForModifications As Boolean)
     mListenForSourceModifications = listenForModifications
-    ChangeSource(source, load, TriState.Undefined)
+    ChangeSource(source, load, TriState.Default)
   End Sub
 
   Private Sub ChangeSource(ByVal source As SourceBase, ByVal load As Boolean)
-    ChangeSource(source, load, TriState.Undefined)
+    ChangeSource(source, load, TriState.Default)
   End Sub
 
   Private Sub ChangeSource(ByVal source As SourceBase, ByVal load As Boolean, ByVal listenForModifications As TriState)
@@ -252,10 +252,10 @@ Partial Public MustInherit Class DataObjectBase : Inherits ModifiedObjectBase
     If mSource IsNot source Then
       If mSourceModificationListener IsNot Nothing Then
         ' Keep listening for modifications of the new source unless specified otherwise.
-        If listenForModifications = TriState.Undefined Then listenForModifications = TriState.True
+        If listenForModifications = TriState.Default Then listenForModifications = TriState.True
         mSourceModificationListener.Dispose()
         mSourceModificationListener = Nothing
-      ElseIf mSource Is Nothing AndAlso listenForModifications = TriState.Undefined Then
+      ElseIf mSource Is Nothing AndAlso listenForModifications = TriState.Default Then
         ' Use default source modification behavior.
         listenForModifications = Util.Convert.ToTriState(ListenForSourceModifications)
       End If
@@ -267,7 +267,7 @@ Partial Public MustInherit Class DataObjectBase : Inherits ModifiedObjectBase
 
       ' A Nothing source never gets a listener.
       If mSource IsNot Nothing AndAlso listenForModifications = TriState.True Then
-        mSourceModificationListener = New SourceListener(mSource, BroadcastTypeFlags.Content, AddressOf Me.OnSourceModified)
+        mSourceModificationListener = New SourceListener(mSource, BroadcastTypeFlags.Modify, AddressOf Me.OnSourceModified)
       End If
     End If
   End Sub ' ChangeSource

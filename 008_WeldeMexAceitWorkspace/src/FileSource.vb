@@ -378,7 +378,7 @@ End Enum
         ' Null means no wrapper is bound yet.
         Return Convert.ToTriState(mFileWrapper.IsArchived)
       End If
-      Return TriState.Null
+      Return TriState.Default
     End Get
   End Property
 
@@ -389,10 +389,10 @@ End Enum
         If mType = SourceTypeEnum.File Then
           Return Convert.ToTriState(mFileWrapper.IsEncrypted)
         Else
-          Return TriState.Null
+          Return TriState.Default
         End If
       End If
-      Return TriState.Null
+      Return TriState.Default
     End Get
   End Property
 
@@ -629,6 +629,25 @@ End Enum
   End Sub
 
   '''<summary>
+  '''The base members reach the data through GetData and SetData
+  '''</summary>
+  Public Overrides Function GetBytes() As Byte()
+    Return GetData()
+  End Function
+
+  Public Overrides Sub SetBytes(ByVal data() As Byte)
+    SetData(data)
+  End Sub
+
+  Public Overrides Function GetText(ByVal encoding As TextEncodingEnum) As String
+    Return GetData(encoding)
+  End Function
+
+  Public Overrides Sub SetText(ByVal data As String, ByVal encoding As TextEncodingEnum)
+    SetData(data, encoding)
+  End Sub
+
+  '''<summary>
   '''Commits this source <b>and its children</b> to its underlying physical file
   '''</summary>
   Public Overrides Sub Commit(ByVal force As Boolean) Implements IFileSource.Commit
@@ -776,7 +795,7 @@ End Enum
              ByVal listener As IBroadcastListener, _
              ByVal type As BroadcastTypeFlags) As Integer Implements IFileSource.AddListener
     ' Flags compare by equality, so a combined value such as Modification Or Progress throws.
-    If type = BroadcastTypeFlags.Modification Then
+    If type = BroadcastTypeFlags.Modify Then
       Return MyBase.AddListener(listener, type)
     ElseIf type = BroadcastTypeFlags.Progress Then
       Dim newGroupId As Integer = MyBase.AddListener(listener, type)
@@ -1075,8 +1094,8 @@ End Enum
                                   ByVal processed As Long, _
                                   ByVal percent As Decimal) _
       Implements IBroadcastsProgress.ProgressionCallback
-    ' Every Xceed progress report is sent with the Update state.
-    UpdateProgress(ProgressStateEnum.Update, String.Empty, total, processed, percent)
+    ' Every Xceed progress report is sent with the Progression state.
+    UpdateProgress(ProgressStateEnum.Progression, String.Empty, total, processed, percent)
   End Sub
 
   '''<summary>

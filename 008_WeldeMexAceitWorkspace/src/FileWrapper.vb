@@ -317,7 +317,7 @@ Friend Class FileWrapper
 
       Dim reportProgress As Boolean = False
       If broadcaster IsNot Nothing Then
-        reportProgress = broadcaster.UpdateProgress(ProgressStateEnum.Undefined, "Reading file contents")
+        reportProgress = broadcaster.UpdateProgress(ProgressStateEnum.Initiating, "Reading file contents")
       End If
 
       If TypeOf mFileSystemItem Is ZippedFile Then
@@ -366,7 +366,7 @@ Friend Class FileWrapper
         End Try
       Finally
         ' Complete is reported only when the initial progress update returned True.
-        If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Complete)
+        If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Finished)
       End Try
     End If
   End Sub ' OpenZipArchive
@@ -378,7 +378,7 @@ Friend Class FileWrapper
     If mZipArchive IsNot Nothing Then
       Dim reportProgress As Boolean = False
       If broadcaster IsNot Nothing Then
-        reportProgress = broadcaster.UpdateProgress(ProgressStateEnum.Undefined, "Writing file contents")
+        reportProgress = broadcaster.UpdateProgress(ProgressStateEnum.Initiating, "Writing file contents")
       End If
 
       Try
@@ -400,13 +400,13 @@ Friend Class FileWrapper
 
         ' Update contents of self-describing file, if necessary.
         If mWorkingFile IsNot mFileSystemItem Then
-          If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Defined, "Updating containing file")
+          If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Status, "Updating containing file")
           mWorkingFile.CopyTo(mFileSystemItem, True)
         End If
 
         Return True ' Saved successfully.
       Finally
-        If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Complete)
+        If reportProgress Then broadcaster.UpdateProgress(ProgressStateEnum.Finished)
       End Try
     End If
   End Function ' SaveZipArchive

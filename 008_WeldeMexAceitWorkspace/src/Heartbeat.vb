@@ -100,7 +100,7 @@ Imports WeldeMex.Aceit.Util.Broadcasting
 
   Private Sub IHeartbeat_OnBroadcastReceived(ByVal sender As Object, ByVal e As Broadcasting.BroadcastArgs) Implements Broadcasting.IBroadcastListener.OnBroadcastReceived
     ' Only Beat broadcasts reach OnBeat; all other broadcast types are ignored.
-    If e.Type = BroadcastTypeFlags.Beat Then
+    If e.Type = BroadcastTypeFlags.Heartbeat Then
       OnBeat(sender, e)
     End If
   End Sub ' IHeartbeat_OnBroadcastReceived

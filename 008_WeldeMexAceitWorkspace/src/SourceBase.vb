@@ -116,7 +116,7 @@ Public MustInherit Class SourceBase
             f = Not f
         End If
         MyBase.AddListener(listener, f)
-        If mModificationBroadcastGroupId < 0 AndAlso type = BroadcastTypeFlags.ElementModified Then
+        If mModificationBroadcastGroupId < 0 AndAlso type = BroadcastTypeFlags.Modify Then
             mModificationBroadcastGroupId = f
         End If
         Return f
@@ -144,7 +144,7 @@ Public MustInherit Class SourceBase
 
     Protected Sub BroadcastModification()
         If mModificationBroadcastGroupId >= 0 Then
-            MyBase.BeginBroadcast(Me, New BroadcastArgs(BroadcastTypeFlags.ElementModified), mModificationBroadcastGroupId)
+            MyBase.BeginBroadcast(Me, New BroadcastArgs(BroadcastTypeFlags.Modify), mModificationBroadcastGroupId)
         End If
     End Sub
 

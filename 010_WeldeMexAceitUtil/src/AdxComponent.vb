@@ -36,12 +36,12 @@ Public Class AdxComponent
     'The "internal" name, may be different from the actual assembly name
     Private mInternalName As String
     Private mDescription As String
-    Private mHosts() As InternalName
+    Private mHosts() As OfficeApplication.InternalName
     Private mProgId As String
 
 #End Region
 
-    Public Sub New(ByVal name As String, ByVal ParamArray hosts() As InternalName)
+    Public Sub New(ByVal name As String, ByVal ParamArray hosts() As OfficeApplication.InternalName)
         MyBase.New(String.Format("{0}.AddIn.dll", GetProperName(name)), name, True)
         mInternalName = GetProperName(name)
         mProgId = String.Format("{0}{1}AddIn.AddinModule", mInternalName, Strings.Strip(Runtime.GetAssemblyVersion, "."c))
@@ -70,7 +70,7 @@ Public Class AdxComponent
     ''' <summary>
     ''' Gets the Hosts
     ''' </summary>
-    Public ReadOnly Property Hosts() As InternalName()
+    Public ReadOnly Property Hosts() As OfficeApplication.InternalName()
         Get
             Return mHosts
         End Get

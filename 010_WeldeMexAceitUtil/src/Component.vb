@@ -35,7 +35,7 @@ Public MustInherit Class Component
     ''' <summary>
     ''' Both 32 and 64 are listed only on a 64-bit operating system.
     ''' </summary>
-    Public Shared ReadOnly SupportedBitness() As Integer = GenericsExt.IIf(Of Integer())(Util.Runtime.Is64BitOperatingSystem, New Integer() {32, 64}, {32})
+    Public Shared ReadOnly SupportedBitness() As Integer = Generics.IIf(Of Integer())(Util.Runtime.Is64BitOperatingSystem, New Integer() {32, 64}, {32})
     Public Shared Log As New Util.Log(WeldeMex.Aceit.Util.Log.ModeEnum.Debug)
     Public Shared WaitForRegistration As Boolean = True
 
@@ -97,7 +97,7 @@ Public MustInherit Class Component
 
     Public Shared Function GetRegistryView(bitness As Integer) As RegistryView
         ' Any bitness other than 32 selects the 64-bit view.
-        Return GenericsExt.IIf(Of RegistryView)(bitness = 32, RegistryView.Registry32, RegistryView.Registry64)
+        Return Generics.IIf(Of RegistryView)(bitness = 32, RegistryView.Registry32, RegistryView.Registry64)
     End Function
 
     ''' <summary>
@@ -110,7 +110,7 @@ Public MustInherit Class Component
             If [Enum].IsDefined(hive) AndAlso [Enum].IsDefined(view) Then
                 Log.Append("Opening {3}\{2}\{0}{1}",
                            path,
-                           IIf(writable, " for writing"),
+                           Strings.IIf(writable, " for writing"),
                            "HK" & [Enum].GetEnumAcronym(hive), view.ToString)
 
                 Dim regKey As RegistryKey = Environment.Registry.OpenSubKey(RegistryKey.OpenBaseKey(hive, view), path, writable)
@@ -153,7 +153,7 @@ Public MustInherit Class Component
     End Function
 
     Public Shared Function CombineRegistryPath(ParamArray paths() As String) As String
-        Return AutoJoin("\", paths)
+        Return Strings.AutoJoin("\", paths)
     End Function
 
     Sub New(fileName As String, name As String, isOfficeAddin As Boolean, fileLocation As FileLocationEnum)
@@ -221,7 +221,7 @@ Public MustInherit Class Component
             ' on exactly when elevating; without elevation the registrar runs directly under
             ' the current token and the window can be suppressed.
             .Verb = IIf(asAdmin, "runas", String.Empty)
-            .UseShellExecute = IIf(Of Boolean)(asAdmin, True, False)
+            .UseShellExecute = Generics.IIf(Of Boolean)(asAdmin, True, False)
         End With
 
         Try

@@ -406,7 +406,7 @@ Public Class Convert
     ''' ArgumentNullException and other text throws ArgumentException.
     ''' </summary>
     Public Shared Function ToTriState(ByVal value As String) As TriState
-        Return CInt([Enum].Parse(GetType(TriState), value))
+        Return CInt(System.Enum.Parse(GetType(TriState), value))
     End Function
 
     ''' <summary>

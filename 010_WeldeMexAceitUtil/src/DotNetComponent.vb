@@ -68,7 +68,7 @@ Public Class DotNetComponent : Inherits ComComponent
     Return Register(remove, privilege, True, Nothing, message)
   End Function
 
-  Private Function Register(remove As Boolean, privilege As PrivilegeEnum, codebase As Boolean, additionalParameters As String, ByRef message As String) As StatusEnum
+  Private Overloads Function Register(remove As Boolean, privilege As PrivilegeEnum, codebase As Boolean, additionalParameters As String, ByRef message As String) As StatusEnum
     If FullPath = String.Empty Then
       Return StatusEnum.NoFile
     End If

@@ -178,9 +178,9 @@ Public Class [Enum]
 	Public Shared Function GetMaxValue(enumType As Type) As Integer
 		If enumType Is Nothing Then Throw New ArgumentNullException("enumType")
 		If Not enumType.IsEnum Then Throw New ArgumentException("Type must be enumeration")
-		Dim values As Array = System.Enum.GetValues(enumType)
+		Dim values As System.Array = System.Enum.GetValues(enumType)
 		' Sorting orders the members by numeric value, so the last element is the largest.
-		Array.Sort(values)
+		System.Array.Sort(values)
 		Return values.GetValue(values.GetUpperBound(0))
 	End Function
 	Public Shared Function SetFlagState(Of T)(value As T, flag As T, state As TriState) As T

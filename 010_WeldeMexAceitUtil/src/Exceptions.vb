@@ -56,7 +56,7 @@ Public Class DateComparer
       Else
         Return DateTime.Parse(value)
       End If
-    Catch ex As Exception
+    Catch ex As System.Exception
       Return DateTime.MinValue
     End Try
   End Function

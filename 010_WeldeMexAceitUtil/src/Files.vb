@@ -33,7 +33,7 @@ Public Class Files
 
         ReDim sIllegalCharacterArray(sIllegalCharacterMap.Count - 1)
         For i As Integer = 0 To sIllegalCharacterMap.Count - 1
-            sIllegalCharacterArray(i) = Convert.ToChar(sIllegalCharacterMap.AllKeys(i))
+            sIllegalCharacterArray(i) = System.Convert.ToChar(sIllegalCharacterMap.AllKeys(i))
         Next i
     End Sub
 
@@ -205,7 +205,7 @@ Public Class Files
 #Region " File Name Extensions "
     Shared Function GetExtension(ByVal fileName As String) As String
         If fileName IsNot Nothing Then
-            Dim extensionSepIndex As Integer = fileName.LastIndexOf(Convert.ToChar(String.Format(".")))
+            Dim extensionSepIndex As Integer = fileName.LastIndexOf(System.Convert.ToChar(String.Format(".")))
 
             ' The index must be greater than zero, so a leading dot as in ".config" is not an
             ' extension. Example: "report.v2.txt" gives "txt". Nothing gives Nothing.
@@ -218,7 +218,7 @@ Public Class Files
     End Function
     Shared Function TrimExtension(ByVal fileName As String) As String
         If fileName IsNot Nothing Then
-            Dim extensionSepIndex As Integer = fileName.LastIndexOf(Convert.ToChar(String.Format(".")))
+            Dim extensionSepIndex As Integer = fileName.LastIndexOf(System.Convert.ToChar(String.Format(".")))
 
             If extensionSepIndex > 0 Then
                 Return fileName.Substring(0, extensionSepIndex)
@@ -503,7 +503,7 @@ Public Class Files
         ' The whole file is read into memory. Base64 text is about 4/3 of the byte count; 3 bytes
         ' become 4 characters.
         Dim fileBytes() As Byte = My.Computer.FileSystem.ReadAllBytes(fullName)
-        Dim base64 As String = Convert.ToBase64String(fileBytes)
+        Dim base64 As String = System.Convert.ToBase64String(fileBytes)
         Return base64
     End Function
     Public Shared Function Base64ToFile(ByVal tempPath As String, ByVal b64 As String) As String
@@ -511,7 +511,7 @@ Public Class Files
         ' caller to delete.
         Dim fullName As String = IO.Path.Combine(tempPath, IO.Path.GetRandomFileName)
 
-        Dim fileBytes() As Byte = Convert.FromBase64String(b64)
+        Dim fileBytes() As Byte = System.Convert.FromBase64String(b64)
         ' Passing False for append overwrites any existing file of that name.
         My.Computer.FileSystem.WriteAllBytes(fullName, fileBytes, False)
 

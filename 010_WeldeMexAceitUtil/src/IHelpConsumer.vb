@@ -9,4 +9,8 @@ Public Interface IHelpConsumer
   ''' Accesses the application Help button.
   ''' </summary>
   Function GetHelpButton() As System.Windows.Forms.Button
+  ''' <summary>
+  ''' The help topic keyword of this consumer.
+  ''' </summary>
+  ReadOnly Property HelpKeyword() As String
 End Interface

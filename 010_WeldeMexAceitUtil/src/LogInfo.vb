@@ -161,7 +161,7 @@ Public Class LogInfo
 
       Set(ByVal value As StateEnum)
          ' Don't allow invalid state values to be set.
-         If value = StateEnum.Unknown OrElse Not [Enum].IsDefined(GetType(StateEnum), value) Then
+         If value = StateEnum.Unknown OrElse Not System.Enum.IsDefined(GetType(StateEnum), value) Then
             mState = StateEnum.Unknown
             Return
          End If

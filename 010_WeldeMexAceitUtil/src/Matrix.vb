@@ -20,7 +20,7 @@ Public Class Matrix(Of T)
     End Sub
     Public Sub New(ByVal initializer As T, ByVal cellFactory As CellFactoryDelegate, ByVal toString As ToValueDelegate(Of String))
         mInitializer = initializer
-        mCellFactory = Generics.AutoSelect(Of CellFactoryDelegate)(cellFactory, AddressOf CellFactory)
+        mCellFactory = Generics.AutoSelect(Of CellFactoryDelegate)(cellFactory, AddressOf Me.CellFactory)
         mToString = Generics.AutoSelect(Of ToValueDelegate(Of String))(toString, AddressOf GetCellString)
     End Sub
     Public Sub New(ByVal source As Matrix(Of T))

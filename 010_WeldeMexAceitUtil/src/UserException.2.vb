@@ -2,6 +2,7 @@
 
 Imports System.Collections.Specialized
 Imports WeldeMex.Aceit.Util.Exceptions
+Imports Exception = System.Exception
 
 #End Region
 

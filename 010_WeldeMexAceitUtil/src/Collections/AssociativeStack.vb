@@ -19,14 +19,14 @@ Namespace Collections
         ''' <b>Nothing</b> is returned.
         ''' </summary>
         ''' <value>The current value associated with the key item on the stack.</value>
-        Default Public ReadOnly Property Value() As Object
+        Public ReadOnly Property Value() As Object
             Get
                 ' Index 0 gives the first of several values, or the single value.
-                Return Me(0)
+                Return Me.Value(0)
             End Get
         End Property
 
-        Default Public ReadOnly Property Value(ByVal index As Integer) As Object
+        Public ReadOnly Property Value(ByVal index As Integer) As Object
             Get
                 If Me.Count > 0 Then
                     ' MyBase.Peek is used so a PlaceHolder key still finds its values. An empty

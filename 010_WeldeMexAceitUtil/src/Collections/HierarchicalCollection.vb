@@ -15,6 +15,10 @@ Namespace Collections
 		Inherits IndexedReadOnlyCollection(Of T)
 		Implements IHierarchicalCollection
 
+		Public Sub New()
+			MyBase.New()
+		End Sub
+
 		''' <summary>
 		''' Exposes the typed item through the non-generic interface so tree code can navigate
 		''' without knowing T.
@@ -22,6 +26,15 @@ Namespace Collections
 		Private ReadOnly Property HierarchicalObject_Item(ByVal Index As Integer) As IHierarchicalObject Implements IHierarchicalCollection.Item
 			Get
 				Return Me.Item(Index)
+			End Get
+		End Property
+
+		''' <summary>
+		''' The hierarchical object that owns this collection, if any.
+		''' </summary>
+		Private ReadOnly Property HierarchicalObject_Parent() As IHierarchicalObject Implements IHierarchicalCollection.Parent
+			Get
+				Return TryCast(Me.Owner, IHierarchicalObject)
 			End Get
 		End Property
 

@@ -17,6 +17,8 @@ Namespace Collections
     ''' <returns></returns>
     Default ReadOnly Property Item(ByVal Index As Integer) As IHierarchicalObject
 
+    ReadOnly Property Parent() As IHierarchicalObject
+
     ''' <summary>
     ''' Returns the index of the item within the collection.
     ''' </summary>

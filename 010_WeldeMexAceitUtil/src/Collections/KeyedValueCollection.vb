@@ -13,7 +13,7 @@ Namespace Collections
 ''' conversions.  To avoid the need to box value types, i.e. int, there are functions to get and
 ''' set each value type.</remarks>
 Public Class KeyedValueCollection(Of K)
-    Inherits NameValueCollection
+    Inherits Specialized.NameValueCollection
 
     ''' <summary>
     ''' Copies every key and value of the source collection into this one.
@@ -221,7 +221,7 @@ Public Class KeyedValueCollection(Of K)
     ''' <param name="key">The case-sensitive key to test, which is internally converted to string if required.
     ''' In this case, if no conversion (i.e. casting) is required then the variation performs slightly faster.</param>
     ''' <param name="default">The value to return if the key is not found.</param>
-    Overridable Default Overloads ReadOnly Property Item(ByVal key As K, ByVal [default] As DateTime, culture As Globalization.CultureInfo) As DateTime
+    Overridable Default Overloads ReadOnly Property Item(ByVal key As K, ByVal [default] As DateTime, culture As System.Globalization.CultureInfo) As DateTime
         Get
             Dim temp As String = Me.Get(key.ToString)
             If temp IsNot Nothing Then
@@ -396,10 +396,10 @@ Public Class KeyedValueCollection(Of K)
     Overridable Overloads Sub [Set](ByVal key As K, ByVal value As DateTime, _
                           Optional ByVal [optional] As Boolean = False)
         ' Delegates to the culture overload using the current culture.
-        [Set](key, value, Globalization.CultureInfo.CurrentCulture, False)
+        [Set](key, value, System.Globalization.CultureInfo.CurrentCulture, False)
     End Sub
 
-    Overridable Overloads Sub [Set](ByVal key As K, ByVal value As DateTime, culture As Globalization.CultureInfo, _
+    Overridable Overloads Sub [Set](ByVal key As K, ByVal value As DateTime, culture As System.Globalization.CultureInfo, _
                           Optional ByVal [optional] As Boolean = False)
         Dim isSet As Boolean = True
         If [optional] AndAlso value < DateTime.MinValue Then isSet = False
@@ -464,7 +464,7 @@ Public Class KeyedValueCollection(Of K)
                 For i As Integer = 0 To attributes.Keys.Count - 1
                     Dim key As String = attributes.Keys.Item(i)
                     ' Add appends another value to the key rather than replacing it.
-                    If Array.IndexOf(keys, key) < 0 Then MyBase.Add(key, attributes.Item(i))
+                    If System.Array.IndexOf(keys, key) < 0 Then MyBase.Add(key, attributes.Item(i))
                 Next
             End If
         End If

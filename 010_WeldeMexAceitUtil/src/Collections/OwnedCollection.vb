@@ -23,6 +23,7 @@ Public Class OwnedCollection(Of T As IndexedObjectBase, O)
     ''' <remarks>Note that the reference to the owner may also be assigned to a typed value, such as 
     ''' CType(value.Owner, T)</remarks>
     Public Sub New(ByVal owner As O)
+        MyBase.New()
 
         'Cannot create without an owner
         If owner Is Nothing Then Throw New ArgumentNullException("owner")

@@ -18,6 +18,7 @@ Public Class ParametersCollection
     ''' </summary>
     ''' <param name="function">The function to parse</param>
     Public Sub New(ByVal [function] As String)
+        MyBase.New()
 
         ' Only the first '=' counts. Everything before it becomes the assignment, so "x=SUM(a,b)"
         ' gives FunctionAssignment "x". With no '=', index stays -1 and parsing starts at position

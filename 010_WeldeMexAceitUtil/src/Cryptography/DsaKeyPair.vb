@@ -76,14 +76,14 @@ Namespace Cryptography
       ' values gives a key that can verify but not sign.
       Me.mDsaAlgorithm.FromXmlString(XmlKeyValue)
 
-      Me.mHasPrivateParameters = (Me.mDsaAlgorithm.ExportParameters(True).Q IsNot Nothing)
+      Me.mHasPrivateParameters = Not Me.mDsaAlgorithm.PublicOnly
     End Sub
 
 #End Region
 
 #Region " Accessors "
 
-    Public Overrides ReadOnly Property Id() As String
+    Public Overrides ReadOnly Property Id() As String Implements ISigningKey.Id
       Get
         Return MyBase.Id
       End Get
@@ -122,7 +122,7 @@ Namespace Cryptography
     ''' <summary>
     ''' If this is a private key, this is true.
     ''' </summary>
-    Public ReadOnly Property CanSign() As Boolean
+    Public ReadOnly Property CanSign() As Boolean Implements ISigningKey.CanSign
       Get
         ' Set once in the constructors and never changed afterwards.
         Return Me.mHasPrivateParameters

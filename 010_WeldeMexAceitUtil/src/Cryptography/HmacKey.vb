@@ -11,6 +11,10 @@ Namespace Cryptography
 
         ' --- Fields ---
 
+        Private Const XmlElement As String = "HMACKeyValue"
+        Private Const Xmlns As String = "http://www.aleksey.com/xmlsec/2002#" & XmlElement
+        Private Const W3cHmacSha1 As String = "http://www.w3.org/2000/09/xmldsig#hmac-sha1"
+
         Private mHmacAlgorithm As HashAlgorithm
 
         ' --- Constructors ---
@@ -18,7 +22,7 @@ Namespace Cryptography
         Public Sub New()
             ' The parameterless HMACSHA1 generates a random 64-byte key, so Size reports 512 bits
             ' and the key exists only in this instance until exported with ToXmlString.
-            MyBase.New(Environment.UserName, Date.Now)
+            MyBase.New(System.Environment.UserName, Date.Now)
             mHmacAlgorithm = New HMACSHA1
         End Sub
 
@@ -49,7 +53,7 @@ Namespace Cryptography
 
 #Region " SigningKey "
 
-        Public Overrides ReadOnly Property Id() As String
+        Public Overrides ReadOnly Property Id() As String Implements ISigningKey.Id
             Get
                 Return MyBase.Id()
             End Get
@@ -64,7 +68,7 @@ Namespace Cryptography
             End Get
         End Property
 
-        Public ReadOnly Property CanSign() As Boolean
+        Public ReadOnly Property CanSign() As Boolean Implements ISigningKey.CanSign
             Get
                 Return True
             End Get

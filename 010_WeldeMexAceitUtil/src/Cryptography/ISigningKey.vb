@@ -4,6 +4,14 @@ Namespace Cryptography
   ''' algorithms work.
   ''' </summary>
   Public Interface ISigningKey
+#Region " Properties "
+
+    ReadOnly Property Id() As String
+
+    ReadOnly Property CanSign() As Boolean
+
+#End Region
+
 #Region " Methods "
 
     ''' <summary>

@@ -140,7 +140,7 @@ Namespace Cryptography
                     Throw New CryptographicException("The encrypted data is too short.")
                 End If
                 Dim iv(ivLength - 1) As Byte
-                Array.Copy(encryptedData, iv, ivLength)
+                System.Array.Copy(encryptedData, iv, ivLength)
                 Dim transform As ICryptoTransform = Me.mRijndaelAlgorithm.CreateDecryptor( _
                                                         Me.mRijndaelAlgorithm.Key, _
                                                         iv)

@@ -76,7 +76,7 @@ Public Class RsaKeyPair : Inherits AsymmetricKeyPair : Implements ISigningKey
 	' Properties
 	' - - - - - - - - - - - - - - - - - - - - - - - 
 
-	Public Overrides ReadOnly Property Id() As String
+	Public Overrides ReadOnly Property Id() As String Implements ISigningKey.Id
 		Get
 			Return MyBase.Id
 		End Get
@@ -89,6 +89,15 @@ Public Class RsaKeyPair : Inherits AsymmetricKeyPair : Implements ISigningKey
 	End Property
 
 	Public Overrides ReadOnly Property CanDecrypt() As Boolean
+		Get
+			Return Me.mHasPrivateParameters
+		End Get
+	End Property
+
+	''' <summary>
+	''' Only a key with its private values can sign; a public one verifies.
+	''' </summary>
+	Public ReadOnly Property CanSign() As Boolean Implements ISigningKey.CanSign
 		Get
 			Return Me.mHasPrivateParameters
 		End Get

@@ -35,12 +35,15 @@ Public MustInherit Class SymmetricKey : Inherits KeyBase
 	Protected Shared Function ToKeyBytes(ByVal xmlString As String, ByVal element As String, ByVal xmlns As String) As Byte()
 
 		Dim keyBytes As Byte()
+		Dim elementNamespace As String = Nothing
 		Using reader As New ElementReader(xmlString)
 			Try
 				While reader.Read()
+					' A text node has no namespace of its own; its element's is read on the element.
+					If reader.NodeType = XmlNodeType.Element Then elementNamespace = reader.Namespace
 					If (reader.NodeType = XmlNodeType.Text) Then
 						' Option Compare Text makes these comparisons case-insensitive.
-						If (reader.CurrentElement = element) AndAlso (reader.Namespace = xmlns) Then
+						If (reader.CurrentElement = element) AndAlso (elementNamespace = xmlns) Then
 							keyBytes = System.Convert.FromBase64String(reader.Text)
 						End If
 					End If

@@ -37,15 +37,15 @@ Public Class IconManager : Inherits ImageManager
 		' Any other type, including Nothing, falls through and returns 0.
 		If TypeOf o Is Icon Then
 			Return Me.IndexOf(CType(o, Icon))
-		ElseIf TypeOf o Is [Enum] Then
-			Return Me.IndexOf(CType(o, [Enum]))
+		ElseIf TypeOf o Is System.Enum Then
+			Return Me.IndexOf(CType(o, System.Enum))
 		End If
 	End Function
 
 	Public Function IndexOf(ByVal [enum] As IconEnum) As Integer
-		Return Me.IndexOf(CType([enum], [Enum]))
+		Return Me.IndexOf(CType([enum], System.Enum))
 	End Function
-	Public Function IndexOf(ByVal [enum] As [Enum]) As Integer
+	Public Function IndexOf(ByVal [enum] As System.Enum) As Integer
 		If Me.mIconMap IsNot Nothing Then
 
 			Dim index As Integer = -1
@@ -115,9 +115,9 @@ Public Class IconManager : Inherits ImageManager
 	End Function
 
 	Public Shadows Function Add(ByVal flags As Integer, ByVal [enum] As IconEnum) As Integer
-		Return Me.Add(flags, CType([enum], [Enum]))
+		Return Me.Add(flags, CType([enum], System.Enum))
 	End Function
-	Public Shadows Function Add(ByVal flags As Integer, ByVal [enum] As [Enum]) As Integer
+	Public Shadows Function Add(ByVal flags As Integer, ByVal [enum] As System.Enum) As Integer
 		If Me.mIconMap IsNot Nothing Then
 
 			Dim index As Integer = -1

@@ -134,10 +134,10 @@ Public Class Icons
 	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal [enum] As IconEnum) As Icon
 		Return LoadIcon(pixels, [enum].ToString(), [enum].GetType(), Globals.RootNamespace)
 	End Function
-	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal [enum] As [Enum]) As Icon
+	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal [enum] As System.Enum) As Icon
 		Return LoadIcon(pixels, [enum].ToString(), [enum].GetType())
 	End Function
-	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal [enum] As [Enum], ByVal [namespace] As String) As Icon
+	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal [enum] As System.Enum, ByVal [namespace] As String) As Icon
 		Return LoadIcon(pixels, [enum].ToString(), [enum].GetType(), [namespace])
 	End Function
 
@@ -153,7 +153,7 @@ Public Class Icons
 			If TypeOf o Is Icon Then
 				iconArray(i) = CType(o, Icon)
 			ElseIf TypeOf o Is System.Enum Then
-				iconArray(i) = LoadIcon(pixels, CType(o, [Enum]))
+				iconArray(i) = LoadIcon(pixels, CType(o, System.Enum))
 			ElseIf TypeOf o Is String Then
 				iconArray(i) = LoadIcon(pixels, CStr(o), method)
 			End If
@@ -208,7 +208,7 @@ Public Class Icons
 			Return icon.ToBitmap()
 		Else
 			' Create a new 32bbp bitmap in memory with the ICON's bitmap data.
-			Dim data As BitmapData = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadOnly, bmp.PixelFormat)
+			Dim data As BitmapData = bmp.LockBits(New System.Drawing.Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadOnly, bmp.PixelFormat)
 			Dim bmp32 As New Bitmap(data.Width, data.Height, data.Stride, PixelFormat.Format32bppArgb, data.Scan0)
 
 			' Check if there is Alpha transparency being used in this ICON.

@@ -229,12 +229,12 @@ Public Class FileLocations
         Get
             Log.Indent()
             Log.Append("Begin FileLocations.Keystone({0}, {1})", location.ToString(), aceitVersion)
-            Dim mKeystonePath As WeldeMex.Aceit.Util.KeystonePath = Nothing
+            Dim mKeystonePath As KeystonePath = Nothing
             Dim sPath As String = WeldeMex.Aceit.Util.Environment.Registry.GetFileLocation(Registry.GetRootKeys(localMachine), mFileLocationKeyName(location), aceitVersion)
             If sPath IsNot Nothing Then
                 Log.Append("    KeystonePath = New KeystonePath(""{0}"", {1})", sPath, aceitVersion)
-                mKeystonePath = New WeldeMex.Aceit.Util.KeystonePath(sPath, aceitVersion)
-            ElseIf aceitVersion = WeldeMex.Aceit.Util.Environment.Runtime.GetAssemblyVersion Then
+                mKeystonePath = New KeystonePath(sPath, aceitVersion)
+            ElseIf aceitVersion = Runtime.GetAssemblyVersion Then
                 Log.Append("    KeystonePath = DefaultFileLocation({0}, {1})", location.ToString(), aceitVersion)
                 mKeystonePath = DefaultFileLocation(location, aceitVersion)
             Else

@@ -14,7 +14,7 @@ Namespace Environment
         Public Shared Log As New Util.Log(WeldeMex.Aceit.Util.Log.ModeEnum.None)
 
         Public Shared Function GetSoftwarePath() As String
-            Return GetSoftwarePath(Util.Application.Use64BitResources)
+            Return GetSoftwarePath(Util.Environment.Application.Use64BitResources)
         End Function
 
         ''' <summary>
@@ -40,7 +40,7 @@ Namespace Environment
         ''' For example, "License" gives "SOFTWARE\WeldeMex\License" when no redirection applies.
         ''' </summary>
         Public Shared Function GetTalnevioPath(subkey As String) As String
-            Return AutoJoin("\", GetSoftwarePath(), "WeldeMex", subkey)
+            Return Strings.AutoJoin("\", GetSoftwarePath(), "WeldeMex", subkey)
         End Function
 
         Public Shared Function GetLicensePath() As String
@@ -48,7 +48,7 @@ Namespace Environment
         End Function
 
         Public Shared Function GetGroupName() As String
-            Return IIf(Util.Application.LicenseGroup = LicenseGroupEnum.Aceel, "ACEEL", "ACEIT")
+            Return IIf(Util.Environment.Application.LicenseGroup = LicenseGroupEnum.Aceel, "ACEEL", "ACEIT")
         End Function
 
         ''' <summary>
@@ -81,15 +81,15 @@ Namespace Environment
         End Function
 
         Public Shared Function GetAceitPath(aceitVersion As String) As String
-            Return AutoJoin("\", GetTalnevioPath(), GetGroupName(), aceitVersion)
+            Return Strings.AutoJoin("\", GetTalnevioPath(), GetGroupName(), aceitVersion)
         End Function
 
         Public Shared Function GetFileLocationsPath(aceitVersion As String) As String
-            Return AutoJoin("\", GetAceitPath(aceitVersion), "File Locations")
+            Return Strings.AutoJoin("\", GetAceitPath(aceitVersion), "File Locations")
         End Function
 
         Public Shared Function GetDatabaseOptionsPath(aceitVersion As String) As String
-            Return AutoJoin("\", GetAceitPath(aceitVersion), "Database Options")
+            Return Strings.AutoJoin("\", GetAceitPath(aceitVersion), "Database Options")
         End Function
 
         ''' <summary>

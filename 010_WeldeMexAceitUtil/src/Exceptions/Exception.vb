@@ -75,7 +75,7 @@ Namespace Exceptions
         End While
 
         Source = Exception.GetProperSource(StackTrace, callerTitle)
-        Title = AutoSelect(Title, Exception.DefaultTitle, Source)
+        Title = Strings.AutoSelect(Title, Exception.DefaultTitle, Source)
 
         Message = Me.Ex.Message
 
@@ -84,7 +84,7 @@ Namespace Exceptions
         If TypeOf Me.Ex Is UserException Then
           Dim ue As UserException = DirectCast(Me.Ex, UserException)
           Severity = ue.Severity
-          Title = AutoSelect(ue.Title, Title)
+          Title = Strings.AutoSelect(ue.Title, Title)
 
           If TypeOf ue Is DetailedException Then
             Dim dex As DetailedException = DirectCast(ue, DetailedException)
@@ -249,22 +249,22 @@ Namespace Exceptions
       Dim levels As New List(Of String)(stackTrace.Split(vbLf))
       For Each level As String In levels
 
-        Dim function1 As String = TrimFromFirst(TrimPrefix(level, "   at "), "(")
+        Dim function1 As String = Strings.TrimFromFirst(Strings.TrimPrefix(level, "   at "), "(")
 
-        If StartsWith(function1, "Microsoft.Office.Interop.") Then
+        If Strings.StartsWith(function1, "Microsoft.Office.Interop.") Then
 
           ' For example, "Microsoft.Office.Interop.Excel.Range.get_Value" gives "Excel".
           Return ParseFunctionSource(function1, "Microsoft.Office.Interop.")
 
-        ElseIf StartsWith(function1, "WeldeMex.Aceit.") Then
+        ElseIf Strings.StartsWith(function1, "WeldeMex.Aceit.") Then
 
-          Return AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, "ACEIT")
+          Return Strings.AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, "ACEIT")
 
-        ElseIf StartsWith(function1, "WeldeMex.") Then
+        ElseIf Strings.StartsWith(function1, "WeldeMex.") Then
 
-          Return AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, ParseFunctionSource(function1, "WeldeMex."))
+          Return Strings.AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, ParseFunctionSource(function1, "WeldeMex."))
 
-        ElseIf Not StartsWith(function1, "System.") Then
+        ElseIf Not Strings.StartsWith(function1, "System.") Then
 
           Return ParseFunctionSource(function1, Nothing)
 
@@ -275,7 +275,7 @@ Namespace Exceptions
     End Function
 
     Public Shared Function ParseFunctionSource(ByVal stackFunction As String, ByVal [namespace] As String) As String
-      Return TrimFromFirst(TrimPrefix(stackFunction, [namespace]), ".")
+      Return Strings.TrimFromFirst(Strings.TrimPrefix(stackFunction, [namespace]), ".")
     End Function
 
 #End Region

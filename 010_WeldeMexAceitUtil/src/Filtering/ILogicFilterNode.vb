@@ -28,7 +28,7 @@ Namespace Filtering
     ''' <summary>
     ''' When true, inverts the relationship comparison between the result of the root Operation between Nodes and this Operation.
     ''' </summary>
-    Property [Invert]() As Boolean
+    ReadOnly Property [Invert]() As Boolean
 
 #End Region
 

@@ -12,7 +12,7 @@ Public Class DisplayForm
     Private mFormOptions As FormOptions = Nothing
     Private mSize As Size
 
-    Public Sub New(ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal caption As String, ByVal icon As System.Drawing.Icon)
         MyBase.New()
 
         ' This call is required by the Windows Form Designer.
@@ -26,13 +26,13 @@ Public Class DisplayForm
         Me.Icon = icon
     End Sub
 
-    Public Sub New(ByVal id As String, ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal id As String, ByVal caption As String, ByVal icon As System.Drawing.Icon)
         Me.New(caption, icon)
 
         mId = id
     End Sub
 
-    Public Sub New(ByVal size As Size, ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal size As Size, ByVal caption As String, ByVal icon As System.Drawing.Icon)
         Me.New(caption, icon)
 
         mSize = size
@@ -50,9 +50,9 @@ Public Class DisplayForm
         End Get
     End Property
 
-    Public Overridable ReadOnly Property FooterAlignment() As Drawing.ContentAlignment
+    Public Overridable ReadOnly Property FooterAlignment() As System.Drawing.ContentAlignment
         Get
-            Return Drawing.ContentAlignment.MiddleLeft
+            Return System.Drawing.ContentAlignment.MiddleLeft
         End Get
     End Property
 

@@ -8,7 +8,7 @@ Namespace Forms
 ''' </summary>
 Public MustInherit Class GridForm
 
-    Public Sub New(ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal caption As String, ByVal icon As System.Drawing.Icon)
         MyBase.New(caption, icon)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -16,7 +16,7 @@ Public MustInherit Class GridForm
         ' Add any initialization after the InitializeComponent() call.
     End Sub
 
-    Public Sub New(ByVal id As String, ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal id As String, ByVal caption As String, ByVal icon As System.Drawing.Icon)
         MyBase.New(id, caption, icon)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -24,7 +24,7 @@ Public MustInherit Class GridForm
         ' Add any initialization after the InitializeComponent() call.
     End Sub
 
-    Public Sub New(ByVal size As Size, ByVal caption As String, ByVal icon As Drawing.Icon)
+    Public Sub New(ByVal size As Size, ByVal caption As String, ByVal icon As System.Drawing.Icon)
         MyBase.New(size, caption, icon)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
@@ -111,15 +111,15 @@ Public MustInherit Class GridForm
                     Dim sampleRowCount As Integer = Math.Min(10 + headerRowCount, GridView.RowCount)
                     ' Any failure while measuring leaves the column at its current width.
                     Try
-                        Dim font As New Drawing.Font(GridView.Columns(i).DefaultCellStyle.Font, _
-                           Generics.IIf(Of Drawing.FontStyle)(isHeaderCell OrElse headerRowCount > 0, Drawing.FontStyle.Bold, Drawing.FontStyle.Regular))
-                        Using graphics As Drawing.Graphics = Me.GridView.CreateGraphics
+                        Dim font As New System.Drawing.Font(GridView.Columns(i).DefaultCellStyle.Font, _
+                           Generics.IIf(Of System.Drawing.FontStyle)(isHeaderCell OrElse headerRowCount > 0, System.Drawing.FontStyle.Bold, System.Drawing.FontStyle.Regular))
+                        Using graphics As System.Drawing.Graphics = Me.GridView.CreateGraphics
                             Dim scalingFactor As Double = Runtime.GetScreenScalingFactor(graphics)
                             Dim maxWidth As Integer = 0
                             For k As Integer = 0 To sampleRowCount - 1
                                 Dim value As String = Me.GetValueText(k, i)
                                 If value <> String.Empty Then
-                                    If Not isHeaderCell AndAlso Me.Font.Bold AndAlso (k >= headerRowCount) Then font = New Drawing.Font(GridView.Columns(i).DefaultCellStyle.Font, Drawing.FontStyle.Regular)
+                                    If Not isHeaderCell AndAlso Me.Font.Bold AndAlso (k >= headerRowCount) Then font = New System.Drawing.Font(GridView.Columns(i).DefaultCellStyle.Font, System.Drawing.FontStyle.Regular)
                                     maxWidth = Math.Max(maxWidth, CInt(graphics.MeasureString(value, font).Width * scalingFactor))
                                 End If
                             Next

@@ -35,7 +35,7 @@ Namespace Forms
 
 			' Values not named in LedColorEnum are rejected here, because ToString on such a value
 			' would give a number instead of a name in the key.
-			If Not [Enum].IsDefined(GetType(LedColorEnum), color) Then
+			If Not System.Enum.IsDefined(GetType(LedColorEnum), color) Then
 				Throw New ArgumentOutOfRangeException("color")
 			End If
 

@@ -87,7 +87,7 @@ Public Class ListViewComparer
                 ' X rank 1 and Y rank 3 give 2, returning 1, so Y goes first; equal ranks fall
                 ' through to text.
                 Dim topImageOrderDifference As Integer = topImageOrderY - topImageOrderX
-                If topImageOrderDifference <> 0 Then Return Math.Sign(topImageOrderDifference)
+                If topImageOrderDifference <> 0 Then Return System.Math.Sign(topImageOrderDifference)
             End If
 
             Dim textA As String

@@ -46,7 +46,7 @@ Public Class MultiComboBox
         End Sub
 
         Public Overrides Function ToString() As String
-            Return String.Format("({0})", GetEnumWords(Type))
+            Return String.Format("({0})", [Enum].GetEnumWords(Type))
         End Function
 
         ''' <summary>
@@ -93,7 +93,7 @@ Public Class MultiComboBox
 
     End Sub
 
-    Public Sub New(ByVal textDelegate As StringConversionDelegate, _
+    Public Sub New(ByVal textDelegate As Strings.StringConversionDelegate, _
                    ByVal checkBoxes As Boolean)
 
         MyBase.New(textDelegate)
@@ -238,7 +238,7 @@ Public Class MultiComboBox
                 textBounds = New Rectangle(e.Bounds.X + 16, e.Bounds.Y, e.Bounds.Width - 16, e.Bounds.Height)
                 CheckBoxRenderer.RenderMatchingApplicationState = True
                 CheckBoxRenderer.DrawCheckBox(e.Graphics, e.Bounds.Location, textBounds, String.Empty, _
-                                              e.Font, False, IIf(Of CheckBoxState)(checked, _
+                                              e.Font, False, Generics.IIf(Of CheckBoxState)(checked, _
                                                                                         CheckBoxState.CheckedNormal, _
                                                                                         CheckBoxState.UncheckedNormal))
             End If
@@ -258,7 +258,7 @@ Public Class MultiComboBox
         End If
 
         e.Graphics.DrawString(itemText, e.Font, _
-                              New SolidBrush(IIf(Of Color)(Me.Enabled, e.ForeColor, SystemColors.InactiveCaptionText)), _
+                              New SolidBrush(Generics.IIf(Of Color)(Me.Enabled, e.ForeColor, SystemColors.InactiveCaptionText)), _
                               textBounds.Location)
 
     End Sub
@@ -283,7 +283,7 @@ Public Class MultiComboBox
                 ' The high word of WParam is the notification code. On close-up in tick mode,
                 ' clearing the selection makes the edit area draw as index -1, which shows the
                 ' summary.
-                If (GetHiWord(m.WParam.ToInt32()) = CBN_CLOSEUP AndAlso CheckBoxes) Then
+                If (Convert.GetHiWord(m.WParam.ToInt32()) = CBN_CLOSEUP AndAlso CheckBoxes) Then
                     SelectedIndex = -1
                 End If
         End Select

@@ -124,7 +124,7 @@ Public Class PanelListBase
   Private Function GetBottom() As Integer
     Dim Bottom As Integer = 0
     For Each listItem As PanelListItemBase In Me.ListItems
-      Bottom = Math.Max(Bottom, listItem.Bottom)
+      Bottom = System.Math.Max(Bottom, listItem.Bottom)
     Next listItem
     Return Bottom
   End Function

@@ -42,7 +42,7 @@ Partial Public Class TreeListControl
 
         Private ReadOnly Property IsWinXP() As Boolean
             Get
-                Dim version As OperatingSystem = Environment.OSVersion
+                Dim version As OperatingSystem = System.Environment.OSVersion
                 ' True for NT 5.1 and for every major version above 5. False for 5.0 and 5.2.
                 Return version.Platform = PlatformID.Win32NT AndAlso (version.Version.Major > 5 OrElse (version.Version.Major = 5 AndAlso version.Version.Minor = 1))
             End Get
@@ -50,7 +50,7 @@ Partial Public Class TreeListControl
 
         Private ReadOnly Property IsWinVista() As Boolean
             Get
-                Dim version As OperatingSystem = Environment.OSVersion
+                Dim version As OperatingSystem = System.Environment.OSVersion
                 Return version.Platform = PlatformID.Win32NT AndAlso version.Version.Major >= 6
             End Get
         End Property

@@ -7,5 +7,6 @@ Namespace Legacy
   ''' </summary>
   Public Enum OptionEnum
     CustomSharedDb
+    UseSharedDatabase = CustomSharedDb
   End Enum
 End Namespace

@@ -317,7 +317,7 @@ Public Class RtfDocument
                             With .Table
                                 For row As Integer = 0 To .RowCount - 1
                                     For col As Integer = 0 To .ColumnCount - 1
-                                        With .Item(row, col).Section
+                                        With .Cell(row, col).Section
                                             If .FontNumber <> VALUE_NOT_SET Then .FontNumber = FontMap(.FontNumber)
                                         End With
                                     Next

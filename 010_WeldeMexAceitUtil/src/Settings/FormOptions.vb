@@ -15,8 +15,8 @@ Namespace Settings
         Public Shared CategoryName As String = "Forms"
 
         Private mFormId As String
-        Private mLocation As Drawing.Point
-        Private mSize As Drawing.Size
+        Private mLocation As System.Drawing.Point
+        Private mSize As System.Drawing.Size
         Private mWindowState As Windows.Forms.FormWindowState
         Private mData As NameValueCollection = New NameValueCollection
         Private mHasLocation As Boolean
@@ -94,7 +94,7 @@ Namespace Settings
         ''' The getters throw until a value has been loaded, set or taken from an attached form.
         ''' Attach always leaves location and window state set.
         ''' </summary>
-        Public Property Location() As Drawing.Point
+        Public Property Location() As System.Drawing.Point
             Get
                 If mHasLocation Then
                     Return mLocation
@@ -102,7 +102,7 @@ Namespace Settings
                     Throw New InvalidOperationException("Location is not set.")
                 End If
             End Get
-            Set(ByVal Value As Drawing.Point)
+            Set(ByVal Value As System.Drawing.Point)
                 mLocation = Value
                 mHasLocation = True
             End Set
@@ -112,7 +112,7 @@ Namespace Settings
         ''' Before any Attach, mCanResize is False, so get and set both throw even when a size was
         ''' loaded from file.
         ''' </summary>
-        Public Property Size() As Drawing.Size
+        Public Property Size() As System.Drawing.Size
             Get
                 If Not mCanResize Then
                     Throw New InvalidOperationException("Form is not resizable.")
@@ -124,7 +124,7 @@ Namespace Settings
 
                 Return mSize
             End Get
-            Set(ByVal Value As Drawing.Size)
+            Set(ByVal Value As System.Drawing.Size)
                 If Not mCanResize Then
                     Throw New InvalidOperationException("Form is not resizable.")
                 End If
@@ -187,7 +187,7 @@ Namespace Settings
             Else
                 mCanResize = False
                 mHasSize = False
-                mSize = New Drawing.Size
+                mSize = New System.Drawing.Size
             End If
 
             ' The handlers record location and size only in Normal state. The stored values are

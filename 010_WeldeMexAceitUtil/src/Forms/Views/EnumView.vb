@@ -219,7 +219,7 @@ Namespace Forms.Views
     Public Overrides Function GetMinimumSize() As System.Drawing.Size
       If Me.mDisplayAs = DisplayAsEnum.Dropdown Then
         ' A dropdown needs only half the standard width.
-        Return New Drawing.Size(Me.StandardWidth \ 2, View.COMBOBOX_HEIGHT + View.DefaultBottomPadding)
+        Return New System.Drawing.Size(Me.StandardWidth \ 2, View.COMBOBOX_HEIGHT + View.DefaultBottomPadding)
       Else
         If Me.mHorizontal Then
           Dim totalWidth As Integer = Nothing
@@ -239,7 +239,7 @@ Namespace Forms.Views
               buttonHeight = 24
           End Select
 
-          Return New Drawing.Size(totalWidth, buttonHeight + bottomPadding)
+          Return New System.Drawing.Size(totalWidth, buttonHeight + bottomPadding)
 
         Else
           'Vertical boundaries, take longest string time max value...
@@ -262,7 +262,7 @@ Namespace Forms.Views
 
           ' The vertical size is the widest text by 24 per item. For example, 3 items give a
           ' height of 72 plus padding.
-          Return New Drawing.Size(maxTextWidth, itemCount * buttonHeight + bottomPadding)
+          Return New System.Drawing.Size(maxTextWidth, itemCount * buttonHeight + bottomPadding)
 
         End If
 
@@ -280,7 +280,7 @@ Namespace Forms.Views
 
       Else
 
-        Dim nextRect As Drawing.Rectangle = Me.WorkingArea
+        Dim nextRect As System.Drawing.Rectangle = Me.WorkingArea
         Dim nextTop As Integer = nextRect.Top
         Dim nextLeft As Integer = nextRect.Left
         If Me.mMode = ModeEnum.Composite Then
@@ -358,7 +358,7 @@ Namespace Forms.Views
       Dim text As String
       If Me.mTextDelegate IsNot Nothing Then
         text = Me.mTextDelegate(o)
-      ElseIf [Enum].IsDefined(GetType(E), o) Then
+      ElseIf System.Enum.IsDefined(GetType(E), o) Then
         text = o.ToString
       End If
 

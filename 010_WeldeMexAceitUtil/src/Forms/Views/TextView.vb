@@ -52,7 +52,7 @@ Namespace Forms.Views
     End Property
 
     Public Overrides Function GetMinimumSize() As System.Drawing.Size
-      Return New Drawing.Size( _
+      Return New System.Drawing.Size( _
         Me.StandardWidth, _
         View.TEXTBOX_HEIGHT + View.DefaultBottomPadding)
     End Function

@@ -161,7 +161,7 @@ Namespace Forms.Views
 #Region " Public Methods "
 
     Public Overrides Function GetMinimumSize() As System.Drawing.Size
-      Return New Drawing.Size(Me.StandardWidth, View.TEXTBOX_HEIGHT + View.DefaultBottomPadding)
+      Return New System.Drawing.Size(Me.StandardWidth, View.TEXTBOX_HEIGHT + View.DefaultBottomPadding)
     End Function
 
     Public Overrides Sub Render(ByVal container As IViewContainer)

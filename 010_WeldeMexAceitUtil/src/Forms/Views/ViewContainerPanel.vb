@@ -82,7 +82,7 @@ Namespace Forms.Views
             End Set
         End Property
 
-        Private Property IViewContainer_Text() As String Implements IViewContainer.Text
+        Protected Overridable Property _Text() As String Implements IViewContainer.Text
             Get
                 Return MyBase.Text
             End Get
@@ -91,7 +91,7 @@ Namespace Forms.Views
             End Set
         End Property
 
-        Private Property IViewContainer_Enabled() As Boolean Implements IViewContainer.Enabled
+        Protected Overridable Property _Enabled() As Boolean Implements IViewContainer.Enabled
             Get
                 Return Me.Enabled
             End Get

@@ -36,7 +36,7 @@ Namespace Forms.Views
             Me.New(id, helpKeyword)
             MyBase.Text = caption
             If Not smallIcon Is Nothing Then Me.Icon = smallIcon _
-            Else Me.Icon = Icons.LoadIcon(IconSize.Small, IconEnum.Document)
+            Else Me.Icon = Icons.LoadIcon(Icons.SizeEnum.Small, IconEnum.Document)
         End Sub
 
 

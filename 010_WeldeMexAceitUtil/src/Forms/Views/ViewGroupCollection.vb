@@ -137,7 +137,7 @@ Namespace Forms.Views
         End Function
 
         ' ICollection Methods
-        Private Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
+        Private Sub CopyTo(ByVal array As System.Array, ByVal index As Integer) Implements ICollection.CopyTo
             mInnerList.CopyTo(array, index)
         End Sub
 

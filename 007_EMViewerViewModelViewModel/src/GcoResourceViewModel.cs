@@ -43,15 +43,15 @@ namespace EMViewerViewModel.ViewModel
         // A resource type other than the three handled yields an empty path, so no icon is shown
         // rather than an error.
         string sImageName = string.Empty;
-        if (_res.Type == GCOTreeResource.ResourceType.LABOR)
+        if (_res.Type == GCOTreeResource.ResourceType.Labor)
         {
           sImageName = @"Images\LaborResource.png";
         }
-        else if (_res.Type == GCOTreeResource.ResourceType.MATERIAL)
+        else if (_res.Type == GCOTreeResource.ResourceType.Material)
         {
           sImageName = @"Images\MaterialResource.png";
         }
-        else if (_res.Type == GCOTreeResource.ResourceType.OTHER)
+        else if (_res.Type == GCOTreeResource.ResourceType.Other)
         {
           sImageName = @"Images\Other Cost_Small.png";
         }

@@ -12,8 +12,9 @@ using Microsoft.Win32;
 using MvvmFoundation.Wpf;
 using EMViewerLib.DAL;
 using EMViewerLib.Domain;
-using EMViewerLib.Global;
+using static EMViewerLib.Global;
 using LaunchPadUtility;
+using Utility = EMViewerLib.Domain.Utility;
 
 namespace EMViewerViewModel.ViewModel
 {
@@ -1127,7 +1128,7 @@ namespace EMViewerViewModel.ViewModel
         {
             return worksheetName == "Mapping"
                 ? tpProj.GetMappingColumnAndTypes(WorksheetType.Mapping)
-                : tpProj.GetMappingColumnAndTypes(WorksheetType.AttributesOnly); 
+                : tpProj.GetMappingColumnAndTypes(WorksheetType.Attribute); 
         }
 
         /// <summary>

@@ -52,6 +52,14 @@ namespace LaunchPadUtility
             Reset();
         }
 
+        public LaunchInfo(LaunchMode mode, string launchFileName, string targetFile, ExternalProduct product)
+        {
+            curLaunchMode = mode;
+            LaunchFileName = launchFileName;
+            TargetFile = targetFile;
+            CurExternalProduct = product;
+        }
+
         public LaunchInfo(LaunchInfo inLI)
         {
             curLaunchMode = inLI.curLaunchMode;

@@ -21,7 +21,7 @@ namespace LaunchPadUtility.XMLSchemaV1_3
 
     public enum TPWbsAssignmentType { CostObject, Global, ActivityInstance, ResourceInstance }
 
-    public enum TPPbsResourceType { Undefined, Labor, Material, OtherCost }
+    public enum TPPbsResourceType { Undefined, Labor, Material, OtherCost, Unknown }
 
     [XmlRoot("TPWbs")]
     public class TPWbs

@@ -11,6 +11,7 @@ using System.Xml.Serialization;
 using EMViewerLib.Domain;
 using LaunchPadUtility;
 using LaunchPadUtility.XMLSchemaV1_0;
+using Utility = EMViewerLib.Domain.Utility;
 
 namespace EMViewerLib.BL
 {

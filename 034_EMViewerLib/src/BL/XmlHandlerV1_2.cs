@@ -15,6 +15,7 @@ using System.Xml.Schema;
 using EMViewerLib.Domain;
 
 using LaunchPadUtility;
+using Utility = EMViewerLib.Domain.Utility;
 
 
 namespace EMViewerLib.BL

@@ -1,8 +1,6 @@
 using System;
 using System.IO;
 using Microsoft.Win32;
-using EMViewerLib.Commands;
-using EMViewerLib.Excel;
 using EMViewerLib.Domain;
 
 namespace EMViewerLib.DAL

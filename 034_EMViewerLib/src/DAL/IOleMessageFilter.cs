@@ -30,4 +30,10 @@ namespace EMViewerLib.DAL
         [MethodImpl(MethodImplOptions.PreserveSig)]
         int MessagePending(IntPtr hTaskCallee, int dwTickCount, int dwPendingType);
     }
+
+    /// <summary>COM's answers to an incoming or rejected call (SERVERCALL in objidl.h).</summary>
+    enum SERVERCALL { SERVERCALL_ISHANDLED = 0, SERVERCALL_REJECTED = 1, SERVERCALL_RETRYLATER = 2 }
+
+    /// <summary>COM's answers to a message pending during a call (PENDINGMSG in objidl.h).</summary>
+    enum PENDINGMSG { PENDINGMSG_CANCELCALL = 0, PENDINGMSG_WAITNOPROCESS = 1, PENDINGMSG_WAITDEFPROCESS = 2 }
 }

@@ -2,12 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Interop;
-using TPDLLCSharpInterface.UI;
-using TPDLLCSharpInterface.Bridges;
-using OldTruePlanning.Domain;
 using LaunchPadUtility;
 using EMViewerLib.Domain;
-using TPD = TPDotNetInterface;
 
 namespace EMViewerLib.DAL
 {

@@ -11,6 +11,8 @@ using System.Data.SqlClient;
 using System.Text.RegularExpressions;
 using System.Globalization;
 using System.IO;
+using DataSet = System.Data.DataSet;
+using Utility = EMViewerLib.Domain.Utility;
 
 namespace EMViewerLib.DAL
 {
@@ -1004,7 +1006,7 @@ WHERE p.Name = @ProjectName
                 {
                     var img = cd.SmallIcon;
                     LogMsg(string.Format("TPBridge.UpdateImages Add: {0}", cd.InternalName), "Verbose");
-                    imgH.SaveImage(img, cd.InternalName);
+                    imgH.SaveImage((byte[])img, cd.InternalName);
                 }
 
                 _tpApp.CloseApplication();

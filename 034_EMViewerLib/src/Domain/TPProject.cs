@@ -18,7 +18,9 @@ using System.Diagnostics;
 using System.Reflection;
 using Microsoft.Win32;
 using EMViewerLib.BL;
-using EMViewerLib.Domain.IO;
+using XMLSchemaV1_4 = LaunchPadUtility.XMLSchemaV1_4;
+using ExcelAccess = EMViewerLib.DAL.ExcelAccess;
+using System.Collections;
 
 namespace EMViewerLib.Domain
 {

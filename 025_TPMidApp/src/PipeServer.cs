@@ -11,8 +11,8 @@ using System.IO;
 namespace TPMidApp
 {
     /// <summary>
-    /// Serves one client connection at a time on a single-instance message-mode pipe, recreating
-    /// the pipe after each request until a CLOSE command arrives.
+    /// Serves one client connection at a time on the pipe, making its next instance before
+    /// closing the current one, until a CLOSE command arrives.
     /// </summary>
     public class PipeServer
     {
@@ -23,6 +23,7 @@ namespace TPMidApp
         private Guid myClassId;
         private string curTPVersion = "TruePlanning_16_4";
         private bool _namedPipeAsync = true;
+        private NamedPipeServerStream nextPipe;
 
         public PipeServer()
         {
@@ -97,19 +98,10 @@ namespace TPMidApp
 
         private void LaunchServer(object data)
         {
-            // maxNumberOfServerInstances is 1, so the previous instance must be closed before this
-            // one is created or the constructor fails with an IOException.
-            NamedPipeServerStream pipeServer = null;
-            if (_namedPipeAsync)
-            {
-                pipeServer = new NamedPipeServerStream(pipeId,
-                    PipeDirection.InOut, 1, PipeTransmissionMode.Message, PipeOptions.Asynchronous);
-            }
-            else
-            {
-                pipeServer = new NamedPipeServerStream(pipeId,
-                    PipeDirection.InOut, 1, PipeTransmissionMode.Message, PipeOptions.None);
-            }
+            // The instance made before the previous connection closed, so that a client connecting
+            // in between waits for this one and isn't refused.
+            NamedPipeServerStream pipeServer = nextPipe ?? CreatePipe();
+            nextPipe = null;
             LogMsg("LaunchServer - Starting Pipe");
             if (myTP == null)
             {
@@ -169,6 +161,7 @@ namespace TPMidApp
                 LogMsg("LaunchServer - Send Results Start");
                 ss.WriteString(retVal);
                 LogMsg("LaunchServer - Send Results End");
+                nextPipe = CreatePipe();
                 LogMsg("LaunchServer - Closing Pipe");
                 pipeServer.Close();
                 return;
@@ -185,6 +178,25 @@ namespace TPMidApp
                     pipeServer.Close();
                 }
             }
+        }
+
+        /// <summary>
+        /// At most two instances: the one serving a client and the next one, waiting.
+        /// </summary>
+        private NamedPipeServerStream CreatePipe()
+        {
+            NamedPipeServerStream pipeServer = null;
+            if (_namedPipeAsync)
+            {
+                pipeServer = new NamedPipeServerStream(pipeId,
+                    PipeDirection.InOut, 2, PipeTransmissionMode.Byte, PipeOptions.Asynchronous);
+            }
+            else
+            {
+                pipeServer = new NamedPipeServerStream(pipeId,
+                    PipeDirection.InOut, 2, PipeTransmissionMode.Byte, PipeOptions.None);
+            }
+            return pipeServer;
         }
 
         /// <summary>

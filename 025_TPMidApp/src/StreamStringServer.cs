@@ -6,7 +6,7 @@ using System.IO.Pipes;
 namespace TPMidApp
 {
     /// <summary>
-    /// Sends and receives UTF-16 strings over a message-mode pipe, one string per message.
+    /// Sends and receives UTF-16 strings over the pipe, one length-prefixed string at a time.
     /// </summary>
     public class StreamStringServer
     {
@@ -21,34 +21,36 @@ namespace TPMidApp
 
         public string ReadString()
         {
+            // Each string is preceded by its length in bytes, so the same framing works where
+            // the pipe has no message mode.
+            int len = BitConverter.ToInt32(ReadBytes(4), 0);
+            return streamEncoding.GetString(ReadBytes(len));
+        }
 
-            int bytesizemessage = 1000;
-            string retVal = "";
-
-            StringBuilder sb = new StringBuilder();
-
-            do
+        private byte[] ReadBytes(int count)
+        {
+            byte[] inBuffer = new byte[count];
+            int read = 0;
+            while (read < count)
             {
-                byte[] inBuffer = new byte[bytesizemessage];
-                // The byte count returned by Read is ignored; the whole buffer is decoded and
-                // trailing NULs are trimmed, which also drops real trailing U+0000 characters.
-                ioStream.Read(inBuffer, 0, inBuffer.Length);
-                string outString = streamEncoding.GetString(inBuffer);
-                outString = outString.TrimEnd('\0');
-                sb.Append(outString);
-                Array.Clear(inBuffer, 0, inBuffer.Length);
-            } while (!ioStream.IsMessageComplete);
-            retVal = sb.ToString();
-            return retVal;
+                int n = ioStream.Read(inBuffer, read, count - read);
+                if (n == 0)
+                {
+                    throw new System.IO.IOException("The pipe was closed before the whole message arrived");
+                }
+                read += n;
+            }
+            return inBuffer;
         }
 
         public int WriteString(string outString)
         {
             byte[] outBuffer = streamEncoding.GetBytes(outString);
             int len = outBuffer.Length;
+            ioStream.Write(BitConverter.GetBytes(len), 0, 4);
             ioStream.Write(outBuffer, 0, len);
             ioStream.Flush();
-            // The returned count is two more than the bytes actually written.
+            // The returned count is the text's byte count plus two, not the bytes written.
             return outBuffer.Length + 2;
         }
     }

@@ -1,4 +1,3 @@
-using CommonLibrary;
 using Newtonsoft.Json.Linq;
 using System;
 using System.Collections.Generic;
@@ -11,7 +10,7 @@ using System.Text.RegularExpressions;
 using System.Threading;
 using TPMidShared;
 using TruePlanningApi_16_4;
-using static CommonLibrary.CommonGlobals;
+using GridOptions = TruePlanningApi_16_4.GridOptions;
 
 namespace TPMidApp
 {

@@ -1,6 +1,6 @@
 using System;
-using static CommonLibrary.CommonGlobals;
 using TruePlanningApi_16_4;
+using GridOptions = TruePlanningApi_16_4.GridOptions;
 using TPMidShared;
 
 namespace TPMidApp

@@ -8,7 +8,6 @@ using System.Text;
 
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
-using CommonLibrary;
 #endregion
 
 namespace TruePlanningXLBrain

@@ -5,7 +5,6 @@ using System.Text;
 using TPMidShared;
 using TruePlanningXLDomain;
 using TruePlanningXLDAL;
-using CommonLibrary;
 using System.Text.RegularExpressions;
 
 namespace TruePlanningXLBrain

@@ -18,7 +18,6 @@ namespace TruePlanningXLBrain
     using System.Security.Cryptography;
 
 
-    using CommonLibrary;
 
     public partial class Brain : IBrain
     {

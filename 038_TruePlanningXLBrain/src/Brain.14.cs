@@ -1,10 +1,7 @@
-using CommonLibrary;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
-using TruePlanningInterfaces.TPMidShared;
-using TruePlanningInterfaces.TruePlanningXL;
 using TruePlanningXLDomain;
 
 namespace TruePlanningXLBrain

@@ -4,7 +4,6 @@ using System.IO;
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
 using System.Text;
-using CommonLibrary;
 using System.Linq;
 
 namespace TruePlanningXLBrain {

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;
 using System.Text;
-using CommonLibrary;
 using TruePlanningXLDomain;
 using TruePlanningXLDAL;
 

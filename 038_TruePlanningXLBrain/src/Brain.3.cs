@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.Remoting;
-using CommonLibrary;
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
 

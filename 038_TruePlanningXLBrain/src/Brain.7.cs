@@ -5,7 +5,6 @@ using TruePlanningXLDAL;
 using TruePlanningXLDomain;
 using System.ComponentModel;
 using System.Diagnostics;
-using CommonLibrary;
 
 namespace TruePlanningXLBrain
 {

@@ -1,4 +1,3 @@
-using Analysis;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -291,7 +290,7 @@ namespace TruePlanningXLBrain
 
             // In a plain OK operation every mapped input and metric column is written back to the
             // sheet.
-            if (curOp == Brain.CurrentOperation.OK)
+            if (curOp == CurrentOperation.OK)
             {
                 foreach (var v in myInputHeaderList)
                 {
@@ -324,8 +323,8 @@ namespace TruePlanningXLBrain
                 // When outputs-only updating applies to this calculate or open, only the four
                 // hierarchy columns and the metrics are written. The other input columns keep what
                 // the user has in the sheet.
-                if ((GetPreferences().OnlyUpdateOutputsOnCalculate && curOp == Brain.CurrentOperation.CALCULATE) ||
-                    (GetPreferences().OnlyUpdateOutputsOnOpen && curOp == Brain.CurrentOperation.OPEN))
+                if ((GetPreferences().OnlyUpdateOutputsOnCalculate && curOp == CurrentOperation.CALCULATE) ||
+                    (GetPreferences().OnlyUpdateOutputsOnOpen && curOp == CurrentOperation.OPEN))
                 {
                     List<string> hierarchyHeaders = new List<string>();
                     hierarchyHeaders.Add(LRS("XLHeader_Order"));

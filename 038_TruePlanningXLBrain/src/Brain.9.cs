@@ -4,14 +4,10 @@ using System.Data;
 using System.Diagnostics;
 using System.Linq;
 using System.Text;
-using System.Windows.Controls;
-using Microsoft.Office.Interop.Excel;
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
-using TruePlanningXLUtilities;
 using Microsoft.Win32;
 using System.Collections;
-using TruePlanning;
 
 namespace TruePlanningXLBrain
 {
@@ -22,7 +18,7 @@ namespace TruePlanningXLBrain
             // The sheet-check command below is expected to fill the myEDList field only when the
             // sheet exists, so the field is cleared first and a null afterwards means there is no
             // Notes sheet.
-            myEDList = null;
+            this.myEDList = null;
             esiSet = false;
             ExcelSheetInfo esi = new ExcelSheetInfo(myPrefs);
             esi.Command = "ExcelCmd_CheckForSheetById";
@@ -30,7 +26,7 @@ namespace TruePlanningXLBrain
             eb.myCmd.ExcelCmd(esi); //Don't want to clear this
             // With no Notes sheet and the Notes preference off, nothing is written and no sheet is
             // created.
-            if ((myEDList == null) && (myPrefs.Notes == false))
+            if ((this.myEDList == null) && (myPrefs.Notes == false))
                 return;
 
             SendStatus("Filling Notes");
@@ -155,7 +151,7 @@ namespace TruePlanningXLBrain
 
         private void FillEscalations()
         {
-            myEDList = null;
+            this.myEDList = null;
             esiSet = false;
             ExcelSheetInfo esi = new ExcelSheetInfo(myPrefs);
             esi.Command = "ExcelCmd_CheckForSheetById";
@@ -163,7 +159,7 @@ namespace TruePlanningXLBrain
             eb.myCmd.ExcelCmd(esi); //Don't want to clear this
             // The sheet is skipped only when it is absent and the preference is off; an existing
             // sheet is always refreshed.
-            if ((myEDList == null) && (myPrefs.Escalations == false))
+            if ((this.myEDList == null) && (myPrefs.Escalations == false))
                 return;
             
             SendStatus("Filling Escalation Sheet");
@@ -185,13 +181,13 @@ namespace TruePlanningXLBrain
 
         private void FillProjectPropertyData()
         {
-            myEDList = null;
+            this.myEDList = null;
             esiSet = false;
             ExcelSheetInfo esi = new ExcelSheetInfo(myPrefs);
             esi.Command = "ExcelCmd_CheckForSheetById";
             esi.SheetId = "Project Properties";
             eb.myCmd.ExcelCmd(esi); //Don't want to clear this
-            if ((myEDList == null) && (myPrefs.ProjectProperties == false))
+            if ((this.myEDList == null) && (myPrefs.ProjectProperties == false))
                 return;
 
             
@@ -257,14 +253,14 @@ namespace TruePlanningXLBrain
 
         private void FillUncertaintyData()
         {
-            myEDList = null;
+            this.myEDList = null;
             esiSet = false;
             ExcelSheetInfo esi = new ExcelSheetInfo(myPrefs);
             esi.Command = "ExcelCmd_CheckForSheetById";
             esi.SheetId = "Uncertainty Data";
             eb.myCmd.ExcelCmd(esi); 
             // This sheet is governed by the RiskResults preference.
-            if ((myEDList == null) && (myPrefs.RiskResults == false))
+            if ((this.myEDList == null) && (myPrefs.RiskResults == false))
                 return;
 
             SendStatus("Filling Uncertainty Data Sheet");
@@ -434,7 +430,7 @@ namespace TruePlanningXLBrain
 
         private void FillWizardData()
         {
-            myEDList = null;
+            this.myEDList = null;
             esiSet = false;
             ExcelSheetInfo esi = new ExcelSheetInfo(myPrefs);
             esi.Command = "ExcelCmd_CheckForSheetById";
@@ -442,7 +438,7 @@ namespace TruePlanningXLBrain
             eb.myCmd.ExcelCmd(esi); 
             // Unlike the other sheets, the Wizard sheet is only filled when it already exists;
             // there is no preference that creates it.
-            if (myEDList == null)
+            if (this.myEDList == null)
                 return;
 
             SendStatus("Filling Wizard Data Sheet");

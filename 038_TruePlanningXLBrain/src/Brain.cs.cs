@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using TruePlanningXLDomain;
-using CommonLibrary.Logs;
 using TruePlanningXLDAL;
 
 

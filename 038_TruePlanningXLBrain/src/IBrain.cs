@@ -8,7 +8,10 @@ namespace TruePlanningXLBrain {
 	/// GetCurrentOperation.
 	/// </summary>
 	public enum CurrentOperation {
-		NOOP, OPEN, CALCULATE, SAVE, OK, CREATEPROJECT
+		NOOP, OPEN, CALCULATE, SAVE, OK, CREATEPROJECT,
+		ProjectLoad, Normal, ShowData, ApplyModel, Importing, ReportsView,
+		Idle = NOOP, None = NOOP, NONE = NOOP, OpenProject = OPEN, CalculateProject = CALCULATE,
+		SaveProject = SAVE, CreateProject = CREATEPROJECT, SEL_INPMET_FORM = OK
 	}
 	
 	/// <summary>
@@ -48,7 +51,7 @@ namespace TruePlanningXLBrain {
 		void CreateCOSheets();
 		void CreateCOSheetAllInputs();
 		
-		void FillExcelFromProject(bool fillCalculators, bool canSetRunToYes);
+		void FillExcelFromProject(bool fillCalculators = true, bool canSetRunToYes = false);
 		void FillExcelFromPreferences();
 		void FillProjectPropertiesIfNeeded();
 		void SavePreferenceData();
@@ -74,7 +77,7 @@ namespace TruePlanningXLBrain {
 		/// worksheetSetSheetChanged defaults to true, so callers that leave it out get the
 		/// changed-sheet behaviour.
 		/// </summary>
-		void CalculateProject(bool fillCalculators, bool newWorksheet, bool worksheetSetSheetChanged = true);
+		void CalculateProject(bool fillCalculators, bool newWorksheet = false, bool worksheetSetSheetChanged = true);
 		void CreateInputViewPbsSheet(string inputViewName, string filterName);
 		List<string> GetFilterNames();
 		bool ValidateSheetIDs();
@@ -129,7 +132,7 @@ namespace TruePlanningXLBrain {
 		List<String> GetCalculatorDefinitionData(bool includeType);
 		List<CatalogDef> GetCatalogTreeData(bool sortAlpha);
 		List<CatalogDef> GetCatalogTreeOfTemporals(bool sortAlpha);
-		bool RunCalculators(bool createProject);
+		bool RunCalculators(bool createProject = false);
 		/// <summary>
 		/// Returns five strings and two string lists describing the calculator inputs at the given
 		/// cell.

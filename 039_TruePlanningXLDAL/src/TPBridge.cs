@@ -9,7 +9,6 @@ using System.Text;
 using System.Data;
 using System.Xml.Linq;
 using System.Runtime.InteropServices;
-using CommonLibrary;
 using TruePlanningXLDomain;
 using TPMidShared;
 using System.Linq;

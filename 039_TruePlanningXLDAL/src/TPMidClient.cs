@@ -3,7 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
-using CommonLibrary;
 using TPMidShared;
 using System.IO;
 using System.IO.Pipes;
@@ -241,7 +240,7 @@ namespace TruePlanningXLDAL
             {
                 LogMsg("StopPipeServer - Connected to Pipe");
                 // Set the read mode of the client. 
-                pipeClient.ReadMode = PipeTransmissionMode.Message;
+                pipeClient.ReadMode = PipeTransmissionMode.Byte;
                 StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
 
                 string rdString = pipeSsClient.ReadString();
@@ -602,7 +601,7 @@ namespace TruePlanningXLDAL
             }
 
             // Set the read mode of the client. 
-            pipeClient.ReadMode = PipeTransmissionMode.Message;
+            pipeClient.ReadMode = PipeTransmissionMode.Byte;
             LogMsg("GetNamedPipe - complete");
             return pipeClient;
         }

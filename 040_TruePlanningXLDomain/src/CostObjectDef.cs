@@ -23,6 +23,7 @@ namespace TruePlanningXLDomain
         public string ShortName { get; set; }
         public int Parent { get; set; }
         public string baseCO { get; set; }
+        public bool HasBaseCostObjectName { get { return !string.IsNullOrEmpty(baseCO); } }
         public List<InputDef> myInputs { get; set; }
         public List<MetricDef> myMetrics { get; set; }
         public List<TPActivity> myActs { get; set; }

@@ -22,6 +22,16 @@ namespace TruePlanningXLDomain
             Data = null;
         }
 
+        /// <summary>
+        /// Columns of the maintenance concept optimizer's results.
+        /// </summary>
+        public enum OptimalMcResults
+        {
+            MaintenanceConceptName,
+            TotalLifecycleNonRecurringAndRecurringCost,
+            CostEffectivenessScore
+        }
+
         public int RowCnt { get; set; }
         public int ColCnt { get; set; }
         public object[,] Data { get; set; }

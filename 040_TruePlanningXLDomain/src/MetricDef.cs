@@ -39,7 +39,13 @@ namespace TruePlanningXLDomain
             ParentId = inD.ParentId;
             ShortName = inD.ShortName;
             DataTypeString = inD.DataTypeString;
+            GlobalSiblingName = inD.GlobalSiblingName;
         }
+
+        /// <summary>
+        /// For a global metric, the cost object (or its "_#" base) whose siblings share it.
+        /// </summary>
+        public string GlobalSiblingName { get; set; }
 
         /// <summary>
         /// Gets or sets the type of the CO.

@@ -21,7 +21,11 @@ namespace TruePlanningXLDomain
 		public enum SelectionType
 		{
 			Selection = 0,
-			Calculator = 1
+			Calculator = 1,
+			SelectionOverline = Selection,
+			SelectionItem = Calculator,
+			Item = Calculator,
+			CalcInput = Calculator
 		}
 	}
 }

@@ -106,9 +106,58 @@ namespace TruePlanningApi_16_4
 
         public object CreateDataSet(GridOptions GridOptions, object values)
         {
+            var options = (GridOptionsClass)GridOptions;
+            if (options.GetFeatureValue("ProjectToken") == null) return CreateProject(options, (object[,])values);
             DataSet dataSet = GetDataSet(GridOptions);
             dataSet.SetGrid(0, GridOptions, (Array)values);
             return dataSet;
+        }
+
+        /// <summary>
+        /// A new, open project from a grid of (row, column, value): row 0 names the columns ("Indent",
+        /// "Name", "Cost Object Name" = the definition), each other row is a cost object. The data set's
+        /// one grid, "ReturnInfo", holds {"projectId": id}.
+        /// </summary>
+        DataSet CreateProject(GridOptionsClass options, object[,] cells)
+        {
+            var rows = new SortedDictionary<int, Dictionary<string, string>>();
+            var headers = new Dictionary<int, string>();
+            for (int k = 0; k < cells.GetLength(0); k++)
+            {
+                int row = Convert.ToInt32(cells[k, 0]), column = Convert.ToInt32(cells[k, 1]);
+                if (row == 0) headers[column] = Convert.ToString(cells[k, 2]);
+                else (rows.TryGetValue(row, out var r) ? r : rows[row] = new Dictionary<string, string>())[column.ToString()] = Convert.ToString(cells[k, 2], CultureInfo.InvariantCulture);
+            }
+            string Get(Dictionary<string, string> r, string header) =>
+                headers.Where(h => h.Value == header).Select(h => r.TryGetValue(h.Key.ToString(), out string v) ? v : null).FirstOrDefault();
+            var root = new XElement("Project", new XAttribute("Country", options.GetFeatureValue("DefaultCountry") ?? ""),
+                new XAttribute("Escalation", options.GetFeatureValue("DefaultEscalation") ?? ""), new XAttribute("FiscalYear", options.GetFeatureValue("DefaultPPPYear") ?? "1"),
+                rows.Values.Select(r => new XElement("CostObject", new XAttribute("Name", Get(r, "Name") ?? ""), new XAttribute("Level", Get(r, "Indent") ?? "1"),
+                    new XAttribute("Definition", Get(r, "Cost Object Name") ?? ""), new XAttribute("EstimatedCost", "0"))));
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".tpprj");
+            new XDocument(root).Save(file);
+            var project = new ProjectClass(this, file);
+            project.Open();
+            return new ReturnInfoDataSet("{\"projectId\":\"" + project.Id + "\"}");
+        }
+
+        class ReturnInfoDataSet : DataSet
+        {
+            readonly string _info;
+            public ReturnInfoDataSet(string info) { _info = info; }
+            public int GetDataGridCount() => 1;
+            public int GetRowCount(int gridIndex) => 1;
+            public int GetColumnCount(int gridIndex) => 1;
+            public string GetGridName(int gridIndex) => "ReturnInfo";
+            public Array GetGrid(int gridIndex) => new object[,] { { 0, 0, _info } };
+            public Array GetColumnDescriptor(int gridIndex) => new object[,] { { "ReturnInfo" } };
+            public Array GetRowDescriptor(int gridIndex) => new object[,] { { "", "", 0 } };
+            public Value GetValue(int gridIndex, int rowIndex, int columnIndex) => throw new NotSupportedException();
+            public void SetString(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, string pVal) => throw new NotSupportedException();
+            public void SetValue(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, Value pVal) => throw new NotSupportedException();
+            public void SetGrid(int gridIndex, GridOptions GridOptions, Array pVal) => throw new NotSupportedException();
+            public void ClearData() { }
+            public void ClearDataButKeepThisGrid(string gridName) { }
         }
 
         public void CloseApplication()

@@ -1,0 +1,87 @@
+using System;
+using System.IO;
+using System.Linq;
+using TruePlanningXLDAL;
+using Xunit;
+
+namespace TruePlanningXL.Tests
+{
+    public class EngineTests
+    {
+        private readonly ExcelHost host = ExcelHost.Instance;
+
+        public EngineTests()
+        {
+            host.Clear();
+        }
+
+        [Fact]
+        public void OpenProject_IsRefusedWithoutALicence()
+        {
+            string project = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample.tpprj");
+
+            host.VM.OpenProject("Book1", project, false);
+
+            Assert.Contains(host.Messages, m => m.Contains("No license for COM is available"));
+            Assert.Empty(host.Commands);
+            Assert.Equal("", host.Brain.GetTPFileName() ?? "");
+        }
+
+        [Fact]
+        public void CreateProject_NeedsTheCostObjectsSheet()
+        {
+            // Headers as the add-in writes them (here the resource keys stand for their text), but
+            // the third header is wrong.
+            host.Sheets["Cost Objects"] = ExcelHost.Sheet(4, "Cost Objects", null, null, null,
+                "XLHeader_Order", "XLHeader_Level", "Name", "XLHeader_CostObjectType", 1, 1, "Sat", "Assembly");
+            string project = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".tpprj");
+
+            host.VM.CreateProject("Book1", "United States", "Default", "2024", false, project);
+
+            Assert.Contains(host.Messages, m => m.StartsWith("Error: Cannot create project because a valid Excel sheet"));
+            Assert.Contains(host.Commands, c => c.Command == "ExcelCmd_GetHeadersFromSheet" && c.SheetId == "Cost Objects");
+            Assert.False(File.Exists(project));
+        }
+
+        [Fact]
+        public void CalculatorEdit_MarksItsCalculatorToRun()
+        {
+            host.Sheets["Calc Sheet"] = ExcelHost.Sheet(7, "Calculator", null, null, null, null, null, null,
+                "Order", "Level", "CO Name", "Type", "Calculator", "Run", "Input",
+                1, 1, "Board", "Hardware Component", "Conceptual", "No", 5,
+                null, null, null, null, null, null, 6);
+
+            // Row 4, column 7 (1-based) is the second input row of the calculator that starts on row 3.
+            host.VM.ExcelSheetChanged("Calc Sheet", 4, 7, new object[,] { { 6 } }, "Calculator");
+
+            Assert.True(host.Brain.GetExcelDirty());
+            var update = host.Commands.Single(c => c.Command == "ExcelCmd_UpdateSingleCell");
+            Assert.Equal("Calc Sheet", update.GetSheetName());
+            Assert.Equal("3~!~5~!~Yes", update.CmdData);
+        }
+
+        [Fact]
+        public void FlipAutoCalc_IsSavedWithThePreferences()
+        {
+            bool before = host.VM.AutoCalcOn();
+
+            host.VM.FlipAutoCalc();
+            host.Brain.LoadPreferences();
+
+            Assert.Equal(!before, host.VM.AutoCalcOn());
+            host.VM.FlipAutoCalc();
+        }
+
+        [Fact]
+        public void Preferences_FromACorruptFileAreTheDefaults_AndTheFileGoes()
+        {
+            string file = Path.GetTempFileName();
+            File.WriteAllText(file, "<Preferences><unclosed>");
+
+            var prefs = new XmlBridge().GetPreferences(file);
+
+            Assert.NotNull(prefs);
+            Assert.False(File.Exists(file));
+        }
+    }
+}

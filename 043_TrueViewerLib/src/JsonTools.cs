@@ -1,4 +1,5 @@
-using CommonLibrary;
+using SelectionFilter = TruePlanningXLDomain.SelectionFilter;
+using TPTuple = TruePlanningXLDomain.TPTuple;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using System;

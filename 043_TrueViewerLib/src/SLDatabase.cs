@@ -37,7 +37,7 @@ namespace TrueViewerLib
                     cmd.Parameters.AddWithValue("@Path", proj.Path);
                     cmd.Parameters.AddWithValue("@Extension", proj.Extension);
                     cmd.Parameters.AddWithValue("@Version", proj.Version);
-                    cmd.Parameters.AddWithValue("@LastMod", proj.lastMod);
+                    cmd.Parameters.AddWithValue("@LastMod", proj.LastMod);
                     using (SQLiteTransaction tran = con.BeginTransaction())
                     {
                         cmd.ExecuteNonQuery();

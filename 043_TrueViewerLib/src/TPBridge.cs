@@ -40,8 +40,7 @@ namespace TrueViewerLib
 
         public void ConfigureEnvironment()
         {
-            Type typ = Type.GetTypeFromCLSID(new Guid("3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612")); //CP_16_4+
-            _ = (TruePlanningApi_16_4.Application)Activator.CreateInstance(typ);
+            _ = new TruePlanningApi_16_4.Application(); //CP_16_4+ (the coclass of CLSID 3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612)
         }
 
         public bool IsLicensed()
@@ -623,8 +622,7 @@ namespace TrueViewerLib
 
                 if (tpApp == null)
                 {
-                    Type typ = Type.GetTypeFromCLSID(new Guid("3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612")); //CP_16_4+
-                    tpApp = (TruePlanningApi_16_4.Application)Activator.CreateInstance(typ);
+                    tpApp = new TruePlanningApi_16_4.Application(); //CP_16_4+
                 }
 
                 if (tpProj == null)
@@ -1373,8 +1371,7 @@ namespace TrueViewerLib
 
             if (tpApp == null)
             {
-                Type typ = Type.GetTypeFromCLSID(new Guid("3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612")); //CP_16_4+
-                tpApp = (TruePlanningApi_16_4.Application)Activator.CreateInstance(typ);
+                tpApp = new TruePlanningApi_16_4.Application(); //CP_16_4+
             }
 
             if (tpSes == null)
@@ -1423,8 +1420,7 @@ namespace TrueViewerLib
                 if (tpApp == null)
                 {
                     LogMsg("Creating new instance of TP.Application");
-                    Type typ = Type.GetTypeFromCLSID(new Guid("3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612")); //CP_16_4+
-                    tpApp = (TruePlanningApi_16_4.Application)Activator.CreateInstance(typ);
+                    tpApp = new TruePlanningApi_16_4.Application(); //CP_16_4+
                 }
                 if (tpProj == null)
                 {

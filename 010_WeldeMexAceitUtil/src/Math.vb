@@ -756,6 +756,11 @@ Public Class Math
            End If
        End Function
 
+''' <summary>The N/A value the vector routines skip: NaN.</summary>
+	Public NotInheritable Class NoValue
+		Public Const Number As Double = Double.NaN
+	End Class
+
 #Region "MathOperations"
 
        ''' <summary>

@@ -222,7 +222,7 @@ Public Class DatabaseConverter : Implements IDisposable
     ''' <param name="path">A string representing the absolute path to the ACEIT database.</param>
     Public Sub New(ByVal path As String)
 
-        MyClass.New(path, WeldeMex.Aceit.Util.TriState.UseDefault)
+        MyClass.New(path, WeldeMex.Aceit.Util.TriState.Default)
 
     End Sub
 
@@ -230,12 +230,12 @@ Public Class DatabaseConverter : Implements IDisposable
     ''' Creates a new instances of the DatabaseConverter class with the specified system database configuration type.
     ''' </summary>
     ''' <param name="path">A string representing the absolute path to the ACEIT database.</param>
-    ''' <param name="isSystem">A value that indicates whether the database is a system database (TriState.True) a custom database (TriState.False), or to verify the configuration manually (TriState.UseDefault).  This value is used to define the 'IsSystem' if the database configuration is manually verified.  Upon successful verification of the path and database then this value should be considered true; otherwise, an exception is thrown.</param>
+    ''' <param name="isSystem">A value that indicates whether the database is a system database (TriState.True) a custom database (TriState.False), or to verify the configuration manually (TriState.Default).  This value is used to define the 'IsSystem' if the database configuration is manually verified.  Upon successful verification of the path and database then this value should be considered true; otherwise, an exception is thrown.</param>
     Public Sub New(ByVal path As String, ByVal isSystem As WeldeMex.Aceit.Util.TriState)
 
         mPath = path
 
-        ' TriState.True or False is taken as given with no file check. Only UseDefault probes
+        ' TriState.True or False is taken as given with no file check. Only Default probes
         ' the path.
         If isSystem = WeldeMex.Aceit.Util.TriState.True Then
 
@@ -1951,25 +1951,25 @@ Public Class DatabaseConverter : Implements IDisposable
 
     Private Sub InitiateProgress(ByVal [event] As ProgressEventEnum)
 
-        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Initiate))
+        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Initiating))
 
     End Sub
 
     Private Sub InitiateProgress(ByVal [event] As ProgressEventEnum, ByVal message As String)
 
-        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Initiate, message))
+        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Initiating, message))
 
     End Sub
 
     Private Sub FinishProgress(ByVal [event] As ProgressEventEnum)
 
-        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Finish))
+        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Finished))
 
     End Sub
 
     Private Sub FinishProgress(ByVal [event] As ProgressEventEnum, ByVal message As String)
 
-        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Finish, message))
+        Me.RaiseProgressEvent([event], New ProgressEventArgs(ProgressStateEnum.Finished, message))
 
     End Sub
 

@@ -143,7 +143,7 @@ Public Class Definition
 	''' </summary>
 	Protected Overrides Function OnLoadingSource( ByVal reloading As Boolean, ByVal deep As Boolean ) As Boolean
 		If Not Source Is Nothing Then
-			mContent = Source.GetData( TextEncodingEnum.Utf8 )
+			mContent = Source.GetData( System.Text.Encoding.UTF8 )
 		End If
 	End Function
 
@@ -151,7 +151,7 @@ Public Class Definition
 	Protected Overrides Sub OnUpdatingSource()
 		If Not Source Is Nothing Then
 			' Writes through the Content property, so the usual load step runs before saving.
-			Source.SetData( Content, TextEncodingEnum.Utf8 )
+			Source.SetData( Content, System.Text.Encoding.UTF8 )
 		End If
 	End Sub
 

@@ -104,6 +104,16 @@ Public Class DefinitionCollection
 		End Get
 	End Property
 
+	''' <summary>
+	''' The first definition with the keyword, or Nothing. Case-insensitive under Option Compare Text.
+	''' </summary>
+	Public Function Find( ByVal keyword As String ) As Definition Implements IDefinitionCollection.Find
+		For Each definition As Definition In Me
+			If definition.Keyword = keyword Then Return definition
+		Next
+		Return Nothing
+	End Function
+
 	#End Region
 
 End Class

@@ -160,7 +160,7 @@ Public Class DefinitionLibrary
 		Dim asFile As FileSource = TryCast( Source, FileSource )
 		' Only directory or composite file sources can open child files. Under any other source,
 		' definitions keep their current Source.
-		If asFile IsNot Nothing AndAlso (asFile.Type = SourceTypeEnum.Directory OrElse asFile.Type = SourceTypeEnum.Composite) Then
+		If asFile IsNot Nothing AndAlso (asFile.Type = SourceTypeEnum.Folder OrElse asFile.Type = SourceTypeEnum.Archive) Then
 			' A definition with no source, or one bound to a different file library, is opened
 			' here as a file named from its encoded keyword with the "rtf" extension. A keyword
 			' renamed while already bound here keeps its old file.

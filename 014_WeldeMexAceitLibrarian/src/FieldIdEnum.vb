@@ -6,6 +6,7 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 <ComVisible(True)>
 Public Enum FieldIdEnum
+	Undefined = 0
 	FiscalYear = 25
 	ReferenceCost = 44
 	Units = 26

@@ -664,7 +664,7 @@ Partial Public Class Library : Inherits DataObjectBase
                 If SubordinateSource(subSource) Then Continue For
                 'don't let anyone else try and load the definition of the library as it is trying to be loaded.
 
-                If subSource.Type = SourceTypeEnum.SecuredFolder OrElse _
+                If subSource.Type = SourceTypeEnum.Archive OrElse _
                    subSource.Type = SourceTypeEnum.Folder Then
                     'this is the source of a sub-library.  it should be loaded here.
 
@@ -766,7 +766,7 @@ Partial Public Class Library : Inherits DataObjectBase
           ' Sources are assigned only under a folder FileSource. In any other case a new child
           ' keeps a Nothing source and is skipped when updating.
           Select Case Me.Source.Type
-              Case SourceTypeEnum.Folder, SourceTypeEnum.SecuredFolder
+              Case SourceTypeEnum.Folder, SourceTypeEnum.Archive
                   Dim folderSource As FileSource = CType(Me.Source, FileSource)
 
                   For Each childLibrary As Library In mLibraries
@@ -813,7 +813,7 @@ Partial Public Class Library : Inherits DataObjectBase
       ' file FileSource whose Path differs from that folder's FullName. Every other case falls
       ' through and returns False. The comparison is case-insensitive under Option Compare Text.
       If Not MyBase.Source Is Nothing AndAlso TypeOf MyBase.Source Is FileSource Then
-          If MyBase.Source.Type = SourceTypeEnum.Folder OrElse MyBase.Source.Type = SourceTypeEnum.SecuredFolder Then
+          If MyBase.Source.Type = SourceTypeEnum.Folder OrElse MyBase.Source.Type = SourceTypeEnum.Archive Then
               myFileSource = CType(MyBase.Source, FileSource)
           End If
       End If
@@ -878,35 +878,43 @@ Public Class LibraryCollection : Inherits GenericCollection(Of Library)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider)
+    MyBase.New()
     ' -1 means no depth limit, so every descendant is taken.
     AddLibraries(librariesProvider, -1, False, Nothing)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal type As Type)
+    MyBase.New()
     AddLibraries(librariesProvider, -1, False, type)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal searchAncestors As Boolean)
+    MyBase.New()
     AddLibraries(librariesProvider, -1, searchAncestors, Nothing)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal searchAncestors As Boolean, ByVal type As Type)
+    MyBase.New()
     AddLibraries(librariesProvider, -1, searchAncestors, type)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal toDepth As Integer)
+    MyBase.New()
     AddLibraries(librariesProvider, toDepth, False, Nothing)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal toDepth As Integer, ByVal type As Type)
+    MyBase.New()
     AddLibraries(librariesProvider, toDepth, False, type)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal toDepth As Integer, ByVal searchAncestors As Boolean)
+    MyBase.New()
     AddLibraries(librariesProvider, toDepth, searchAncestors, Nothing)
   End Sub
 
   Public Sub New(ByVal librariesProvider As ILibrariesProvider, ByVal toDepth As Integer, ByVal searchAncestors As Boolean, ByVal type As Type)
+    MyBase.New()
     AddLibraries(librariesProvider, toDepth, searchAncestors, type)
   End Sub
 
@@ -937,6 +945,12 @@ Public Class LibraryCollection : Inherits GenericCollection(Of Library)
 
   Private ReadOnly Property IHierarchicalCollection_Parent() As IHierarchicalObject Implements IHierarchicalCollection.Parent
     Get
+    End Get
+  End Property
+
+  Private ReadOnly Property IHierarchicalCollection_Item(ByVal index As Integer) As IHierarchicalObject Implements IHierarchicalCollection.Item
+    Get
+      Return MyBase.Item(index)
     End Get
   End Property
 

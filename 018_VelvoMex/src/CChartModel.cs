@@ -1,6 +1,7 @@
 using Newtonsoft.Json;
 using System.Windows.Forms.DataVisualization.Charting;
 using System.Xml;
+using CChartRoot = VelvoMex.Model.CChartRoot;
 
 namespace VelvoMex
 {

@@ -7,6 +7,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using Krypton.Toolkit;
+using ShowDataAndStatistics = VelvoMex.Model.ShowDataAndStatistics;
 
 namespace VelvoMex
 {
@@ -422,7 +423,7 @@ namespace VelvoMex
                 }
             }
             //Title FONTSIZE
-            else if (e.ChangedItem.Label == Globals.GetDisplayName(0x67C6, "FontSize"))
+            else if (e.ChangedItem.Label == Globals.GetDisplayName(0x67C6, "Font Size"))
             {
                 ChartControl.ChartModel.m_title.m_fontSize = _chartPropertyGrid.FontSize;
                 if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
@@ -859,16 +860,25 @@ namespace VelvoMex
         private GridItemCollection GetAllGridItems(PropertyGrid grid)
         {
             // The root entries are read through reflection on the non-public PropertyGrid members
-            // "gridView" and "GetAllGridEntries". If either name is not found, the lookup yields
-            // null and the next call throws, so this depends on the framework's private layout and
-            // not on a public API.
+            // "gridView" and "GetAllGridEntries", so this depends on the framework's private
+            // layout. A grid without "gridView" (Mono's) gives the root's children instead.
             if (grid == null)
             {
                 throw new ArgumentNullException("grid");
             }
 
             // use reflection to get the root 'nodes' in the propertygrid.
-            object view = grid.GetType().GetField("gridView", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(grid);
+            var gridViewField = grid.GetType().GetField("gridView", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            if (gridViewField == null)
+            {
+                GridItem root = grid.SelectedGridItem;
+                while (root != null && root.Parent != null)
+                {
+                    root = root.Parent;
+                }
+                return root == null ? null : root.GridItems;
+            }
+            object view = gridViewField.GetValue(grid);
             return (GridItemCollection)view.GetType().InvokeMember("GetAllGridEntries", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.InvokeMethod, null, view, null);
         }
 

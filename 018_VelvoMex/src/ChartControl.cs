@@ -6,6 +6,7 @@ using System.Windows.Forms;
 
 using System.Data.OleDb;
 using System.Windows.Forms.DataVisualization.Charting;
+using Cursor = System.Windows.Forms.Cursor;
 
 
 

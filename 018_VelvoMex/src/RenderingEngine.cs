@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 
 using Trendline;
+using ShowDataAndStatistics = VelvoMex.Model.ShowDataAndStatistics;
 
 namespace VelvoMex
 {
@@ -2059,7 +2060,8 @@ namespace VelvoMex
                 trendlineSeriesName = _trendLine.EquationForm;
                 _trendLine.TrendLineType = temp;
             }
-            System.Windows.Forms.DataVisualization.Charting.Series trendlineSeries = chart.Series.FindByName(trendlineSeriesName);
+            // Trendline series are named "<equation> (<type>:<data series>)".
+            System.Windows.Forms.DataVisualization.Charting.Series trendlineSeries = chart.Series.FirstOrDefault(s => s.Name.StartsWith(trendlineSeriesName + " ("));
             if (trendlineSeries == null)
                 return 1;
 
@@ -2104,7 +2106,7 @@ namespace VelvoMex
 
             #region Remove points from trendline series
             string trendlineSeriesName = _trendLine.EquationForm;
-            System.Windows.Forms.DataVisualization.Charting.Series trendlineSeries = chart.Series[trendlineSeriesName];
+            System.Windows.Forms.DataVisualization.Charting.Series trendlineSeries = chart.Series.First(s => s.Name.StartsWith(trendlineSeriesName + " ("));
             
             double xMaxInTrendlineData = _trendLine.TrendLineX.Max();
             double xMinInTrendlineData = _trendLine.TrendLineX.Min();

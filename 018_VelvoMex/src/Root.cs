@@ -7,7 +7,7 @@ using Newtonsoft.Json.Converters;
 
 //    var welcome = CChartRoot.FromJson(jsonString);
 
-namespace VelvoMex
+namespace VelvoMex.Model
 {
 	/// <summary>
 	/// Top-level object of the JSON chart settings; its only member is the "chartConfiguration"

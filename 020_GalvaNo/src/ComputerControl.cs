@@ -4,7 +4,7 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using TPDotNetDll;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 namespace GalvaNo
 {

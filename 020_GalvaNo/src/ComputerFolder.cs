@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
 
-using static Globals;
+using static GalvaNo.Globals;
 
 namespace GalvaNo
 {

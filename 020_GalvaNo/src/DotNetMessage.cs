@@ -98,13 +98,13 @@ namespace GalvaNo
             {
                 // ToInt32 throws OverflowException in a 64-bit process if the handle does not fit
                 // in 32 bits.
-                ptr = SendMessage(_adapterDllPtr.ToInt32(), wMsg, Marshal.StringToCoTaskMemUni(json), Marshal.StringToCoTaskMemUni(file));
+                ptr = NativeMethods.SendMessage(_adapterDllPtr.ToInt32(), wMsg, Marshal.StringToCoTaskMemUni(json), Marshal.StringToCoTaskMemUni(file));
             }
             else
             {
                 // Widening through long keeps a UInt32 above int.MaxValue from failing the IntPtr
                 // conversion.
-                ptr = SendMessage(_adapterDllPtr.ToInt32(), wMsg, (IntPtr)(long)wParam, Marshal.StringToCoTaskMemUni(file));
+                ptr = NativeMethods.SendMessage(_adapterDllPtr.ToInt32(), wMsg, (IntPtr)(long)wParam, Marshal.StringToCoTaskMemUni(file));
             }
             // This frees the value the receiver returns, so the receiver must return zero or
             // memory from the COM task allocator. A zero return is a no-op for FreeCoTaskMem.

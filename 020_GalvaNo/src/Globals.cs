@@ -55,14 +55,14 @@ namespace GalvaNo
 
             // WM_SETREDRAW with false stops the control from repainting until ResumeDrawing is
             // called; a call for every Suspend keeps the control drawing.
-            SendMessage(parent.Handle, WM_SETREDRAW, false, 0);
+            NativeMethods.SendMessage(parent.Handle.ToInt32(), WM_SETREDRAW, IntPtr.Zero, IntPtr.Zero);
         }
         public static void ResumeDrawing(Control parent)
         {
             if (parent == null || parent.IsDisposed)
                 return;
 
-            SendMessage(parent.Handle, WM_SETREDRAW, true, 0);
+            NativeMethods.SendMessage(parent.Handle.ToInt32(), WM_SETREDRAW, (IntPtr)1, IntPtr.Zero);
             // Refresh is needed because turning redraw back on does not repaint changes made while
             // drawing was off.
             parent.Refresh();
@@ -454,7 +454,9 @@ namespace GalvaNo
 
         public static bool DetectInternetConnection()
         {
-            var url = "http://www.google.com";
+            // InternetCheckUrl in the TruePlanner key points the check at another host.
+            var key = Registry.CurrentUser.OpenSubKey(TruePlannerRegistryPath, false);
+            var url = key == null ? "http://www.google.com" : key.GetValue("InternetCheckUrl", "http://www.google.com").ToString();
 
             WebResponse response = null;
             try

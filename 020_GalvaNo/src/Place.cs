@@ -4,7 +4,7 @@ using System.Linq;
 using System.Linq.Expressions;
 using System.Text.RegularExpressions;
 
-using static Globals;
+using static GalvaNo.Globals;
 
 namespace GalvaNo
 {

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using System.Diagnostics;
 
 using GalvaNo.Properties;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 namespace GalvaNo
 {

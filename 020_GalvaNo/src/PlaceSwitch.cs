@@ -1,6 +1,6 @@
 using System;
 
-using static Globals;
+using static GalvaNo.Globals;
 
 namespace GalvaNo {
   /// <summary>

@@ -5,7 +5,7 @@ using System.IO;
 using System.Windows.Forms;
 
 using GalvaNo.Properties;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 namespace GalvaNo
 {

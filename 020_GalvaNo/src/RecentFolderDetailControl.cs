@@ -7,7 +7,7 @@ using System.Linq;
 using System.Windows.Forms;
 
 using GalvaNo.Properties;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 namespace GalvaNo
 {

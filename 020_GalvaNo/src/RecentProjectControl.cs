@@ -6,7 +6,7 @@ using System.Drawing.Drawing2D;
 using System.Linq;
 using System.Windows.Forms;
 
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 using GalvaNo.Properties;
 

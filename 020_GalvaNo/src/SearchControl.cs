@@ -6,7 +6,7 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 using TPDotNetDll.Templates;
 using GalvaNo.Properties;
 

@@ -2,7 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 
-using static Globals;
+using static GalvaNo.Globals;
 
 namespace GalvaNo
 {

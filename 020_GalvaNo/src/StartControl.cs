@@ -6,7 +6,7 @@ using System.Linq;
 using System.Windows.Forms;
 using TPDotNetDll.Templates;
 using static TPDotNetDll.Templates.TemplateGlobals;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 namespace GalvaNo
 {
@@ -57,6 +57,7 @@ namespace GalvaNo
             // The Globals lists must be filled before the panel reads them.
             FillTemplates();
             FillFlowLayoutPanelTemplates();
+            FillSuggestSeachButtons();
             EnableDisableControls();
         }
 

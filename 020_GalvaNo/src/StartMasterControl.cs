@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Drawing;
 
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 
 
 namespace GalvaNo

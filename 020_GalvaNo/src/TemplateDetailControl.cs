@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Threading;
 using System.Windows.Forms;
 using TPDotNetDll.Templates;
-using TPDotNetDll.Utility;
+using static TPDotNetDll.Utility;
 using static TPDotNetDll.Templates.TemplateGlobals;
 
 namespace GalvaNo

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows;
 using Serilog;
 using TrueBOE.Model;
-using TrueBOE.Model.Configuration;
 using static TrueBOE.Model.Global;
 using ActivityIdPeriodKey = System.Tuple<System.String, System.DateTime>;
 using ActivityIdResourceIdKey = System.Tuple<System.String, System.String>;

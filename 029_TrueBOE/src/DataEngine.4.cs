@@ -1,6 +1,6 @@
 namespace TrueBOE
 {
-    using CommonUtilities;
+    using static CommonUtilities;
     using Newtonsoft.Json.Linq;
     using SpreadsheetGear;
     using System;
@@ -585,7 +585,7 @@ namespace TrueBOE
                 // The percentage format is applied to data rows only, starting below the header.
                 CommonUtilities.Worksheet.SetRangeFormat(mappingWorksheet, 1, percentageAssignedInfo.Index, mappingWorksheet.UsedRange.RowCount - 1, percentageAssignedInfo.Index, PercentageFormat);
             }
-            CommonUtilities.Worksheet.FormatWorksheet(mappingWorksheet, applyAutoFit: false, lockHeader: false, lockPaneColumn: false, lockPaneRow: true);
+            CommonUtilities.Worksheet.FormatWorksheet(mappingWorksheet, wrapText: false, lockTopRow: true, autoFilter: false, columnAutoFit: false);
         }
 
         private void FormatNonPrimaryWorksheets()
@@ -609,7 +609,7 @@ namespace TrueBOE
             {
                 return;
             }
-            CommonUtilities.Worksheet.FormatWorksheet(worksheet, applyAutoFit: false, lockHeader: true, lockPaneColumn: true, lockPaneRow: true);
+            CommonUtilities.Worksheet.FormatWorksheet(worksheet, wrapText: false, lockTopRow: true, autoFilter: true, columnAutoFit: false);
         }
 
         private void FormatMainDataWorksheet(IWorksheet worksheet)
@@ -619,7 +619,7 @@ namespace TrueBOE
                 return;
             }
 
-            CommonUtilities.Worksheet.FormatWorksheet(worksheet, applyAutoFit: false, lockHeader: true, lockPaneColumn: true, lockPaneRow: false);
+            CommonUtilities.Worksheet.FormatWorksheet(worksheet, wrapText: false, lockTopRow: false, autoFilter: true, columnAutoFit: false);
         }
 
         private bool IsPrimaryWorksheet(string worksheetName)

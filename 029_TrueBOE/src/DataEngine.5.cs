@@ -1,5 +1,3 @@
-using CommonLibrary;
-using CommonLibrary.ExceptionServices;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using System;

@@ -9,12 +9,11 @@ namespace TrueBOE {
     using Microsoft.Win32;
     using TPApiSupport_16_4;
     using TruePlanningApi_16_4;
+    using DataSet = System.Data.DataSet;
     using Newtonsoft.Json;
     using VelvoMex;
     using SpreadsheetGear;
-    using TableManager;
     using Serilog;
-    using TrendLine;
     using TrueBOE.Model;
 
     /// <summary>

@@ -3,10 +3,10 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Windows.Forms;
 
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 using Krypton.Toolkit;
 
-using TPDotNetDll;
+using Utility = TPDotNetDll.Utility;
 
 namespace EvroRix
 {
@@ -233,7 +233,7 @@ namespace EvroRix
             // else is rejected before a process is started.
             if (this.aboutLinkLabel.Text.ToLower() != "www.product-site.example")
             {
-                EvroRixMessageBox.Show("Invalid URL");
+                ApplicationSpace.EvroRixMessageBox.Show("Invalid URL");
                 return;
             }
 
@@ -267,7 +267,7 @@ namespace EvroRix
             {
                 // Every failure, including the null case above, is shown to the user here and is
                 // not passed on to the caller.
-                EvroRixMessageBox.Show(ex.Message);
+                ApplicationSpace.EvroRixMessageBox.Show(ex.Message);
             } // catch
         } // aboutLinkLabel_LinkClicked
 
@@ -279,7 +279,7 @@ namespace EvroRix
         {
             // The dialog is shown only when the application runs standalone. In any other mode
             // this call returns without showing anything.
-            if (ApplicationSpace.Owner == ApplicationInvocationMode.Standalone)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 // Because this method hides ShowDialog with "new", a call made through a Form
                 // reference bypasses the standalone check.

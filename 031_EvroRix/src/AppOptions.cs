@@ -205,7 +205,7 @@ namespace EvroRix
             const string clientKeyName = "Client";
 
             string applicationOwnerName = string.Empty;
-            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.TruePlanning)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 applicationOwnerName = "TruePlanner";
             }
@@ -1355,7 +1355,7 @@ namespace EvroRix
             {
                 // TrendLineType.Average and TrendLineType.None is hideen by default
                 // The rest of trendlines are shown by default
-                if (line == TrendLineType.Average || line == TrendLineType.None)
+                if (line == TrendLineType.Unknown)
                     m_trendlineShowDict.Add(line, false);
                 else
                     m_trendlineShowDict.Add(line, true);

@@ -20,7 +20,7 @@ namespace EvroRix
         /// <summary>Default constructor.</summary>
         public CalibrateFindingsForm()
         {
-            this.Icon = Resources.MainIcon;
+            this.Icon = Properties.Resources.MainIcon;
             InitializeComponent();
             SetDefaultValues();
         }
@@ -200,9 +200,9 @@ namespace EvroRix
             // The dialog opens only when no other owner holds the application, the ribbon button
             // started this call and the project is idle. Otherwise Initialize has still run and
             // DialogResult keeps its previous value.
-            if ( (ApplicationSpace.Owner == OwnerEnum.OWNER_NONE) && 
+            if ( (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix) && 
                 ApplicationSpace.Workspace.RibbonBarHomeTabCalibrationGroupOptions.CalibrateFindingsButtonClicked &&
-                (ApplicationSpace.Workspace.Project.ProjectActionEnum == ProjectFile.ProjectActionStateEnum.ProjectAction_None)
+                (ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
                 )
             {
                 DialogResult = base.ShowDialog();

@@ -10,8 +10,8 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using Trendline;
 using ValvoVex;
-using static EvroRix.ApplicationOptions.AddFindingActionEnum;
-using static EvroRix.ApplicationOptions.OwnerEnum;
+//X.AddFindingActionEnum;
+//X.OwnerEnum;
 
 namespace EvroRix
 {
@@ -171,7 +171,7 @@ namespace EvroRix
 
         public void RibbonBarHomeTabFindingGroupOptionsChanged()
         {
-            RibbonBarFindingGroupOptions ribbonBarHomeTab = ApplicationSpace.Workspace.RibbonBarHomeTabFindingGroupOptions;
+            GlobalDefinitions.RibbonBarHomeTabFindingGroupOptions ribbonBarHomeTab = ApplicationSpace.Workspace.RibbonBarHomeTabFindingGroupOptions;
             if (ribbonBarHomeTab.CreateFindingButtonClicked)
             {
                 var pageName = ((KryptonWorkspace)ApplicationSpace.MainForm.GetKryptonDockableWorkspace()).ActivePage.UniqueName;
@@ -1047,7 +1047,7 @@ namespace EvroRix
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { mnuCopyWithHeader });
 
                 // Show EvroRixMenuStrip
-                if (ApplicationSpace.Owner == owner.EvroRixAddIn)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 {
                     System.Drawing.Point p = kdgv.PointToClient(System.Windows.Forms.Cursor.Position);
                     ApplicationSpace.EvroRixMenuStrip.Show(kdgv, p);
@@ -1274,7 +1274,7 @@ namespace EvroRix
             ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { mnuCopyChart });
 
             // Show EvroRixMenuStrip
-            if (ApplicationSpace.Owner == owner.EvroRixAddIn)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 System.Drawing.Point p = chartCurveEquation.PointToClient(System.Windows.Forms.Cursor.Position);
                 ApplicationSpace.EvroRixMenuStrip.Show(chartCurveEquation, p);

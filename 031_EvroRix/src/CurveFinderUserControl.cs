@@ -171,7 +171,7 @@ namespace EvroRix
       if (ApplicationSpace.SaveFindingForm.DialogResult == System.Windows.Forms.DialogResult.OK &&
         ApplicationSpace.SaveFindingForm.CurrentControl == GlobalDefinitions.ApplicationControls.CurveFinder)
       {
-        if (ApplicationSpace.SaveFindingForm.FindingActionEnum == GlobalDefinitions.FindingActionEnum.Save)
+        if (ApplicationSpace.SaveFindingForm.FindingActionEnum == GlobalDefinitions.FindingActionEnum.Create)
         {
           ApplicationSpace.Workspace.AddFindingContent(ApplicationSpace.SaveFindingForm.Finding, ApplicationSpace.SaveFindingForm.FindingContent);
         }
@@ -203,7 +203,7 @@ namespace EvroRix
       }
 
       // Choosing variables is only possible for these two grid options, and only when licensed.
-      if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.False ||
+      if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.All ||
           ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.NonText)
       {
         if (ApplicationSpace.IsLicensed)
@@ -848,7 +848,7 @@ namespace EvroRix
         menuCopyWithHeaderItem});
 
         // Under the spreadsheet owner the items are built but the menu is not shown from here.
-        if (ApplicationSpace.Owner == ApplicationSpace.OwnerEnum.MicrosoftExcel)
+        if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.PowerBI)
         {
           return;
         }

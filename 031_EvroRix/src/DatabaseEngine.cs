@@ -1,4 +1,4 @@
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 using Serilog;
 using System;
 using System.Collections.Generic;
@@ -388,7 +388,7 @@ namespace EvroRix
             dt.PrimaryKey = null;
             foreach (DataColumn c in dt.Columns)
             {
-                c.ColumnName = Workspace.GetAdjustedColumnNameWithUNCInfo(c.ColumnName, false);
+                c.ColumnName = ApplicationSpace.Workspace.GetAdjustedColumnNameWithUNCInfo(c.ColumnName, false);
             }
 
             if (!dt.Columns.Contains("DataSourceId"))

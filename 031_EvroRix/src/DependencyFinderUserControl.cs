@@ -6,6 +6,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using SpreadsheetGear;
+using Color = System.Drawing.Color;
 using Krypton;
 using Krypton.Toolkit;
 using TPDotNetDll.Statistics.Controls;
@@ -281,7 +282,7 @@ namespace EvroRix
 
             // This block runs after the visibility above and overrides it for the list. The list
             // and combo are usable only in FreeFormat or NonText view when licensed.
-            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.FreeFormat || ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.NonText)
+            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.All || ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.NonText)
             {
                 if (ApplicationSpace.IsLicensed)
                 {
@@ -589,7 +590,7 @@ namespace EvroRix
                 mnuCopyWithHeader.Click += new System.EventHandler(mnuCopyWithHeader_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] { mnuCopyWithHeader });
 
-                if (ApplicationSpace.Owner == GlobalDefinitions.OwnerEnum.EvroRix)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 {
                     // The screen cursor position is converted to grid coordinates, as Show
                     // expects.

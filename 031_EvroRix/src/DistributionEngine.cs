@@ -1,4 +1,4 @@
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 using Serilog;
 using System;
 using System.Data;
@@ -24,7 +24,7 @@ namespace EvroRix
             if (ApplicationSpace.ApplicationOptions.IgnoreAllowedZeroOnFindingData)
             {
                 var columnNames = new string[] { selectedColumnName };
-                var modifiedDataTable = Workspace.RemoveEmptyOrZeroValues(sourceDataTable, columnNames);
+                var modifiedDataTable = ApplicationSpace.Workspace.RemoveEmptyOrZeroValues(sourceDataTable, columnNames);
 
                 if (modifiedDataTable == null) { return null; }
 

@@ -382,8 +382,8 @@ namespace EvroRix
 
         private void ClearControls()
         {
-            GlobalDefinitions.ClearChart(myBoxPlotDataChart.GetChart());
-            GlobalDefinitions.ClearChart(myHistogramChart.GetChart());
+            GlobalDefinitions.ClearChart(myBoxPlotDataChart.GetChart(), 0);
+            GlobalDefinitions.ClearChart(myHistogramChart.GetChart(), 0);
         }
 
         #region Event Handlers
@@ -411,8 +411,8 @@ namespace EvroRix
                     // at the same position.
                     Int32 selectedIndex = ApplicationSpace.Workspace.ProjectFindings.RemoveFindingContent(ApplicationSpace.Workspace.LastPushedFindingContent, false);
                     // Add it to its own dataGridView list
-                    FindingContent findingContent = ApplicationSpace.Workspace.GetFinding(m_newFindingContent.FindingId);
-                    ApplicationSpace.Workspace.AddFindingContent(findingContent, m_newFindingContent, selectedIndex);
+                    Finding finding = ApplicationSpace.Workspace.GetFinding(m_newFindingContent.FindingId);
+                    ApplicationSpace.Workspace.AddFindingContent(finding, m_newFindingContent, selectedIndex);
                 }
             }
         }
@@ -513,7 +513,7 @@ namespace EvroRix
 
             // The DV combo is usable only when licensed and the grid option is SelectAll or
             // NonText.
-            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.SelectAll ||
+            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.All ||
                 ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.NonText)
             {
                 if (ApplicationSpace.IsLicensed)
@@ -854,7 +854,7 @@ namespace EvroRix
                 toolStripMenuItemHdrCopy.Click += new System.EventHandler(this.mnuCopyWithHeader_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { toolStripMenuItemCopy, toolStripMenuItemHdrCopy });
 
-                if (ApplicationSpace.Owner == EvroRixForm.Main)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 {
                     Point posToShowMenuStrip = kryptonDataGridView.PointToClient(Cursor.Position);
                     ApplicationSpace.EvroRixMenuStrip.Show(kryptonDataGridView, posToShowMenuStrip);

@@ -19,7 +19,7 @@ namespace EvroRix
 
         public EditFindingForm()
         {
-            Icon = Resources.MainIcon;
+            Icon = Properties.Resources.MainIcon;
 
             InitializeComponent();
 
@@ -41,8 +41,8 @@ namespace EvroRix
         {
             Initialize();
 
-            if (ApplicationSpace.Owner == EnumFormOwner.Review &&
-                ApplicationSpace.Workspace.Project.ProjectActionEnum == EnumProjectAction.None)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix &&
+                ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 DialogResult = base.ShowDialog();
             }
@@ -133,8 +133,8 @@ namespace EvroRix
                 DialogResult = DialogResult.OK;
             }
 
-            if (ApplicationSpace.Owner == EnumFormOwner.Review &&
-                ApplicationSpace.Workspace.Project.ProjectActionEnum == EnumProjectAction.None)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix &&
+                ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }
@@ -143,8 +143,8 @@ namespace EvroRix
         public void kryptonButtonCancel_Click(object sender, EventArgs e)
         {
             DialogResult = DialogResult.Cancel;
-            if (ApplicationSpace.Owner == EnumFormOwner.Review &&
-                ApplicationSpace.Workspace.Project.ProjectActionEnum == EnumProjectAction.None)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix &&
+                ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }

@@ -86,7 +86,7 @@ namespace EvroRix
 
             // Outside the desktop owner nothing is displayed; the result must then come from Yes,
             // No, OK or Cancel.
-            if(ApplicationSpace.Owner == ApplicationSpace.AppOwnerEnum.TruePlanWindows)
+            if(ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 MessageBox.Show(m_text);
 
         }
@@ -99,7 +99,7 @@ namespace EvroRix
 
             // The result is stored through the property, so listeners are told as soon as the
             // standard box closes.
-            if (ApplicationSpace.Owner == ApplicationSpace.AppOwnerEnum.TruePlanWindows)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 DialogResult =  MessageBox.Show(m_text, m_caption, m_msgButtons, m_msgBoxIcon);
         }
         public void Yes()

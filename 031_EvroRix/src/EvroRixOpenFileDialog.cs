@@ -115,7 +115,7 @@ namespace EvroRix
         /// </summary>
         public void ShowDialog()
         {
-            if (ApplicationSpace.Owner == ApplicationSpace.AppOwnerEnum.TruePlanWindows)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 DialogResult = m_openFileDialog.ShowDialog();
         }
         private void Cancel()

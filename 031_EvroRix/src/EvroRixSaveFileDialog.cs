@@ -86,7 +86,7 @@ namespace EvroRix
         /// </summary>
         public void ShowDialog()
         {
-            if (ApplicationSpace.Owner == ApplicationSpace.AppOwnerEnum.TruePlanWindows)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 DialogResult = m_saveFileDialog.ShowDialog();
         }
         /// <summary>

@@ -5,7 +5,7 @@ using System.Data;
 using SpreadsheetGear;
 using SpreadsheetGear.Data;
 
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 using static EvroRix.GlobalDefinitions;
 
 

@@ -5,7 +5,7 @@ using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
 using System.Xml;
-using GlobalDefinitions;
+using static EvroRix.GlobalDefinitions;
 using SpreadsheetGear;
 using SpreadsheetGear.Data;
 using Newtonsoft.Json;
@@ -361,46 +361,46 @@ namespace EvroRix
             // Definition rows are written without headers because ParseDefinition reads column 0
             // as the name and column 1 as the value.
             range.CopyFromDataTable(CreateDefinitionDataTable(), SetDataFlags.NoColumnHeaders);
-            names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Definition"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+            names.Add(GlobalDefinitions.GetDefinedName(worksheet, "Definition"), GlobalDefinitions.GetDefineNameString(range));
 
 
             string cellStr = string.Empty;
             if ( m_equation != null)
             {
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 2);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 2);
                 worksheet.Cells[cellStr].Value = "Equation";
                 worksheet.Cells[cellStr].Font.Bold = true;
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 1);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 1);
                 range = worksheet.Cells[cellStr];
                 m_equation.ToExcelWorksheet(range);
-                names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Equation"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+                names.Add(GlobalDefinitions.GetDefinedName(worksheet, "Equation"), GlobalDefinitions.GetDefineNameString(range));
             }
             if (m_correlation != null)
             {
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 2);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 2);
                 worksheet.Cells[cellStr].Value = "Correlation";
                 worksheet.Cells[cellStr].Font.Bold = true;
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 1);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 1);
                 range = worksheet.Cells[cellStr];
                 m_correlation.ToExcelWorksheet(range);
-                names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Correlation"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+                names.Add(GlobalDefinitions.GetDefinedName(worksheet, "Correlation"), GlobalDefinitions.GetDefineNameString(range));
             }
 
             if (m_regressionEquation != null)
             {
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 2);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 2);
                 worksheet.Cells[cellStr].Value = "RegressionEquation";
                 worksheet.Cells[cellStr].Font.Bold = true;
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 1);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 1);
                 range = worksheet.Cells[cellStr];
                 m_regressionEquation.ToExcelWorksheet(range);
-                names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "RegressionEquation"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+                names.Add(GlobalDefinitions.GetDefinedName(worksheet, "RegressionEquation"), GlobalDefinitions.GetDefineNameString(range));
             }
 
-            cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 2);
+            cellStr = GlobalDefinitions.GetNextACellString(worksheet, 2);
             worksheet.Cells[cellStr].Value = "Distribution";
             worksheet.Cells[cellStr].Font.Bold = true;
-            cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 1);
+            cellStr = GlobalDefinitions.GetNextACellString(worksheet, 1);
             range = worksheet.Cells[cellStr];
             // The Distribution name is added even when there is no table, so it then refers to the
             // empty cell below the title.
@@ -408,16 +408,16 @@ namespace EvroRix
             {
                 range.CopyFromDataTable(m_distributionDataTable, SetDataFlags.None);
             }
-            names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Distribution"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+            names.Add(GlobalDefinitions.GetDefinedName(worksheet, "Distribution"), GlobalDefinitions.GetDefineNameString(range));
 
             if (m_dataGridViewControlDict != null)
             {
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 2);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 2);
                 worksheet.Cells[cellStr].Value = "Controls";
                 worksheet.Cells[cellStr].Font.Bold = true;
-                cellStr = GlobalDefinitions.GlobalDefinitions.GetNextACellString(worksheet, 1);
+                cellStr = GlobalDefinitions.GetNextACellString(worksheet, 1);
                 range = worksheet.Cells[cellStr];
-                DataTable dataTable = GlobalDefinitions.GlobalDefinitions.CreateNameValueDataTable();
+                DataTable dataTable = GlobalDefinitions.CreateNameValueDataTable();
                 // The finding's DataGridDataTable is used to turn stored column names into column
                 // indexes, because the sheet stores indexes only.
                 Finding finding = ApplicationSpace.Workspace.ProjectFindings.GetFinding(this.m_findingId);
@@ -451,7 +451,7 @@ namespace EvroRix
                     dataTable.Rows.Add("SortOrder", control.SortOrder.ToString());
                 }
                 range.CopyFromDataTable(dataTable, SetDataFlags.None);
-                names.Add(GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Controls"), GlobalDefinitions.GlobalDefinitions.GetDefineNameString(range));
+                names.Add(GlobalDefinitions.GetDefinedName(worksheet, "Controls"), GlobalDefinitions.GetDefineNameString(range));
             }
         }
 
@@ -466,37 +466,37 @@ namespace EvroRix
             INames names = worksheet.Workbook.Names;
             foreach (IName name in names)
             {
-                if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Definition"))
+                if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Definition"))
                 {
                     ParseDefinition(name.RefersToRange);
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "FilterConditions"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "FilterConditions"))
                 {
                     if(finding.FilterConditions.IsEmptyCondition())
                     {
                         finding.FilterConditions.FromExcelWorksheet(name.RefersToRange);
                     }
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Equation"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Equation"))
                 {
                     m_equation.FromExcelWorksheet(name.RefersToRange);
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Correlation"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Correlation"))
                 {
                     m_correlation.FromExcelWorksheet(name.RefersToRange);
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "RegressionEquation"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "RegressionEquation"))
                 {
                     m_regressionEquation.FromExcelWorksheet(name.RefersToRange);
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Property"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Property"))
                 {
                     if (finding.IsDataTableEmpty(finding.PropertyDataTable))
                     {
                         Finding.ParsePropertyTable(name.RefersToRange, finding);
                     }
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "DataGrid"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "DataGrid"))
                 {
                     if (finding.IsDataTableEmpty(finding.DataGridDataTable))
                     {
@@ -506,11 +506,11 @@ namespace EvroRix
                         finding.Observations = finding.DataGridDataTable.Rows.Count;
                     }
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Distribution"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Distribution"))
                 {
                     ParseDistributionTable(name.RefersToRange);
                 }
-                else if (name.Name == GlobalDefinitions.GlobalDefinitions.GetDefinedName(worksheet, "Controls"))
+                else if (name.Name == GlobalDefinitions.GetDefinedName(worksheet, "Controls"))
                 {
                     ParseControls(name.RefersToRange);
                 }
@@ -906,13 +906,13 @@ namespace EvroRix
             dataTable.Rows.Add("Kind", m_kind.ToString());
             // The "R" format with the invariant culture writes doubles in a form that reads back
             // to the same value on any machine locale.
-            dataTable.Rows.Add("Value", GlobalDefinitions.GlobalDefinitions.ConvertNullableDoubleToString(m_value, "R", CultureInfo.InvariantCulture));
+            dataTable.Rows.Add("Value", GlobalDefinitions.ConvertNullableDoubleToString(m_value, "R", CultureInfo.InvariantCulture));
             dataTable.Rows.Add("Method", m_method);
             dataTable.Rows.Add("Type", m_type);
-            dataTable.Rows.Add("RSquare", GlobalDefinitions.GlobalDefinitions.ConvertNullableDoubleToString(m_rSquare, "R", CultureInfo.InvariantCulture));
-            dataTable.Rows.Add("StandardError", GlobalDefinitions.GlobalDefinitions.ConvertNullableDoubleToString(m_stdEOrStdD, "R", CultureInfo.InvariantCulture));
-            dataTable.Rows.Add("Optimistic", GlobalDefinitions.GlobalDefinitions.ConvertNullableDoubleToString(m_optimistic, "R", CultureInfo.InvariantCulture));
-            dataTable.Rows.Add("Pessimistic", GlobalDefinitions.GlobalDefinitions.ConvertNullableDoubleToString(m_pessimistic, "R", CultureInfo.InvariantCulture));
+            dataTable.Rows.Add("RSquare", GlobalDefinitions.ConvertNullableDoubleToString(m_rSquare, "R", CultureInfo.InvariantCulture));
+            dataTable.Rows.Add("StandardError", GlobalDefinitions.ConvertNullableDoubleToString(m_stdEOrStdD, "R", CultureInfo.InvariantCulture));
+            dataTable.Rows.Add("Optimistic", GlobalDefinitions.ConvertNullableDoubleToString(m_optimistic, "R", CultureInfo.InvariantCulture));
+            dataTable.Rows.Add("Pessimistic", GlobalDefinitions.ConvertNullableDoubleToString(m_pessimistic, "R", CultureInfo.InvariantCulture));
 
             return dataTable;
         }
@@ -933,7 +933,7 @@ namespace EvroRix
             try
             {
                 xmlString = xmlString.Replace("&lt;", "<").Replace("&gt;", ">");
-                xmlFileName = GlobalDefinitions.GlobalDefinitions.GetTempPath() + "tempControls.xml";
+                xmlFileName = GlobalDefinitions.GetTempPath() + "tempControls.xml";
 
                 XmlDocument xmlDocument = new XmlDocument();
                 xmlDocument.LoadXml(xmlString);
@@ -974,7 +974,7 @@ namespace EvroRix
                 return;
             }
 
-            string text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "GroupName");
+            string text = GlobalDefinitions.GetAttributeValue(findingNode, "GroupName");
             if (Guid.TryParse(text, out m_id))
             {
                 m_id = Guid.Parse(text);
@@ -982,20 +982,20 @@ namespace EvroRix
             else
             {
                 m_id = Guid.NewGuid();
-                text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "GroupName");
+                text = GlobalDefinitions.GetAttributeValue(findingNode, "GroupName");
                 if (text != null)
                 {
                     m_groupName = text;
                 }
             }
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Name");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "Name");
             if (text != null)
             {
                 m_name = text;
             }
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "ColumnName");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "ColumnName");
             if (text != null)
             {
                 m_columnName = text;
@@ -1003,40 +1003,40 @@ namespace EvroRix
             // The finding's description is taken from the node only when the finding has none yet.
             if (finding.Description == string.Empty)
             {
-                text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Description");
+                text = GlobalDefinitions.GetAttributeValue(findingNode, "Description");
                 if (text != null)
                 {
                     finding.Description = text;
                 }
             }
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Value");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "Value");
             if (text != null)
             {
-                m_value = GlobalDefinitions.GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
+                m_value = GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
             }
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Method");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "Method");
             if (text != null)
             {
                 m_method = text;
             }
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Type");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "Type");
             if (text != null)
             {
                 m_type = text;
             }
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "RSquare");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "RSquare");
             if (text != null)
             {
-                m_rSquare = GlobalDefinitions.GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
+                m_rSquare = GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
             }
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "StandardError");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "StandardError");
             if (text != null)
             {
-                m_stdEOrStdD = GlobalDefinitions.GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
+                m_stdEOrStdD = GlobalDefinitions.ConvertStringToNullableDouble(text, CultureInfo.InvariantCulture);
             }
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "MethodData");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "MethodData");
             if (text != null)
             {
                 m_methodData = text;
@@ -1045,7 +1045,7 @@ namespace EvroRix
             }
 
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "FilterConditions");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "FilterConditions");
             if (text != null)
             {
                 String value = text.ToString();
@@ -1057,7 +1057,7 @@ namespace EvroRix
                 }
             }
 
-            text = GlobalDefinitions.GlobalDefinitions.GetAttributeValue(findingNode, "Equation");
+            text = GlobalDefinitions.GetAttributeValue(findingNode, "Equation");
             if (text != null)
             {
                 String value = text.ToString();
@@ -1066,21 +1066,21 @@ namespace EvroRix
 
 
             String xmlFileTag;
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.Correlation);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.Correlation);
             string XAxisCorrelationFilePath = findingFolderPath + xmlFileTag;
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.RegressionEquation);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.RegressionEquation);
             string XAxisScatterFilePath = findingFolderPath + xmlFileTag;
 
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.PropertyDataCSV);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.PropertyDataCSV);
             string propertyDataPathCSV = findingFolderPath + xmlFileTag;
 
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.DataGridDataCSV);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.DataGridDataCSV);
             string dataGridDataPathCSV = findingFolderPath + xmlFileTag;
 
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.DistributionDataCSV);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.DistributionDataCSV);
             string distributionPathCSV = findingFolderPath + xmlFileTag;
 
-            xmlFileTag = GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.CostObjectData);
+            xmlFileTag = GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.CostObjectData);
             string costObjectFullPath = findingFolderPath + xmlFileTag;
 
 
@@ -1094,7 +1094,7 @@ namespace EvroRix
                 finding.PropertyDataTable = ApplicationSpace.Workspace.TempEvroRixFile.CSVFileToDataTable(propertyDataPathCSV);
                 if (finding.IsDataTableEmpty(finding.PropertyDataTable))
                 {
-                    string propertyDataPathEXCEl = findingFolderPath + GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.PropertyDataEXCEL);
+                    string propertyDataPathEXCEl = findingFolderPath + GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.PropertyDataEXCEL);
                     finding.PropertyDataTable = ApplicationSpace.Workspace.TempEvroRixFile.ExcelFileToDataTable(propertyDataPathEXCEl);
                 }
             }
@@ -1103,7 +1103,7 @@ namespace EvroRix
                 finding.DataGridDataTable = ApplicationSpace.Workspace.TempEvroRixFile.CSVFileToDataTable(dataGridDataPathCSV);
                 if (finding.IsDataTableEmpty(finding.DataGridDataTable))
                 {
-                    string dataGridDataPathEXCEL = findingFolderPath + GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.DataGridDataEXCEL);
+                    string dataGridDataPathEXCEL = findingFolderPath + GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.DataGridDataEXCEL);
                     finding.DataGridDataTable = ApplicationSpace.Workspace.TempEvroRixFile.ExcelFileToDataTable(dataGridDataPathEXCEL);
                 }
                 // Observations is reset whenever the grid table is loaded here.
@@ -1114,11 +1114,11 @@ namespace EvroRix
             // table returned from the CSV is kept.
             if (m_distributionDataTable == null)
             {
-                string distributionPathEXCEL = findingFolderPath + GlobalDefinitions.GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.GlobalDefinitions.KBFileTagEnum.DistributionDataEXCEL);
+                string distributionPathEXCEL = findingFolderPath + GlobalDefinitions.GetKBControlFileName(GlobalDefinitions.KBFileTagEnum.DistributionDataEXCEL);
                 m_distributionDataTable = ApplicationSpace.Workspace.TempEvroRixFile.ExcelFileToDataTable(distributionPathEXCEL);
             }
             // The current table's name is passed as the sheet to read.
-            m_costObjectDataTable = GlobalDefinitions.GlobalDefinitions.DataTableFromExcelFile(costObjectFullPath, m_costObjectDataTable.TableName);
+            m_costObjectDataTable = GlobalDefinitions.DataTableFromExcelFile(costObjectFullPath, m_costObjectDataTable.TableName);
 
             // When no column name was stored, it is taken from the method. Curve Fit uses the
             // correlation's Y axis, MultiCurve Fit uses its X axis, and every other method uses
@@ -1184,14 +1184,14 @@ namespace EvroRix
             foreach (XmlNode selectedCellNode in selectedCellNodeList)
             {
                 DataGridViewControl.SelectedCellClass selectedCell = new DataGridViewControl.SelectedCellClass();
-                selectedCell.RowIndex = GlobalDefinitions.GlobalDefinitions.GetNodeIntValueFromPath(selectedCellNode, "./RowIndex");
-                selectedCell.ColumnIndex = GlobalDefinitions.GlobalDefinitions.GetNodeIntValueFromPath(selectedCellNode, "./ColumnIndex");
+                selectedCell.RowIndex = GlobalDefinitions.GetNodeIntValueFromPath(selectedCellNode, "./RowIndex");
+                selectedCell.ColumnIndex = GlobalDefinitions.GetNodeIntValueFromPath(selectedCellNode, "./ColumnIndex");
                 dataGridViewControl.SelectedCells.Add(selectedCell);
             }
 
-            dataGridViewControl.SortedColumnIndex = GlobalDefinitions.GlobalDefinitions.GetNodeIntValueFromPath(controlNode, "./SortedColumn");
+            dataGridViewControl.SortedColumnIndex = GlobalDefinitions.GetNodeIntValueFromPath(controlNode, "./SortedColumn");
 
-            tempInt32 = GlobalDefinitions.GlobalDefinitions.GetNodeTextValueFromPath(controlNode, "./SortOrder");
+            tempInt32 = GlobalDefinitions.GetNodeTextValueFromPath(controlNode, "./SortOrder");
             // Sort text other than "Ascending" or "Descending" leaves the default sort order in
             // place.
             if (tempInt32 == "Ascending")

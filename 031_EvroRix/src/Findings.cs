@@ -6,7 +6,7 @@ using System.IO;
 using System.Linq;
 using System.Xml;
 
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 using static EvroRix.GlobalDefinitions;
 
 namespace EvroRix

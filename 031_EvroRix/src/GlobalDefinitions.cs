@@ -18,6 +18,7 @@ using Krypton.Toolkit;
 using Microsoft.Win32;
 using System.Reflection;
 using Newtonsoft.Json.Linq;
+using Color = System.Drawing.Color;
 
 namespace EvroRix
 {
@@ -2324,7 +2325,11 @@ namespace EvroRix
             DeleteLogFile = 14,
             InvalidLicense = 15,
             CloseProject = 16,
-            SaveDataSetToDB = 17
+            SaveDataSetToDB = 17,
+            NA = 18,
+            NC = 19,
+            NAAndNC = 20,
+            Both = 21
         }
 
         public enum DataGridViewOption

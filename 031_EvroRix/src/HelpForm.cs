@@ -2,7 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 
-using ApplicationSpace;
+using static EvroRix.ApplicationSpace;
 
 namespace EvroRix
 {

@@ -123,7 +123,7 @@ namespace EvroRix
                 ColumnInfo colInfo = kp.Value;
                 // Columns that already have a unit conversion or a default are left untouched, so
                 // running this again keeps choices already made.
-                if (colInfo.UnitConversion.Kind == UnitConversionKind.None && colInfo.DefaultCostObjectInputDefinitionId == string.Empty)
+                if (colInfo.UnitConversion.Kind == GlobalDefinitions.Kind.Undefined && colInfo.DefaultCostObjectInputDefinitionId == string.Empty)
                 {
 
 

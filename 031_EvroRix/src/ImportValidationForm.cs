@@ -169,7 +169,7 @@ namespace EvroRix
         {
             // Only the TrueFinder owner opens the form as a modal dialog. Other owners get a
             // non-blocking window.
-            if (ApplicationSpace.Owner == EvroRixOwner.TrueFinder)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 base.ShowDialog();
             }
@@ -2080,7 +2080,7 @@ namespace EvroRix
                         spreadSheetGearCellInfo.ColumnInfo.UnitConversion.FullUnit
                     });
 
-                    if (spreadSheetGearCellInfo.ErrorCode != ValidationErrorCode.None)
+                    if (spreadSheetGearCellInfo.ErrorCode != ValidationErrorCode.Undefined)
                     {
                         m_headerTable.Rows.Add(new object[]
                         {
@@ -2093,7 +2093,7 @@ namespace EvroRix
                         ValidationAction = ValidationAction.FixHeaders;
                         m_isValid = false;
                     }
-                    else if (spreadSheetGearCellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.None)
+                    else if (spreadSheetGearCellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.Undefined)
                     {
                         if (spreadSheetGearCellInfo.ColumnInfo.UnitConversion.ErrorCode == DataTypeValidationErrorCode.UnitNeedConversion)
                         {
@@ -2265,7 +2265,7 @@ namespace EvroRix
 
                     SpreadSheetGearCellInfo cellInfo = ValidateCell(cell, columnHeader, columnHeaderCellInfo);
 
-                    if (cellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.None)
+                    if (cellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.Undefined)
                     {
                         // A cell under a bad header is marked invalid but not listed. The header
                         // error is the one shown.
@@ -2289,7 +2289,7 @@ namespace EvroRix
                         m_isValid = false;
                     }
 
-                    if (cellInfo.ErrorCode != ValidationErrorCode.None)
+                    if (cellInfo.ErrorCode != ValidationErrorCode.Undefined)
                     {
                         m_dataTable.Rows.Add(new object[]
                         {
@@ -2346,7 +2346,7 @@ namespace EvroRix
             }
             // A cell under a header with a type error is not type-checked. It is only flagged to
             // fix the header first.
-            if (columnHeaderCellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.None)
+            if (columnHeaderCellInfo.ColumnInfo.UnitConversion.ErrorCode != DataTypeValidationErrorCode.Undefined)
             {
                 cellInfo.ColumnInfo.UnitConversion.ErrorCode = DataTypeValidationErrorCode.FixColumnHeaderFirst;
             }
@@ -2594,7 +2594,7 @@ namespace EvroRix
             else if (ApplicationSpace.Workspace.DataTypes.ShortNameToValueTypeDict.ContainsKey(columnInfo.UnitConversion.ValueTypeShortName))
             {
                 var valueType = ApplicationSpace.Workspace.DataTypes.ShortNameToValueTypeDict[columnInfo.UnitConversion.ValueTypeShortName];
-                var soList = ApplicationSpace.Workspace.DataUnitConversions.GetSupportedUnitList(valueType, country, StandardUnits.MassScale.NoScale);
+                var soList = ApplicationSpace.Workspace.DataUnitConversions.GetSupportedUnitList(valueType, country, GlobalDefinitions.DEFAULT_SOFTWARELANGUAGE_ID);
                 // Types with no supported units have their unit text removed from the header.
                 if(soList.Count == 0 && columnInfo.UnitConversion.FullUnit != string.Empty)
                 {

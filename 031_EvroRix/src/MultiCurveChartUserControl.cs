@@ -762,7 +762,7 @@ namespace EvroRix
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { menuItemCopy });
 
                 // The context menu is shown only when the owner is EvroRix.
-                if (ApplicationSpace.Owner == Owner.EvroRix)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 {
                     Point position = kdgv.PointToClient(System.Windows.Forms.Cursor.Position);
                     ApplicationSpace.EvroRixMenuStrip.Show(kdgv, position);
@@ -957,7 +957,7 @@ namespace EvroRix
             menuItemCopyChart.Click += new EventHandler(mnuCopyChart_Click);
             ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { menuItemCopyChart });
 
-            if (ApplicationSpace.Owner == Owner.EvroRix)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 Point position = chartMultiCurve.PointToClient(System.Windows.Forms.Cursor.Position);
                 ApplicationSpace.EvroRixMenuStrip.Show(chartMultiCurve, position);
@@ -1009,7 +1009,7 @@ namespace EvroRix
                 menuItemCopy.Click += new EventHandler(mnuIndependentVariablesCopy_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { menuItemCopy });
 
-                if (ApplicationSpace.Owner == Owner.EvroRix)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
                 {
                     Point position = kryptonDataGridViewIndependentVariables.PointToClient(System.Windows.Forms.Cursor.Position);
                     ApplicationSpace.EvroRixMenuStrip.Show(kryptonDataGridViewIndependentVariables, position);

@@ -339,13 +339,12 @@ namespace EvroRix
             if (ApplicationSpace.SaveFindingForm.DialogResult == DialogResult.OK
                 && ApplicationSpace.SaveFindingForm.CurrentControl == GlobalDefinitions.ApplicationControls.MultiCurveFinder)
             {
-                if (ApplicationSpace.SaveFindingForm.FindingActionEnum == GlobalDefinitions.FindingActionEnum.Add)
+                if (ApplicationSpace.SaveFindingForm.FindingActionEnum == GlobalDefinitions.FindingActionEnum.Create)
                 {
                     // first add the data to the table
                     ApplicationSpace.Workspace.AddFindingContent(
                         ApplicationSpace.SaveFindingForm.Finding,
-                        ApplicationSpace.SaveFindingForm.FindingContent,
-                        GlobalDefinitions.FindingTableEnum.Temp);
+                        ApplicationSpace.SaveFindingForm.FindingContent);
                 }
                 else if (ApplicationSpace.SaveFindingForm.FindingActionEnum == GlobalDefinitions.FindingActionEnum.Replace)
                 {
@@ -764,7 +763,7 @@ namespace EvroRix
                     // check runs the regression. That is acceptable because no message box can be
                     // raised.
                     if (i == indexOfCheckedListInToCheckList.Count - 1
-                        || ApplicationSpace.Workspace.Project.MessageEnum == GlobalDefinitions.MessageEnum.NoMessage)
+                        || ApplicationSpace.Workspace.Project.MessageEnum == GlobalDefinitions.MessageEnum.BroadCastMessage)
                     {
                         // prevent regression message appearing more than once
                         m_singleIndenpendentVariableCheck = true;
@@ -822,7 +821,7 @@ namespace EvroRix
 
             // The selectors are usable only in the System or NonText grid view and only when
             // licensed. In every other case they are disabled and the list is hidden.
-            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.System
+            if (ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.All
                 || ApplicationSpace.Workspace.RibbonBarHomeTabOptions.DataGridViewOption == GlobalDefinitions.DataGridViewOption.NonText)
             {
                 if (ApplicationSpace.IsLicensed == true)
@@ -867,7 +866,7 @@ namespace EvroRix
                 copyWithHeaderContextMenu.Click += new EventHandler(mnuRegressionTableCopyWithHeader_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { copyWithHeaderContextMenu });
 
-                if (ApplicationSpace.Owner == Owner.LRSideBySide)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.PowerBI)
                 {
                 }
                 else
@@ -913,7 +912,7 @@ namespace EvroRix
                 copyWithHeaderContextMenu.Click += new EventHandler(mnuAnovaTableCopyWithHeader_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { copyWithHeaderContextMenu });
 
-                if (ApplicationSpace.Owner == Owner.LRSideBySide)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.PowerBI)
                 {
                 }
                 else
@@ -958,7 +957,7 @@ namespace EvroRix
                 copyWithHeaderContextMenu.Click += new EventHandler(mnuCoefficientsTableCopyWithHeader_Click);
                 ApplicationSpace.EvroRixMenuStrip.Items.AddRange(new ToolStripItem[] { copyWithHeaderContextMenu });
 
-                if (ApplicationSpace.Owner == Owner.LRSideBySide)
+                if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.PowerBI)
                 {
                 }
                 else

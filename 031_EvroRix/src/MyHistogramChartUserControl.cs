@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 
-using TPDotNetDll.Statistics.General;
 using TPDotNetDll.Statistics.Distribution;
 
 namespace EvroRix
@@ -943,7 +942,7 @@ namespace EvroRix
             mnuCopyChart});
 
             // The menu is built every time but shown only when the owner is Results.
-            if (ApplicationSpace.Owner == EvroRix.ApplicationSpace.OwnerSelection.Results)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 System.Drawing.Point pt = histogramChart.PointToClient(System.Windows.Forms.Cursor.Position);
                 ApplicationSpace.EvroRixMenuStrip.Show(histogramChart, pt);

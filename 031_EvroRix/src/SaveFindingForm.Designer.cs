@@ -38,7 +38,7 @@ namespace EvroRix {
             Initialize();
 
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix
-                && ApplicationSpace.Workspace.Project.ProjectActionEnum == Project.ProjectActionEnum_t.None)
+                && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 DialogResult = base.ShowDialog();
             }
@@ -160,7 +160,7 @@ namespace EvroRix {
             }
 
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix
-                && ApplicationSpace.Workspace.Project.ProjectActionEnum == Project.ProjectActionEnum_t.None)
+                && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }
@@ -171,7 +171,7 @@ namespace EvroRix {
             DialogResult = System.Windows.Forms.DialogResult.Cancel;
 
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix
-                && ApplicationSpace.Workspace.Project.ProjectActionEnum == Project.ProjectActionEnum_t.None)
+                && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }
@@ -199,7 +199,7 @@ namespace EvroRix {
             m_findingContent.Name = textBoxFindingName.Text;
             m_finding.Description = textBoxFindingDescription.Text;
 
-            if (m_finding.Type == Finding.FindingType.Payload)
+            if (m_finding.Type == GlobalDefinitions.FindingType.InputFinding)
             {
                 m_finding.Name = m_findingContent.Name;
             }

@@ -31,7 +31,7 @@ namespace EvroRix
 
         public SaveFindingsForm()
         {
-            Icon = Resources.MainIcon;
+            Icon = Properties.Resources.MainIcon;
             InitializeComponent();
             SetDefaultValues();
         }
@@ -42,7 +42,7 @@ namespace EvroRix
         /// </summary>
         public void ShowDialog()
         {
-            if (ApplicationSpace.Owner == GlobalDefinitions.MainFormOwner.Main)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 ShowDialog(null);
             }

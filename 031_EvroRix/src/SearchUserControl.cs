@@ -306,7 +306,7 @@ namespace EvroRix
             // when we search from NYS, not from "Member of WOE categories"
             if (( ApplicationSpace.Workspace.TreeViewFilterConditions.SelectedCategory == string.Empty) &&
                 (ApplicationSpace.Workspace.DistributionFinderOptions.SelectedColumnName.Length == 0) &&
-                (ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.None))
+                (ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search))
             {
                 UpdateFilterConditions();
             }

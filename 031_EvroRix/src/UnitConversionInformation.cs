@@ -371,7 +371,7 @@ namespace EvroRix
                // NullReferenceException.
                m_errorMessage = "'" + m_value.ToString() + "' doesn't match its type definition '" + m_valueTypeShortName + "' in its column header.";
                break;
-            case GlobalDefinitions.DataTypeValidationErrorCode.OK:
+            case GlobalDefinitions.DataTypeValidationErrorCode.Undefined:
             default:
                m_errorMessage = "";
                break;

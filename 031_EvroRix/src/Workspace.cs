@@ -10,8 +10,6 @@ using System.Drawing;
 using System.IO.Compression;
 using System.Linq;
 using System.Windows.Forms;
-using EvroRix.Help;
-using EvroRix.Shared;
 using static EvroRix.GlobalDefinitions;
 
 namespace EvroRix
@@ -510,7 +508,7 @@ namespace EvroRix
             }
             else if (ApplicationSpace.EvroRixSaveFileDialog.SaveFileDialogActionEnum == SaveFileDialogActionEnum.ExportFindings)
             {
-                if (ApplicationSpace.Workspace.ExportOptions.ExportEnum == ExportFindingsEnum.CurrentFinding)
+                if (ApplicationSpace.Workspace.ExportOptions.ExportEnum == ExportFindingsEnum.Project)
                 {
                     ApplicationSpace.Workspace.ExportFindings(ApplicationSpace.Workspace.ProjectFindings, ApplicationSpace.EvroRixSaveFileDialog.FileName, false);
                 }
@@ -1225,7 +1223,7 @@ namespace EvroRix
                 OnProjectChanged(this, EventArgs.Empty);
             }
 
-            if (ApplicationSpace.Owner == OwnerEnum.EvroRixForm)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix)
             {
                 // Re-assigning the border style forces the form to refresh its caption and frame.
                 FormBorderStyle formBorderStyle = ApplicationSpace.MainForm.FormBorderStyle;
@@ -1326,7 +1324,7 @@ namespace EvroRix
 
             // Dialog state is kept during transactional flows because the caller still reads it
             // afterwards.
-            if (ApplicationSpace.ApplicationState == ApplicationState.Normal || ApplicationSpace.ApplicationState == ApplicationState.Exit)
+            if (ApplicationSpace.ApplicationState == ApplicationState.Full || ApplicationSpace.ApplicationState == ApplicationState.Exit)
             {
                 ApplicationSpace.EvroRixMessageBox.SetDefaultValues();
                 ApplicationSpace.EvroRixSaveFileDialog.SetDefaultValues();
@@ -2687,7 +2685,7 @@ namespace EvroRix
 
             foreach (Finding finding in m_projectFindings)
             {
-                if (finding.Type != FindingType.NormalFinding)
+                if (finding.Type != FindingType.InputFinding)
                 {
                     continue;
                 }
@@ -2727,7 +2725,7 @@ namespace EvroRix
                 Finding createdFinding = m_projectFindings.GetFinding(kvPair.Value);
                 Finding previousFinding = m_projectFindings.GetFinding(kvPair.Key);
 
-                if (createdFinding.Type == FindingType.NormalFinding)
+                if (createdFinding.Type == FindingType.InputFinding)
                 {
                     previousFinding.SelectedFindingContent.Equation = createdFinding.SelectedFindingContent.Equation.Copy();
                 }
@@ -2780,7 +2778,7 @@ namespace EvroRix
 
             ApplicationSpace.MainDataGridUserControl.GetDataGridView().ClearSelection();
 
-            if (ApplicationSpace.ApplicationState == ApplicationState.Normal)
+            if (ApplicationSpace.ApplicationState == ApplicationState.Full)
             {
                 ApplicationSpace.Workspace.RibbonBarHomeTabOptions.SelectedColumnName = "";
                 ApplicationSpace.Workspace.RibbonBarHomeTabOptions.PreviousSelectedColumnName = "";
@@ -3952,7 +3950,7 @@ namespace EvroRix
         public void EnableDisableCreateFindingButton(bool canCreateFinding)
         {
             bool isNotEditState = false;
-            if (ApplicationSpace.ApplicationState == ApplicationState.Normal || ApplicationSpace.ApplicationState == ApplicationState.TransactionalNew || ApplicationSpace.ApplicationState == ApplicationState.TransactionalNewDataSet)
+            if (ApplicationSpace.ApplicationState == ApplicationState.Full || ApplicationSpace.ApplicationState == ApplicationState.TransactionalNew || ApplicationSpace.ApplicationState == ApplicationState.TransactionalNewDataSet)
             {
                 isNotEditState = true;
             }
@@ -4509,7 +4507,7 @@ namespace EvroRix
         {
             foreach (Finding finding in ProjectFindings)
             {
-                if (finding.Type != FindingType.NormalFinding)
+                if (finding.Type != FindingType.InputFinding)
                 {
                     if (finding.FilterConditions.Equals(TreeViewFilterConditions))
                     {

@@ -61,7 +61,11 @@ namespace Krypton.Toolkit
 
     public class KryptonForm : Form { }
 
-    public class KryptonPanel : Panel { }
+    public class KryptonPanel : Panel, ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+    }
 
     public class KryptonLabel : Label
     {
@@ -96,7 +100,11 @@ namespace Krypton.Toolkit
     }
 
     public class KryptonTextBox : TextBox { }
-    public class KryptonComboBox : ComboBox { }
+    public class KryptonComboBox : ComboBox, ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+    }
     public class KryptonListBox : ListBox { }
     public class KryptonCheckedListBox : CheckedListBox { }
     public class KryptonDateTimePicker : DateTimePicker { }
@@ -141,8 +149,10 @@ namespace Krypton.Toolkit
     }
 
     /// <summary>A group box whose contents go in Panel; Values.Heading is its caption.</summary>
-    public class KryptonGroupBox : GroupBox
+    public class KryptonGroupBox : GroupBox, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public KryptonGroupBox()
         {
             Panel = new KryptonPanel { Dock = DockStyle.Fill };
@@ -212,8 +222,10 @@ namespace Krypton.Toolkit
     /// <summary>
     /// A panel with a header strip (heading and ButtonSpecs) on the HeaderPositionPrimary edge; contents go in Panel.
     /// </summary>
-    public class KryptonHeaderGroup : Control
+    public class KryptonHeaderGroup : Control, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         private const int HeaderThickness = 24;
         private readonly Panel _header = new Panel();
         private readonly Label _heading = new Label { Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleLeft, AutoEllipsis = true };

@@ -40,6 +40,7 @@ namespace Microsoft.Office.Interop.Excel
         public dynamic StatusBar { get; set; }
         public XlFileFormat DefaultSaveFormat { get; set; } = XlFileFormat.xlOpenXMLWorkbook;
         public CommandBars CommandBars { get { return _commandBars; } }
+        public event AppEvents_WorkbookActivateEventHandler WorkbookActivate;
 
         public void Quit()
         {
@@ -47,7 +48,7 @@ namespace Microsoft.Office.Interop.Excel
                 book.Close(false);
         }
 
-        internal void Activate(XlWorkbook book) { _active = book; }
+        internal void Activate(XlWorkbook book) { if (_active == book) return; _active = book; WorkbookActivate?.Invoke(book); }
         internal void Remove(XlWorkbook book) { _books.Remove(book); }
 
         // Workbooks
@@ -81,7 +82,7 @@ namespace Microsoft.Office.Interop.Excel
         private Workbook AddBook(XlWorkbook book)
         {
             _books.Add(book);
-            _active = book;
+            Activate(book);
             return book;
         }
     }

@@ -9,6 +9,8 @@ using Microsoft.Office.Core;
 
 namespace Microsoft.Office.Interop.Excel
 {
+    public delegate void AppEvents_WorkbookActivateEventHandler(Workbook Wb);
+
     public enum XlDirection { xlDown = -4121, xlToLeft = -4159, xlToRight = -4161, xlUp = -4162 }
     public enum XlSheetVisibility { xlSheetVisible = -1, xlSheetHidden = 0, xlSheetVeryHidden = 2 }
     public enum XlSearchDirection { xlNext = 1, xlPrevious = 2 }
@@ -27,6 +29,7 @@ namespace Microsoft.Office.Interop.Excel
     [ComImport, Guid("000208D5-0000-0000-C000-000000000046"), CoClass(typeof(ApplicationClass))]
     public interface Application
     {
+        event AppEvents_WorkbookActivateEventHandler WorkbookActivate;
         Workbooks Workbooks { get; }
         Workbook ActiveWorkbook { get; }
         dynamic ActiveSheet { get; }

@@ -369,6 +369,22 @@ namespace Microsoft.Office.Interop.Word
         public bool Exists(string Name) { return _document.AllParagraphs().Any(p => p.Bookmarks.Contains(Name)); }
         public void Add(string Name, ref object Range) { Add(Name, Range); }
         public void Add(string Name, object Range = null) { ((Range ?? _document.Content) as Range).Paras[0].Bookmarks.Add(Name); }
+
+        // "\endofdoc" is Word's predefined bookmark at the end of the document.
+        public Bookmark get_Item(ref object Index)
+        {
+            string name = (string)Index;
+            if (name == "\\endofdoc") return new Bookmark(_document.Content);
+            var para = _document.AllParagraphs().FirstOrDefault(p => p.Bookmarks.Contains(name));
+            if (para == null) throw new COMException("The requested member of the collection does not exist.");
+            return new Bookmark(new Range(_document, para));
+        }
+    }
+
+    public class Bookmark
+    {
+        internal Bookmark(Range range) { Range = range; }
+        public Range Range { get; private set; }
     }
 
     public class TableOfContents

@@ -16,6 +16,12 @@ namespace Microsoft.Office.Tools
 
         public void OnStartup() { Startup?.Invoke(this, EventArgs.Empty); }
         public void OnShutdown() { Shutdown?.Invoke(this, EventArgs.Empty); }
+
+        // What Office asks of the add-in: its ribbons (before startup) and its automation object (COMAddIn.Object).
+        protected virtual Microsoft.Office.Tools.Ribbon.RibbonBase[] CreateRibbonObjects() { return new Microsoft.Office.Tools.Ribbon.RibbonBase[0]; }
+        protected virtual object RequestComAddInAutomationService() { return null; }
+        public Microsoft.Office.Tools.Ribbon.RibbonBase[] GetRibbons() { return CreateRibbonObjects(); }
+        public object GetAutomationObject() { return RequestComAddInAutomationService(); }
     }
 }
 

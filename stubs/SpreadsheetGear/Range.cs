@@ -24,7 +24,7 @@ namespace SpreadsheetGear
     public enum PasteType { All, Values, Formulas, Formats }
     public enum PasteOperation { None, Add, Subtract, Multiply, Divide }
     public enum BorderWeight { Hairline, Thin, Medium, Thick }
-    public enum ValidationType { AnyValue, WholeNumber, Decimal, List, Date, Time, TextLength, Custom }
+    public enum ValidationType { AnyValue, WholeNumber, Decimal, List, Date, Time, TextLength, Custom, InputOnly }
     public enum ValidationAlertStyle { Stop, Warning, Information }
     public enum ValidationOperator { None, Between, NotBetween, Equal, NotEqual, Greater, Less, GreaterEqual, LessEqual }
 

@@ -34,6 +34,24 @@ namespace SpreadsheetGear.Windows.Controls
 
     public class ScrollPositionChangedEventArgs : EventArgs { }
 
+    // The formula bar: shows the entry of the bound view's selected cell.
+    public class FormulaBar : TextBox
+    {
+        public static readonly DependencyProperty WorkbookViewProperty = DependencyProperty.Register(
+            "WorkbookView", typeof(WorkbookView), typeof(FormulaBar), new PropertyMetadata(null, (d, e) =>
+            {
+                var view = e.NewValue as WorkbookView;
+                if (view != null)
+                    view.RangeSelectionChanged += (s, a) => ((FormulaBar)d).Text = a.RangeSelection.Formula;
+            }));
+
+        public WorkbookView WorkbookView
+        {
+            get { return (WorkbookView)GetValue(WorkbookViewProperty); }
+            set { SetValue(WorkbookViewProperty, value); }
+        }
+    }
+
     public class WorkbookView : ContentControl
     {
         private readonly DataGrid _grid = new DataGrid { AutoGenerateColumns = true, CanUserAddRows = false };

@@ -34,7 +34,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Chart()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.ResizeRedraw, true);
-            Series = new SeriesCollection();
+            Series = new SeriesCollection(this);
             ChartAreas = new ChartAreaCollection(this);
             Legends = new LegendCollection();
             Titles = new TitleCollection();

@@ -71,7 +71,17 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public class SeriesCollection : ChartNamedElementCollection<Series>
     {
+        private readonly Chart _chart;
         public SeriesCollection() : base("Series") { }
+        public SeriesCollection(Chart chart) : this() { _chart = chart; }
+
+        /// <summary>A series added with no chart area goes into the chart's first one.</summary>
+        protected override void InsertItem(int index, Series item)
+        {
+            if (string.IsNullOrEmpty(item.ChartArea) && _chart != null && _chart.ChartAreas.Count > 0) item.ChartArea = _chart.ChartAreas[0].Name;
+            base.InsertItem(index, item);
+            if (_chart != null) _chart.Invalidate(); // a changed chart is drawn again
+        }
     }
 
     public class ChartAreaCollection : ChartNamedElementCollection<ChartArea>

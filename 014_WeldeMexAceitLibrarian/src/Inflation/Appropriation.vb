@@ -32,7 +32,7 @@ Namespace Inflation
 		Private mBaseYear As Short
 		Private mCurrency As String
 		Private mPhase As String
-		Private mCalculateCompoundRates As TriState = TriState.NotSet
+		Private mCalculateCompoundRates As TriState = TriState.Default
 		Private mCompositeRatesMethod As CompositeRateMethodEnum = CompositeRateMethodEnum.DirectRates
 		Private mRevision As Date = Date.MinValue
 		Private mSourceCode As String
@@ -801,7 +801,7 @@ Namespace Inflation
 			' DirectRates is not written; SetAttributes reads a missing value back as DirectRates,
 			' so the round trip is preserved.
 			If mCompositeRatesMethod <> CompositeRateMethodEnum.DirectRates Then
-				attributes.Set("composite-rates-method", mCompositeRatesMethod, True)
+				attributes.Set("composite-rates-method", DirectCast(mCompositeRatesMethod, System.Enum), True)
 			End If
 			' is-fiscal and start-month are written only for fiscal appropriations, with
 			' start-month kept to the range 1 to 12.
@@ -826,7 +826,7 @@ Namespace Inflation
 			mBaseYear = attributes("base-year", 0S, Short.MinValue, Short.MaxValue)
 			mCurrency = attributes("currency")
 			mPhase = attributes("phase")
-			mCalculateCompoundRates = CType(attributes("calculate-compound-rates", TriState.NotSet, False), TriState)
+			mCalculateCompoundRates = CType(attributes("calculate-compound-rates", TriState.Default, False), TriState)
 			mCompositeRatesMethod = CType(attributes("composite-rates-method", CompositeRateMethodEnum.DirectRates, True), CompositeRateMethodEnum)
 			mRevision = attributes("revision", Date.MinValue)
 			mSourceCode = attributes("source-code")

@@ -499,9 +499,11 @@ Namespace Inflation
 #Region "   Constructors "
 
     Public Sub New(ByVal owner As IInflationTable)
+      MyBase.New(owner)
     End Sub
 
     Public Sub New(ByVal owner As AppropriationSetBase)
+      MyBase.New(owner)
     End Sub
 
     Public Sub New(ByVal owner As AppropriationSetBase, ByVal items As IEnumerable)

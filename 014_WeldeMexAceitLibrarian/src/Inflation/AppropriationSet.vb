@@ -195,9 +195,9 @@ Namespace Inflation
         ''' </summary>
         Public Sub Move(ByVal library As Library)
 
-            ' UseDefault means the old library was not an InflationLibrary, which the system check
+            ' Default means the old library was not an InflationLibrary, which the system check
             ' below treats as non-system.
-            Dim _IsSystem As Util.TriState = Util.TriState.UseDefault
+            Dim _IsSystem As Util.TriState = Util.TriState.Default
 
             ' Save the IsSystem tag if the Library being moved 
             ' from is an InflationLibrary

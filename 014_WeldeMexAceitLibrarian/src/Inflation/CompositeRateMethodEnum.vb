@@ -33,6 +33,11 @@ Public Enum CompositeRateMethodEnum
 	''' </summary>
 	ArmyOutlay = 3
 
+	''' <summary>
+	''' The composite rates follow the compound rate history.
+	''' </summary>
+	ComHist = 4
+
 End Enum
 
 End Namespace

@@ -17,14 +17,14 @@ Namespace Inflation
 #Region " Static member declarations "
 
         ''' <summary>
-        ''' Discounts over years minus an offset set by the method: 0 for None, 0.5 for
+        ''' Discounts over years minus an offset set by the method: 0 for EndOfYear, 0.5 for
         ''' MiddleOfYear, 1 for BeginningOfYear. Example: rate 0.05, future value 100, 2 years,
         ''' MiddleOfYear gives 100 / 1.05^1.5, about 92.94. A NaN rate gives NaN. Any other method
         ''' throws ArgumentException.
         ''' </summary>
         Public Shared Function GetPresentValue(ByVal method As DiscountMethodEnum, ByVal discountRate As Double, ByVal futureValue As Double, ByVal years As Integer) As Double
             Dim periods As Double
-            If method = DiscountMethodEnum.None Then
+            If method = DiscountMethodEnum.EndOfYear Then
                 periods = 0
             ElseIf method = DiscountMethodEnum.MiddleOfYear Then
                 periods = 0.5
@@ -88,7 +88,7 @@ Namespace Inflation
         ''' Only Nominal and Real are accepted. Any other type throws ArgumentException on both get
         ''' and set.
         ''' </summary>
-        Default Public Property Rate(ByVal type As DiscountRateEnum) As Double Implements IDiscountRates.Item
+        Default Public Property Rate(ByVal type As DiscountRateEnum) As Double Implements IDiscountRates.Rate
             Get
                 If type = DiscountRateEnum.Nominal Then
                     Return Me.Nominal

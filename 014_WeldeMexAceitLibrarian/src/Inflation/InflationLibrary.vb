@@ -170,23 +170,23 @@ Namespace Inflation
         ''' <summary>
         ''' The base class decides first. Option Compare Text makes the extension tests
         ''' case-insensitive, so "Appropriations" and "appropriations" both match. The set name
-        ''' comes from the decoded source name. A Nothing source, or any other extension, returns
+        ''' is the decoded source name without its extension. A Nothing source, or any other extension, returns
         ''' False unless the base accepts it.
         ''' </summary>
         Protected Overrides Function SubordinateSource(ByVal source As Workspace.SourceBase) As Boolean
             If MyBase.SubordinateSource(source) Then
                 Return True
             ElseIf Not source Is Nothing AndAlso Files.GetExtension(source.Name) = "appropriations" Then
-                mInflationSets.Add(New AppropriationSet(Files.DecodeName(source.Name), source, Me))
+                mInflationSets.Add(New AppropriationSet(Files.DecodeName(source.Name, Nothing), source, Me))
                 Return True
             ElseIf Not source Is Nothing AndAlso Files.GetExtension(source.Name) = "discountrates" Then
-                mInflationSets.Add(New DiscountSet(Files.DecodeName(source.Name), source, Me))
+                mInflationSets.Add(New DiscountSet(Files.DecodeName(source.Name, Nothing), source, Me))
                 Return True
             End If
         End Function
 
         ''' <summary>
-        ''' For exploded and team-constellation file libraries, this opens an entry for each set
+        ''' For folder and archive libraries, this opens an entry for each set
         ''' that has no source or whose source IsFileLibraryDifferent reports. The entry name is
         ''' built with the extension that SubordinateSource recognizes, so the set reloads as the
         ''' same type.
@@ -197,14 +197,14 @@ Namespace Inflation
             'Open sources now, so they can be saved with the library.
             Dim librarySource As Workspace.SourceBase = Me.Source
             ' For any other kind of source, the sets keep the sources they already have.
-            If TypeOf librarySource Is FileSource AndAlso (librarySource.Type = SourceTypeEnum.ExplodedFile OrElse librarySource.Type = SourceTypeEnum.TeamConstellationFile) Then
+            If TypeOf librarySource Is FileSource AndAlso (librarySource.Type = SourceTypeEnum.Folder OrElse librarySource.Type = SourceTypeEnum.Archive) Then
                 Dim fileLibrary As FileSource = DirectCast(librarySource, FileSource)
                 For Each currentSet As InflationSet In mInflationSets
                     If currentSet.Source Is Nothing OrElse IsFileLibraryDifferent(currentSet.Source) Then
                         If TypeOf currentSet Is AppropriationSet Then
-                            currentSet.Source = fileLibrary.Open(Files.EncodeName(currentSet.Name, "appropriations"), SourceTypeEnum.ExplodedFileEntry)
+                            currentSet.Source = fileLibrary.Open(Files.EncodeName(currentSet.Name, "appropriations"), SourceTypeEnum.File)
                         ElseIf TypeOf currentSet Is DiscountSet Then
-                            currentSet.Source = fileLibrary.Open(Files.EncodeName(currentSet.Name, "discountrates"), SourceTypeEnum.ExplodedFileEntry)
+                            currentSet.Source = fileLibrary.Open(Files.EncodeName(currentSet.Name, "discountrates"), SourceTypeEnum.File)
                         End If
                     End If
                 Next

@@ -128,7 +128,7 @@ Namespace Inflation
                     Dim table As InflationTable = New InflationTable(CStr(group.DistinctValue))
 
                     table.InflationSets.AddRange(group)
-                    table.AsOfDate = Util.Filtering.DateTimeFilterNode.GetDateTime(table.Revisions, Util.Filtering.TemporalSelectionMethodEnum.Latest)
+                    table.AsOfDate = Util.Filtering.DateTimeFilterNode.GetDateTime(table.Revisions, Util.Filtering.TemporalSelectionMethodEnum.MostRecent)
 
                     list.Add(table)
                 Next

@@ -32,10 +32,10 @@ Namespace Inflation
 
         Private mName As String
         ''' <summary>
-        ''' Date.MaxValue with LessThanOrEquals lets every revision pass until AsOfDate is set, so
+        ''' Date.MaxValue with After inverted lets every revision pass until AsOfDate is set, so
         ''' the newest revision of each set wins.
         ''' </summary>
-        Private mRevisionFilter As New RevisionFilter(Date.MaxValue, TemporalRelationshipEnum.LessThanOrEquals, True)
+        Private mRevisionFilter As New RevisionFilter(Date.MaxValue, TemporalRelationshipEnum.After, True)
         Private mInflationSets As New InflationSetCollection
         Private mAppropriations As AppropriationCollection
         Private mDiscountTables As DiscountTableCollection
@@ -96,7 +96,7 @@ Namespace Inflation
                 If TypeOf mIsSystem Is Boolean Then
                     Return Util.Convert.ToTriState(DirectCast(mIsSystem, Boolean))
                 Else
-                    Return Util.TriState.Undefined
+                    Return Util.TriState.Default
                 End If
             End Get
         End Property
@@ -107,7 +107,7 @@ Namespace Inflation
                 If TypeOf mIsFiscal Is Boolean Then
                     Return Util.Convert.ToTriState(DirectCast(mIsFiscal, Boolean))
                 Else
-                    Return Util.TriState.Undefined
+                    Return Util.TriState.Default
                 End If
             End Get
         End Property
@@ -252,7 +252,7 @@ Namespace Inflation
             If Not groups Is Nothing Then
                 Dim provider As New RevisionProvider
                 For Each group As DistinctItemGroup In groups
-                    Dim revision As Object = DateTimeFilterNode.GetItem(group, TemporalSelectionMethodEnum.Latest, provider)
+                    Dim revision As Object = DateTimeFilterNode.GetItem(group, TemporalSelectionMethodEnum.MostRecent, provider)
                     If Not revision Is Nothing Then
                         distinctSets.Add(revision)
                     End If

@@ -71,7 +71,7 @@ Namespace Inflation
             End Get
         End Property
 
-        Public Property Value(ByVal index As Integer) As Double Implements IOutlayRates.Item
+        Public Property Value(ByVal index As Integer) As Double Implements IOutlayRates.Value
             Get
                 If index < 0 OrElse mValues.Length <= index Then Throw New ArgumentOutOfRangeException("index")
                 Return mValues(index)
@@ -163,7 +163,7 @@ Namespace Inflation
             Return mValues.GetEnumerator
         End Function
 
-        Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
+        Public Sub CopyTo(ByVal array As System.Array, ByVal index As Integer) Implements ICollection.CopyTo
             mValues.CopyTo(array, index)
         End Sub
 

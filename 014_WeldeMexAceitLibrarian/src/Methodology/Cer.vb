@@ -132,7 +132,7 @@ Public Class Cer
 	''' Setting Nothing or an empty string removes the field instead of storing it, so a stored
 	''' field is never empty.
 	''' </summary>
-	Public Property Field(ByVal fieldId As FieldIdEnum) As String Implements ICer.Field, IFields.Item
+	Default Public Property Field(ByVal fieldId As FieldIdEnum) As String Implements ICer.Field, IFields.Value
 		Get
 			Return mFields(fieldId)
 		End Get

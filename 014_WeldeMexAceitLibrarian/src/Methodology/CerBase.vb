@@ -236,6 +236,10 @@ Public MustInherit Class CerBase
 	Public MustOverride ReadOnly Property Values As StringCollection Implements WeldeMex.Aceit.Librarian.Wbs.ISubjectKeywords.Values
 
 	Public MustOverride ReadOnly Property PhaseCodes As StringCollection Implements WeldeMex.Aceit.Librarian.Wbs.IPhaseCodes.Values
+
+	Public MustOverride Function GetXml() As String
+
+	Public MustOverride Sub SetXml(ByVal xmlString As String)
 	
 	''' ============================================================
 	''' Member data.

@@ -39,11 +39,11 @@ Namespace Methodology
             Select Case cerVisibility
                 Case HierarchicalVisibilityEnum.All
                     result = AddressOf GetAllCers
-                Case HierarchicalVisibilityEnum.Leaf
+                Case HierarchicalVisibilityEnum.Leaves
                     result = AddressOf GetLeafCers
-                Case HierarchicalVisibilityEnum.Branch
+                Case HierarchicalVisibilityEnum.Branches
                     result = AddressOf GetBranchCers
-                Case HierarchicalVisibilityEnum.Root
+                Case HierarchicalVisibilityEnum.Roots
                     result = AddressOf GetRootCers
                 Case Else
                     result = Nothing
@@ -231,11 +231,11 @@ Namespace Methodology
             Select Case visibility
                 Case HierarchicalVisibilityEnum.All
                     result = GetAllCers(Me, 0)
-                Case HierarchicalVisibilityEnum.Leaf
+                Case HierarchicalVisibilityEnum.Leaves
                     result = GetLeafCers(Me, 0)
-                Case HierarchicalVisibilityEnum.Branch
+                Case HierarchicalVisibilityEnum.Branches
                     result = GetBranchCers(Me, 0)
-                Case HierarchicalVisibilityEnum.Root
+                Case HierarchicalVisibilityEnum.Roots
                     result = Me
                 Case Else
                     result = New Object() {}

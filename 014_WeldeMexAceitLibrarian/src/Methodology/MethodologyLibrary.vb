@@ -184,13 +184,13 @@ Namespace Methodology
       If TypeOf source Is Workspace.FileSource Then
         ' Only Sqlite and Folder file sources open the methodology file here. Other source types
         ' leave its source as it was.
-        If source.Type = Workspace.SourceTypeEnum.Sqlite OrElse source.Type = Workspace.SourceTypeEnum.Folder Then
+        If source.Type = Workspace.SourceTypeEnum.Archive OrElse source.Type = Workspace.SourceTypeEnum.Folder Then
           Dim fileSource As Workspace.FileSource = CType(source, Workspace.FileSource)
           If Not Me.mMethodologyFile Is Nothing Then
             ' Reopens as XML when no source is set yet or IsFileLibraryDifferent reports a
             ' mismatch; otherwise the current source is kept.
             If mMethodologyFile.Source Is Nothing OrElse Me.IsFileLibraryDifferent(mMethodologyFile.Source) Then
-              Me.mMethodologyFile.Source = fileSource.Open("library.methodology", Workspace.SourceTypeEnum.Xml)
+              Me.mMethodologyFile.Source = fileSource.Open("library.methodology", Workspace.SourceTypeEnum.File)
             End If
           End If
         End If

@@ -63,7 +63,7 @@ Namespace Wbs
       Set(ByVal value As String)
         ' Every property setter goes through the tracker, so IsModified and OnModified see the
         ' change.
-        mPropertiesTracker.SetValue(Of String)(mDescription, value)
+        mPropertiesTracker.SetValue(mDescription, value)
       End Set
     End Property
 
@@ -81,7 +81,7 @@ Namespace Wbs
         Return Me.mDefinitionKeyword
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mDefinitionKeyword, value)
+        mPropertiesTracker.SetValue(mDefinitionKeyword, value)
       End Set
     End Property
 
@@ -90,7 +90,7 @@ Namespace Wbs
         Return Me.mUniqueId
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mUniqueId, value)
+        mPropertiesTracker.SetValue(mUniqueId, value)
       End Set
     End Property
 
@@ -99,7 +99,7 @@ Namespace Wbs
         Return Me.mAppropriationId
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mAppropriationId, value)
+        mPropertiesTracker.SetValue(mAppropriationId, value)
       End Set
     End Property
 
@@ -108,7 +108,7 @@ Namespace Wbs
         Return Me.mExpansionId
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mExpansionId, value)
+        mPropertiesTracker.SetValue(mExpansionId, value)
       End Set
     End Property
 
@@ -117,7 +117,7 @@ Namespace Wbs
         Return Me.mExecCode
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mExecCode, value)
+        mPropertiesTracker.SetValue(mExecCode, value)
       End Set
     End Property
 
@@ -126,7 +126,7 @@ Namespace Wbs
         Return Me.mWbsNumber
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mWbsNumber, value)
+        mPropertiesTracker.SetValue(mWbsNumber, value)
       End Set
     End Property
 
@@ -135,7 +135,7 @@ Namespace Wbs
         Return Me.mCesNumber
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mCesNumber, value)
+        mPropertiesTracker.SetValue(mCesNumber, value)
       End Set
     End Property
 
@@ -144,7 +144,7 @@ Namespace Wbs
         Return Me.mSubjectKeyword
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mSubjectKeyword, value)
+        mPropertiesTracker.SetValue(mSubjectKeyword, value)
       End Set
     End Property
 
@@ -153,7 +153,7 @@ Namespace Wbs
         Return Me.mPhaseCode
       End Get
       Set(ByVal value As String)
-        mPropertiesTracker.SetValue(Of String)(mPhaseCode, value)
+        mPropertiesTracker.SetValue(mPhaseCode, value)
       End Set
     End Property
 

@@ -430,6 +430,7 @@ namespace TrueBOE.Model
         public enum ResourceType
         {
             Labor,
+            Direct,
             Material,
             OtherCost,
             /// <summary>

@@ -1,4 +1,3 @@
-using CommonLibrary;
 using SpreadsheetGear;
 using System;
 using System.Collections.Generic;

@@ -226,7 +226,7 @@ namespace TrueBOE.Model
                     if (options.EquationType == Global.EquationType.BestR2)
                     {
                         // Get the trendline name with best R2
-                        trendlineTypeName = tlc.GetBestShownR2TrendlineTypeName();
+                        trendlineTypeName = tlc.GetBestShownR2TrendlineTypeName(null);
                     }
 
                     // Get the equation for the given trendline type

@@ -1,4 +1,3 @@
-using Spreadsheet;
 using System;
 using System.Collections.Generic;
 using System.Windows;
@@ -197,7 +196,7 @@ namespace TrueBOE.Views
 
             // The dialog is only shown when this application owns it; otherwise
             // OpenFileDialogResult is not set here.
-            if (Global.ApplicationOwner == ApplicationOwner.TrueBOE)
+            if (Global.ApplicationOwner == Global.ApplicationOwnerEnum.TrueBOE)
             {
                 Global.TrueBOEOpenFileDialog.ShowDialog();
                 // Setting the property, not the field, is what triggers FileSelected.

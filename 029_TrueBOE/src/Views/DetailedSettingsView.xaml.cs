@@ -5,7 +5,7 @@ using System.Data;
 using System.Linq;
 using System.Windows;
 using System.Windows.Input;
-using CommonUtilities;
+using static TrueBOE.CommonUtilities;
 using TrueBOE.Model;
 using TrueBOE.Properties;
 using SpreadsheetGear;
@@ -199,9 +199,9 @@ namespace TrueBOE.Views
                         cerSelectionRow1[NameDefinition.CostObjectName] = cerSelection.CostObjectName;
                         cerSelectionRow1[NameDefinition.InputName] = cerSelection.InputName;
                         cerSelectionRow1[NameDefinition.XAxisItemName] =
-                            CommonUtilities.CommonMethods.GetItemFullName(cerSelection.XAxisItemGroupName, cerSelection.XAxisItemName);
+                            CommonUtilities.GetItemFullName(cerSelection.XAxisItemGroupName, cerSelection.XAxisItemName);
                         cerSelectionRow1[NameDefinition.YAxisItemName] =
-                            CommonUtilities.CommonMethods.GetItemFullName(cerSelection.YAxisItemGroupName, cerSelection.YAxisItemName);
+                            CommonUtilities.GetItemFullName(cerSelection.YAxisItemGroupName, cerSelection.YAxisItemName);
 
                         cerSelectionTable.Rows.Add(cerSelectionRow1);
                         index++;
@@ -216,7 +216,7 @@ namespace TrueBOE.Views
         /// Returns the saved CER selections for the mapping chosen in the report configuration, or
         /// null when that mapping has none.
         /// </summary>
-        private List<CERSelectionForCostObject> GetCERSelectionForCostObjects(ReportUserConfiguration userConfiguration)
+        private List<CERSelectionForCostObject> GetCERSelectionForCostObjects(UserConfiguration userConfiguration)
         {
             var wbsCERSelection = userConfiguration.WBSCERSelectionForCostObjects.FirstOrDefault(x => x.MappingName == _reportEngine.ReportConfiguration.SelectMappingName);
             if (wbsCERSelection == null)
@@ -305,7 +305,7 @@ namespace TrueBOE.Views
                         {
                             if (col == _inputNameColIndex)
                             {
-                                string key = CommonMethods.GetNameKey(NameDefinition.Inputs, costObjectId);
+                                string key = CommonUtilities.GetNameKey(NameDefinition.Inputs, costObjectId);
                                 if (_cerInputDict[NameDefinition.Inputs].ContainsKey(key))
                                 {
                                     cell.Validation.Add(ValidationType.List, ValidationAlertStyle.Stop,
@@ -314,7 +314,7 @@ namespace TrueBOE.Views
                             }
                             else if (col == _xAxisNameColIndex)
                             {
-                                string key = CommonMethods.GetNameKey(NameDefinition.XAxis, costObjectId);
+                                string key = CommonUtilities.GetNameKey(NameDefinition.XAxis, costObjectId);
                                 if (_cerDict[NameDefinition.XAxis].ContainsKey(key))
                                 {
                                     cell.Validation.Add(ValidationType.List, ValidationAlertStyle.Stop,
@@ -323,7 +323,7 @@ namespace TrueBOE.Views
                             }
                             else if (col == _yAxisNameColIndex)
                             {
-                                string key = CommonMethods.GetNameKey(NameDefinition.YAxis, costObjectId);
+                                string key = CommonUtilities.GetNameKey(NameDefinition.YAxis, costObjectId);
                                 if (_cerDict[NameDefinition.YAxis].ContainsKey(key))
                                 {
                                     cell.Validation.Add(ValidationType.List, ValidationAlertStyle.Stop,
@@ -409,8 +409,8 @@ namespace TrueBOE.Views
                         var xAxisItemFullName = workSheet.UsedRange.Cells[row, _xAxisNameColIndex].Value.ToString();
                         var yAxisItemFullName = workSheet.UsedRange.Cells[row, _yAxisNameColIndex].Value.ToString();
 
-                        var xAxisSplit = CommonUtilities.CommonMethods.SplitItemFullName(xAxisItemFullName);
-                        var yAxisSplit = CommonUtilities.CommonMethods.SplitItemFullName(yAxisItemFullName);
+                        var xAxisSplit = CommonUtilities.SplitItemFullName(xAxisItemFullName);
+                        var yAxisSplit = CommonUtilities.SplitItemFullName(yAxisItemFullName);
 
                         var xItemGroup = xAxisSplit.Item1;
                         var xItemName = xAxisSplit.Item2;
@@ -582,7 +582,7 @@ namespace TrueBOE.Views
                                                     if (xAxisItemFullNameValue != null && xAxisItemFullNameValue.ToString().StartsWith(NameDefinition.Inputs))
                                                     {
                                                         workSheet.Cells["$H$" + rowName].Value =
-                                                            CommonUtilities.CommonMethods.GetItemFullName(NameDefinition.Inputs, inputName);
+                                                            CommonUtilities.GetItemFullName(NameDefinition.Inputs, inputName);
                                                     }
                                                     _updatingValues = false;
                                                     break;

@@ -105,7 +105,7 @@ namespace EvroRix.Forms
         {
             Initialize();
 
-            if (ApplicationSpace.Owner == ApplicationSpace.OwnerEnum.Workspace && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Undefined)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 DialogResult = base.ShowDialog();
             }
@@ -269,7 +269,7 @@ namespace EvroRix.Forms
 
             // Uses the same condition as ShowDialog, so Close is called only when the dialog could
             // have been shown modally.
-            if (ApplicationSpace.Owner == ApplicationSpace.OwnerEnum.Workspace && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Undefined)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }
@@ -279,7 +279,7 @@ namespace EvroRix.Forms
         {
             DialogResult = DialogResult.Cancel;
 
-            if (ApplicationSpace.Owner == ApplicationSpace.OwnerEnum.Workspace && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Undefined)
+            if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
                 Close();
             }

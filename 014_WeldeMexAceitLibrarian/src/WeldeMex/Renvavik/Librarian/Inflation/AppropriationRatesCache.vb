@@ -3,9 +3,9 @@ Option Explicit On
 Option Strict On
 
 Imports WeldeMex.Aceit.Librarian
-Imports WeldeMex.Renvavik.Util
+Imports WeldeMex.Aceit.Util
 
-Namespace Global.WeldeMex.Renvavik.Librarian.Inflation
+Namespace Inflation
 
   <System.Runtime.InteropServices.Guid("6E23FA36-4FDD-4C53-82BF-81CF69408748")>
   <System.Runtime.InteropServices.ComVisible(True)>
@@ -60,7 +60,7 @@ Namespace Global.WeldeMex.Renvavik.Librarian.Inflation
 
 #Region "Properties: Public"
 
-    Private ReadOnly Property AnnualEscalationRate(year As Short) As Double Implements Inflation.IAppropriationRatesCache.Item
+    Private ReadOnly Property AnnualEscalationRate(year As Short) As Double Implements Inflation.IAppropriationRatesCache.AnnualEscalationRate
 
       Get
         If (mFirstAvailableYear <= year AndAlso year <= mLastAvailableYear) Then
@@ -208,7 +208,7 @@ Namespace Global.WeldeMex.Renvavik.Librarian.Inflation
 
       'Determine new available year range from requested years
       If (years IsNot Nothing AndAlso years.Length <> 0) Then
-        For Each year In years
+        For Each year As Short In years
           ' AndAlso binds tighter than OrElse, so a zero year is taken only while nothing is
           ' stored yet. The first nonzero year then replaces it, and later zeros never narrow the
           ' range.

@@ -1,0 +1,15 @@
+#!/bin/sh
+# Does, for a try of EvroRix here, what the cost tool's installer does on Windows: the per-user keys
+# (HKCU\Software\PRICE Systems and \TorsaNo\TruePlanning_<major>_<minor>) and the two reference caches, made
+# from ReferenceData.sql. EvroRix.exe carries version 16.4; TPDotNetDll.dll, which opens the caches, carries
+# none yet (0.0), so both keys are written and the caches go where the library looks.
+# Usage: setup.sh <app data folder>   (needs mono's csharp and sqlite3)
+set -e
+appdata=$(realpath -m "$1")
+here=$(dirname "$0")
+for db in CatalogCache Cache; do
+  mkdir -p "$appdata/TruePlanning_0_0/$db"
+  rm -f "$appdata/TruePlanning_0_0/$db/$db"
+  sqlite3 "$appdata/TruePlanning_0_0/$db/$db" < "$here/ReferenceData.sql"
+done
+csharp -e "foreach (var v in new[] { \"16_4\", \"0_0\" }) foreach (var k in new[] { @\"Software\\PRICE Systems\\TruePlanning_\" + v, @\"Software\\TorsaNo\\TruePlanning_\" + v }) { var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(k); key.SetValue(\"AppDataPath\", \"$appdata\"); key.SetValue(\"DataSetsDirectory\", \"$appdata/DataSets\"); key.Close(); }"

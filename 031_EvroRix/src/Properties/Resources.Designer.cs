@@ -1,0 +1,28 @@
+namespace EvroRix.Properties
+{
+    /// <summary>The program's icon and logo, read from Resources.resx.</summary>
+    internal class Resources
+    {
+        private static System.Resources.ResourceManager resourceMan;
+
+        internal static System.Resources.ResourceManager ResourceManager
+        {
+            get
+            {
+                if (resourceMan == null)
+                    resourceMan = new System.Resources.ResourceManager("EvroRix.Properties.Resources", typeof(Resources).Assembly);
+                return resourceMan;
+            }
+        }
+
+        internal static System.Drawing.Icon MainIcon
+        {
+            get { return (System.Drawing.Icon)ResourceManager.GetObject("MainIcon"); }
+        }
+
+        internal static System.Drawing.Bitmap EvroRix
+        {
+            get { return (System.Drawing.Bitmap)ResourceManager.GetObject("EvroRix"); }
+        }
+    }
+}

@@ -1,0 +1,275 @@
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using EvroRix;
+using OfficeOpenXml;
+using Xunit;
+
+namespace EvroRix.Tests
+{
+    public class JobTests
+    {
+        internal static string WriteWorkbook(string folder, string name, object[][] rows)
+        {
+            string path = Path.Combine(folder, name);
+            using (var package = new ExcelPackage())
+            {
+                var sheet = package.Workbook.Worksheets.Add("Cost Objects");
+                for (int r = 0; r < rows.Length; r++)
+                    for (int c = 0; c < rows[r].Length; c++)
+                        sheet.Cells[r + 1, c + 1].Value = rows[r][c];
+                package.SaveAs(new FileInfo(path));
+            }
+            return path;
+        }
+
+        /// <summary>Closes any open project without saving it, then imports four parts through File > Import Excel.</summary>
+        internal static string ImportParts()
+        {
+            TestEnvironment.Start();
+            Workspace workspace = ApplicationSpace.Workspace;
+            workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            if (workspace.Project.IsOpen) ApplicationSpace.EvroRixMessageBox.No();
+            string file = WriteWorkbook(TestEnvironment.NewFolder("import"), "parts.xlsx", new[]
+            {
+                new object[] { "Name", "Weight (Mass; lbs; Input)", "Cost (Currency; $,USA,2020; Metric)" },
+                new object[] { "Part A", 10.0, 1000.0 },
+                new object[] { "Part B", 20.0, 2100.0 },
+                new object[] { "Part C", 30.0, 2900.0 },
+                new object[] { "Part D", 40.0, 4200.0 },
+            });
+            workspace.ImportExcel(GlobalDefinitions.OpenFileDialogActionEnum.ImportExcel);
+            ApplicationSpace.EvroRixOpenFileDialog.FileName = file;
+            ApplicationSpace.EvroRixOpenFileDialog.DialogResult = DialogResult.OK;
+            return file;
+        }
+
+        [Fact]
+        public void ImportExcelFillsTheDataGrid()
+        {
+            ImportParts();
+
+            DataTable table = ApplicationSpace.Workspace.DataGridDataTable;
+            Assert.Equal(new[] { "Name", "Weight", "Cost" }, table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(n => n != "Id"));
+            Assert.Equal(4, table.Rows.Count);
+            Assert.Equal(30.0, Convert.ToDouble(table.Rows[2]["Weight"]));
+            Assert.Same(table, ApplicationSpace.MainDataGridUserControl.GetDataGridView().DataSource);
+            Assert.True(ApplicationSpace.Workspace.Project.IsOpen);
+        }
+
+        [Fact]
+        public void SaveAsWritesAKnowledgeFileThatAnUnlicensedCopyMayNotOpen()
+        {
+            ImportParts();
+            string file = Path.Combine(TestEnvironment.NewFolder("save"), "parts.tpfkb");
+
+            ApplicationSpace.Workspace.SaveAsProject();
+            ApplicationSpace.EvroRixSaveFileDialog.FileName = file;
+            ApplicationSpace.EvroRixSaveFileDialog.DialogResult = DialogResult.OK;
+            using (var zip = System.IO.Compression.ZipFile.OpenRead(file))
+                Assert.Contains("data.xlsx", zip.Entries.Select(e => e.FullName));
+            Assert.False(ApplicationSpace.Workspace.Project.IsDirty);
+
+            ApplicationSpace.Workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            Assert.False(ApplicationSpace.Workspace.Project.IsOpen);
+            Assert.Equal(file, ApplicationSpace.MainForm.GetRibbon().RibbonAppButton.AppButtonRecentDocs[0].Tag);
+
+            ApplicationSpace.Workspace.OpenProjectFile(file);
+            Assert.Equal("Unlicensed EvroRix can not open knowledgebase file!", ApplicationSpace.EvroRixMessageBox.Text);
+            Assert.False(ApplicationSpace.Workspace.Project.IsOpen);
+        }
+    
+        /// <summary>Clicks a cell of the main data grid, as the user does to pick the column the finders work on.</summary>
+        internal static void ClickDataCell(int row, string column)
+        {
+            var grid = ApplicationSpace.MainDataGridUserControl.GetDataGridView();
+            ApplicationSpace.MainDataGridUserControl.dataGridViewDataTabMainGrid_CellMouseDown(grid,
+                new DataGridViewCellMouseEventArgs(grid.Columns[column].Index, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
+        }
+
+        [Fact]
+        public void DistributionFinderMeanBecomesAFinding()
+        {
+            ImportParts();
+            ClickDataCell(0, "Weight");
+            ApplicationSpace.MainForm.SelectPage("Distribution Finder");
+            var stats = ApplicationSpace.DistributionFinderUserControl.GetStatisticsDataGridView();
+
+            Assert.Equal(12.9099, Convert.ToDouble(stats.Rows.Cast<DataGridViewRow>().Single(r => r.Cells[0].Value.ToString() == "Standard Deviation").Cells[1].Value), 4);
+
+            ApplicationSpace.DistributionFinderUserControl.SelectCell("Mean", "Data");
+            ApplicationSpace.MainForm.CreateFinding();
+            ApplicationSpace.SaveFindingForm.kryptonButtonOK_Click(null, null);
+
+            FindingContent content = ApplicationSpace.Workspace.ProjectFindings.SelectMany(f => f.FindingContents.Values.Cast<FindingContent>()).Single();
+            Assert.Equal("Weight", content.ColumnName);
+            Assert.Equal(25.0, content.Value);
+        }
+    
+        internal static void CreateMeanFinding(string column)
+        {
+            ClickDataCell(0, column);
+            ApplicationSpace.MainForm.SelectPage("Distribution Finder");
+            ApplicationSpace.DistributionFinderUserControl.SelectCell("Mean", "Data");
+            ApplicationSpace.MainForm.CreateFinding();
+            ApplicationSpace.SaveFindingForm.kryptonButtonOK_Click(null, null);
+        }
+
+        [Fact]
+        public void ExportedFindingsFileOpensInTheUnlicensedCopy()
+        {
+            ImportParts();
+            CreateMeanFinding("Cost");
+            string file = Path.Combine(TestEnvironment.NewFolder("findings"), "parts.tpfnd");
+            ApplicationSpace.Workspace.ExportFindings(GlobalDefinitions.ExportFindingsEnum.Project);
+            ApplicationSpace.EvroRixSaveFileDialog.FileName = file;
+            ApplicationSpace.EvroRixSaveFileDialog.DialogResult = DialogResult.OK;
+            Assert.True(File.Exists(file));
+
+            ApplicationSpace.Workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            ApplicationSpace.EvroRixMessageBox.No();
+            ApplicationSpace.Workspace.OpenProjectFile(file);
+            FindingContent content = ApplicationSpace.Workspace.ProjectFindings.SelectMany(f => f.FindingContents.Values.Cast<FindingContent>()).Single();
+            Assert.Equal(2550.0, content.Value);
+            Assert.True(ApplicationSpace.Workspace.Project.IsOpen);
+        }
+
+        [Fact]
+        public void ExportAllDataWritesTheGridToExcel()
+        {
+            ImportParts();
+            string file = Path.Combine(TestEnvironment.NewFolder("export"), "all.xlsx");
+            ApplicationSpace.Workspace.ExportExcel(false);
+            ApplicationSpace.EvroRixSaveFileDialog.FileName = file;
+            ApplicationSpace.EvroRixSaveFileDialog.DialogResult = DialogResult.OK;
+            using (var package = new ExcelPackage(new FileInfo(file)))
+            {
+                var sheet = package.Workbook.Worksheets["Cost Objects"];
+                Assert.Equal("Weight(Mass;lbs;Input)", sheet.Cells[1, 3].Value);
+                Assert.Equal("Part D", sheet.Cells[5, 2].Value);
+                Assert.Equal(4200.0, Convert.ToDouble(sheet.Cells[5, 4].Value));
+            }
+        }
+
+        [Fact]
+        public void CurveFinderFitsTrendLines()
+        {
+            ImportParts();
+            ClickDataCell(0, "Cost");
+            ApplicationSpace.MainForm.SelectPage("Curve Finder");
+            // The best fit against Weight is listed first; the linear fit is y = 104 x - 50 for these points.
+            DataGridViewRow best = ApplicationSpace.CurveFinderUserControl.GetStatisticsDataGridView().Rows[0];
+            Assert.Equal("Weight", best.Cells[0].Value);
+            var equations = ApplicationSpace.CurveFinderUserControl.GetCurveEquationCurveUserControl().GetCurveEquationDataGridView().Rows
+                .Cast<DataGridViewRow>().ToDictionary(r => r.Cells[1].Value.ToString(), r => r.Cells[3].Value.ToString());
+            Assert.Equal("104.000 * [Weight] - 50.000", equations["Linear"]);
+            Assert.Equal(5, equations.Count);
+        }
+    
+        [Fact]
+        public void MultiCurveFinderRegressesWithAnova()
+        {
+            ImportParts();
+            ClickDataCell(0, "Cost");
+            ApplicationSpace.MainForm.SelectPage("MultiCurve Finder");
+            ApplicationSpace.MultiCurveFinderUserControl.GetSIVCheckedListControl().SetItemChecked(0, true);
+
+            var anova = ApplicationSpace.MultiCurveFinderUserControl.GetAnovaDataGridView().Rows;
+            Assert.Equal("Regression", anova[0].Cells[0].Value);
+            Assert.Equal(5408000.0, Convert.ToDouble(anova[0].Cells[1].Value), 3);
+            var weight = ApplicationSpace.MultiCurveFinderUserControl.GetCoefficentsDataGridView().Rows[0];
+            Assert.Equal("Weight", weight.Cells[0].Value);
+            Assert.Equal(104.0, Convert.ToDouble(weight.Cells[1].Value), 6);
+        }
+
+        [Fact]
+        public void DependencyFinderVariablesStayLockedWithoutALicence()
+        {
+            ImportParts();
+            ClickDataCell(0, "Cost");
+            var variables = ApplicationSpace.DependencyFinderUserControl.GetSIVCheckedListControl();
+            Assert.Equal(new object[] { "Weight" }, variables.Items.Cast<object>());
+            Assert.False(variables.Enabled);
+            Assert.False(ApplicationSpace.DependencyFinderUserControl.GetDependentVariableComboBoxControl().Enabled);
+        }
+
+        [Fact]
+        public void OptionsAreKeptInTheRegistry()
+        {
+            TestEnvironment.Start();
+            uint before = ApplicationSpace.ApplicationOptions.Decimal;
+            var optionsForm = new OptionsForm();
+            Assert.Same(ApplicationSpace.ApplicationOptions, optionsForm.PropertyGrid.SelectedObject);
+            ApplicationSpace.ApplicationOptions.Decimal = before == 2 ? 4u : 2u;
+            optionsForm.Close();
+
+            Assert.Equal(before == 2 ? 4u : 2u, new AppOptions().Decimal);
+            ApplicationSpace.ApplicationOptions.Decimal = before;
+            optionsForm.Close();
+        }
+    
+        [Fact]
+        public void DataSetFileKeepsDataAndFindingsAndReopens()
+        {
+            ImportParts();
+            CreateMeanFinding("Weight");
+            var info = new DataSetDBInfo();
+            info.DataSetId = Guid.NewGuid();
+            info.Name = "parts";
+            info.Version = ApplicationSpace.ApplicationInfo.GetVersion();
+            info.TimeStamp = DateTime.UtcNow;
+            info.ConnectionString = "DataSource = " + Path.Combine(TestEnvironment.NewFolder("dataset"), "parts.tpds");
+            Workspace workspace = ApplicationSpace.Workspace;
+            workspace.SaveDataSetToDatabase(info, workspace.DataGridDataTable, workspace.ProjectFindings, workspace.Categories, false);
+            Assert.True(File.Exists(info.FullPath));
+
+            // Handing the file on to the cost tool needs its install folder.
+            string saved = info.FullPath;
+            info.ConnectionString = "DataSource = " + Path.Combine(TestEnvironment.Root, "dataset", "parts2.tpds");
+            var error = Assert.Throws<Exception>(() => workspace.SaveDataSetToDatabase(info, workspace.DataGridDataTable, workspace.ProjectFindings, workspace.Categories, true));
+            Assert.Equal("Can't find 'InstallDir' in registry.", error.Message);
+
+            workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            ApplicationSpace.EvroRixMessageBox.No();
+            workspace.OpenProjectFile(saved);
+            Assert.Equal(4, workspace.DataGridDataTable.Rows.Count);
+            Assert.Equal(25.0, workspace.ProjectFindings.SelectMany(f => f.FindingContents.Values.Cast<FindingContent>()).Single().Value);
+        }
+    
+        [Fact]
+        public void CreateFindingsMakesOneFindingOverTheNumericColumns()
+        {
+            ImportParts();
+            new SaveFindingsForm().kryptonButtonOK_Click(null, null);
+
+            Finding finding = ApplicationSpace.Workspace.ProjectFindings.Single();
+            Assert.Equal(4, finding.Observations);
+            var columns = finding.FindingContents.Values.Cast<FindingContent>().Select(c => c.ColumnName).ToList();
+            Assert.Contains("Weight", columns);
+            Assert.Contains("Cost", columns);
+        }
+
+        [Fact]
+        public void FindingsPageEditsAndDeletesAFinding()
+        {
+            ImportParts();
+            CreateMeanFinding("Weight");
+            OpenFindingsUserControl findingsPage = ApplicationSpace.OpenFindingsUserControl;
+            Assert.Equal(1, findingsPage.GetFindingsDataGridView().Rows.Count);
+
+            Finding finding = ApplicationSpace.Workspace.ProjectFindings.Single();
+            var editFindingForm = new EditFindingForm();
+            editFindingForm.Finding = finding;
+            editFindingForm.OnEditFindingFormButtonClicked += (s, e) => ApplicationSpace.Workspace.EditFinding(finding, null);
+            editFindingForm.GetFindingNameTextBox().Text = "Mean weight";
+            editFindingForm.kryptonButtonOK_Click(null, null);
+            Assert.Equal("Mean weight", findingsPage.GetFindingsDataGridView().Rows[0].Cells["Name"].Value);
+
+            findingsPage.DeleteSelectedFinding();
+            ApplicationSpace.EvroRixMessageBox.Yes();
+            Assert.Empty(ApplicationSpace.Workspace.ProjectFindings);
+        }
+    }
+}

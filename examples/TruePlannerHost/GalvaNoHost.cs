@@ -2,7 +2,7 @@
 // does (adapter window, resource handle, product, project state, starting screen) and prints each DOTNETMESSAGE_* the
 // control sends to that window. Run: TruePlannerHost.exe -galvano <FileMasterControl|StartMasterControl|CheckForUpdatesControl>
 // [project state] [step ...]; a step is a File menu item (NEW, OPEN, SAVE, SAVEAS, IMPORT, EXPORT, PRINT, SHARING, CLOSE,
-// ACCOUNT, OPTIONS), the text of what to click, or text|name for a named part of that row; with steps given, one runs every 1.5 s and the window then closes.
+// ACCOUNT, OPTIONS), a key the client passes on (Enter, Escape), the text of what to click, or text|name for a named part of that row; with steps given, one runs every 1.5 s and the window then closes.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -53,11 +53,13 @@ namespace TruePlannerHost
             } while (steps.Count > 0);
         }
 
-        /// <summary>Chooses a File menu item, or clicks what shows the given text (in this window or a dialog over it).</summary>
+        /// <summary>Chooses a File menu item, passes on a key, or clicks what shows the given text (in this window or a dialog over it).</summary>
         public void Step(string step)
         {
             Globals.FILECONTROL_TYPE item;
             if (Enum.TryParse(step, out item)) { MasterControl.GetFileMasterControl()?.SwitchControl(item); return; }
+            if (step == "Enter") { MasterControl.EnterKeyPressed(); return; }
+            if (step == "Escape") { MasterControl.EscKeyPressed(); return; }
             Func<Control, IEnumerable<Control>> all = null;
             all = c => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(all));
             var parts = step.Split('|'); // text|name: the control of that name in the row that shows the text

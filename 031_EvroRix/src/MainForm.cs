@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using Krypton.Docking;
@@ -196,18 +197,66 @@ namespace EvroRix
             ApplicationSpace.Workspace.RibbonBarHomeTabCalibrationGroupOptions = options;
         }
 
-        /// <summary>Normalizes the column selected in the data grid.</summary>
-        public void NormalizeColumn()
+        /// <summary>Normalizes the column selected in the data grid; the choice is applied when the dialog closes with OK.</summary>
+        public NormalizeColumnForm NormalizeColumn()
         {
             string columnName = ApplicationSpace.Workspace.RibbonBarHomeTabOptions.SelectedColumnName;
             if (columnName.Length == 0)
             {
                 ApplicationSpace.EvroRixMessageBox.Show("Select a column in the data grid first.");
-                return;
+                return null;
             }
             var normalizeColumnForm = new NormalizeColumnForm();
             normalizeColumnForm.ColumnName = columnName;
+            normalizeColumnForm.OnClosedForm += (s, e) => ApplyNormalization(columnName);
             normalizeColumnForm.ShowDialog();
+            return normalizeColumnForm;
+        }
+
+        /// <summary>
+        /// Gives the column the type, unit, country, base year, language and kind chosen in the normalize
+        /// dialog: converts its values first when asked, then its cost objects and its stored column info.
+        /// </summary>
+        private void ApplyNormalization(string columnName)
+        {
+            Workspace workspace = ApplicationSpace.Workspace;
+            Project project = workspace.Project;
+            ColumnInfo source = project.SrcColumnInfo;
+            ColumnInfo destination = source.Copy();
+            UnitConversion chosen = project.DstnColumnInfo.UnitConversion;
+            destination.UnitConversion.ValueTypeShortName = chosen.ValueTypeShortName;
+            destination.UnitConversion.Unit = chosen.Unit;
+            destination.UnitConversion.CountryCode = chosen.CountryCode;
+            destination.UnitConversion.EconomicBaseYear = chosen.EconomicBaseYear;
+            destination.UnitConversion.SoftwareLanguageId = chosen.SoftwareLanguageId;
+            destination.UnitConversion.Kind = chosen.Kind;
+            destination.UnitConversion.FullUnit = "";
+            ApplicationSpace.ParseColumnHeaderEngine.ContructFullUnit(destination.UnitConversion);
+            destination.FullName = workspace.ContructColumnNameWithUNCInfo(destination.Name, destination.UnitConversion);
+            string nonMangledName = project.GetUnMangledColumnName(columnName, false);
+
+            if (project.ApplyConversion)
+            {
+                foreach (DataRow row in workspace.EvroRixDBDataTable.Rows)
+                {
+                    if (!row.IsNull(columnName))
+                    {
+                        source.UnitConversion.Value = Convert.ToDouble(row[columnName]);
+                        ApplicationSpace.DataUnitConversionEngine.ConvertUnits(source.UnitConversion, destination.UnitConversion);
+                        row[columnName] = destination.UnitConversion.Value;
+                    }
+                }
+                workspace.UpdateValueInModel(columnName, nonMangledName, source.UnitConversion, destination.UnitConversion);
+                workspace.UpdateFilterCondition(columnName, source.UnitConversion, destination.UnitConversion);
+            }
+            if (source.UnitConversion.Kind != destination.UnitConversion.Kind)
+            {
+                workspace.UpdateKindInCostObjects(project.CostObjects, nonMangledName, source, destination);
+            }
+            workspace.UpdateDataTypeInCostObjects(project.CostObjects, nonMangledName, destination);
+            workspace.UpdateNameToUNCDictInProject(columnName, nonMangledName, destination);
+            project.IsDirty = true;
+            ApplicationSpace.SearchUserControl.DoSearch();
         }
 
         /// <summary>

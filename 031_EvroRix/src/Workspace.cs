@@ -4197,7 +4197,7 @@ namespace EvroRix
             }
 
             List<Finding> findingList = new List<Finding>();
-            DataView dv = dt.AsDataView();
+            DataView dv = new DataView(dt);
             dv.Sort = columnName;
             DataTable distinctTable = dv.ToTable(true, new string[] { columnName});
             foreach (DataRow dr in distinctTable.Rows)

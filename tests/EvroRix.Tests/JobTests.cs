@@ -34,11 +34,11 @@ namespace EvroRix.Tests
             if (workspace.Project.IsOpen) ApplicationSpace.EvroRixMessageBox.No();
             string file = WriteWorkbook(TestEnvironment.NewFolder("import"), "parts.xlsx", new[]
             {
-                new object[] { "Name", "Weight (Mass; lbs; Input)", "Cost (Currency; $,USA,2020; Metric)" },
-                new object[] { "Part A", 10.0, 1000.0 },
-                new object[] { "Part B", 20.0, 2100.0 },
-                new object[] { "Part C", 30.0, 2900.0 },
-                new object[] { "Part D", 40.0, 4200.0 },
+                new object[] { "Name", "Weight (Mass; lbs; Input)", "Cost (Currency; $,USA,2020; Metric)", "Definition Name" },
+                new object[] { "Part A", 10.0, 1000.0, "Hardware Component" },
+                new object[] { "Part B", 20.0, 2100.0, "Hardware Component" },
+                new object[] { "Part C", 30.0, 2900.0, "Hardware Component" },
+                new object[] { "Part D", 40.0, 4200.0, "Hardware Component" },
             });
             workspace.ImportExcel(GlobalDefinitions.OpenFileDialogActionEnum.ImportExcel);
             ApplicationSpace.EvroRixOpenFileDialog.FileName = file;
@@ -52,7 +52,7 @@ namespace EvroRix.Tests
             ImportParts();
 
             DataTable table = ApplicationSpace.Workspace.DataGridDataTable;
-            Assert.Equal(new[] { "Name", "Weight", "Cost" }, table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(n => n != "Id"));
+            Assert.Equal(new[] { "Name", "Weight", "Cost", "Definition Name" }, table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Where(n => n != "Id"));
             Assert.Equal(4, table.Rows.Count);
             Assert.Equal(30.0, Convert.ToDouble(table.Rows[2]["Weight"]));
             Assert.Same(table, ApplicationSpace.MainDataGridUserControl.GetDataGridView().DataSource);
@@ -198,7 +198,7 @@ namespace EvroRix.Tests
         [Fact]
         public void OptionsAreKeptInTheRegistry()
         {
-            TestEnvironment.Start();
+            ImportParts();
             uint before = ApplicationSpace.ApplicationOptions.Decimal;
             var optionsForm = new OptionsForm();
             Assert.Same(ApplicationSpace.ApplicationOptions, optionsForm.PropertyGrid.SelectedObject);
@@ -239,16 +239,16 @@ namespace EvroRix.Tests
         }
     
         [Fact]
-        public void CreateFindingsMakesOneFindingOverTheNumericColumns()
+        public void CreateFindingsGroupsTheRowsByTheChosenColumn()
         {
             ImportParts();
-            new SaveFindingsForm().kryptonButtonOK_Click(null, null);
+            var saveFindingsForm = new SaveFindingsForm();
+            ((ListBox)saveFindingsForm.Controls.Find("kryptonListBoxGroupByColumns", true).Single()).Items.Add("Name");
+            saveFindingsForm.kryptonButtonOK_Click(null, null);
 
-            Finding finding = ApplicationSpace.Workspace.ProjectFindings.Single();
-            Assert.Equal(4, finding.Observations);
-            var columns = finding.FindingContents.Values.Cast<FindingContent>().Select(c => c.ColumnName).ToList();
-            Assert.Contains("Weight", columns);
-            Assert.Contains("Cost", columns);
+            // One finding a part, each over its one row.
+            Assert.Equal(4, ApplicationSpace.Workspace.ProjectFindings.Count);
+            Assert.All(ApplicationSpace.Workspace.ProjectFindings, f => Assert.Equal(1, f.Observations));
         }
 
         [Fact]
@@ -270,6 +270,64 @@ namespace EvroRix.Tests
             findingsPage.DeleteSelectedFinding();
             ApplicationSpace.EvroRixMessageBox.Yes();
             Assert.Empty(ApplicationSpace.Workspace.ProjectFindings);
+        }
+    
+        [Fact]
+        public void CalibrationReachesTheCostTool()
+        {
+            ImportParts();
+            ApplicationSpace.MainForm.CalibrateFindings();
+            CalibrateFindingsForm form = ApplicationSpace.CalibrateFindingsForm;
+            form.GetInputComboBox().SelectedItem = "Weight";
+            form.GetTargetComboBox().SelectedItem = "Cost";
+            Assert.True(form.GetOKButtonEnabled());
+            form.kryptonButtonOK_Click(null, null);
+
+            // The stand-in of the cost tool calibrates nothing, so the calibrated column comes back empty.
+            Assert.IsType<TruePlanningApi_16_4.ApplicationClass>(ApplicationSpace.ComApp);
+            DataColumn calibrated = ApplicationSpace.Workspace.EvroRixDBDataTable.Columns["Weight-Cost"];
+            Assert.NotNull(calibrated);
+            Assert.All(ApplicationSpace.Workspace.EvroRixDBDataTable.Rows.Cast<DataRow>(), row => Assert.True(row.IsNull(calibrated)));
+        }
+    
+        [Fact]
+        public void ImportStopsAtAUnitTheReferenceDataDoesNotKnow()
+        {
+            ImportParts();
+            ApplicationSpace.Workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            ApplicationSpace.EvroRixMessageBox.No();
+            string file = WriteWorkbook(TestEnvironment.NewFolder("badunit"), "parts.xlsx", new[]
+            {
+                new object[] { "Name", "Weight (Mass; stone; Input)" },
+                new object[] { "Part A", 10.0 },
+            });
+            ApplicationSpace.Workspace.ImportExcel(GlobalDefinitions.OpenFileDialogActionEnum.ImportExcel);
+            ApplicationSpace.EvroRixOpenFileDialog.FileName = file;
+            ApplicationSpace.EvroRixOpenFileDialog.DialogResult = DialogResult.OK;
+
+            Assert.False(ApplicationSpace.ImportValidationForm.IsValid);
+            DataGridViewRow error = ApplicationSpace.ImportValidationForm.GetValidationDataGridView().Rows[0];
+            Assert.Contains("Data unit 'stone' is not supported!", error.Cells.Cast<DataGridViewCell>().Select(c => Convert.ToString(c.Value)));
+            Assert.Null(ApplicationSpace.Workspace.DataGridDataTable);
+
+            // Cancelling the validation ends the import without data.
+            ApplicationSpace.ImportValidationForm.kryptonButtonCancel_Click(null, null);
+            Assert.False(ApplicationSpace.Workspace.ImportOptions.ValidationSucceed);
+        }
+    
+        [Fact]
+        public void NormalizeColumnConvertsPoundsToKilograms()
+        {
+            ImportParts();
+            ClickDataCell(0, "Weight");
+            NormalizeColumnForm form = ApplicationSpace.MainForm.NormalizeColumn();
+            form.GetUnitComboBox().SelectedItem = "kg";
+            form.GetApplyCheckBox().Checked = true;
+            form.kryptonButtonOK_Click(null, null);
+
+            DataTable table = ApplicationSpace.Workspace.DataGridDataTable;
+            Assert.Equal(10 / 2.20462262, Convert.ToDouble(table.Rows[0]["Weight"]), 6);
+            Assert.Equal("Weight(Mass;kg;Input)", ApplicationSpace.Workspace.GetAdjustedColumnNameWithUNCInfo("Weight", true));
         }
     }
 }

@@ -21,7 +21,8 @@ namespace TruePlanningApi_16_4
             ?? Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TruePlanning Projects");
 
         internal readonly List<ProjectClass> OpenProjects = new List<ProjectClass>();
-        readonly Dictionary<string, PropertyClass> _properties = new Dictionary<string, PropertyClass>();
+        readonly Dictionary<string, PropertyClass> _properties = CatalogDataSet.Catalog.Elements("Property")
+            .ToDictionary(p => (string)p.Attribute("Name"), p => new PropertyClass { Value = (string)p.Attribute("Value") });
 
         public Connections Connections => new Items(new ConnectionClass("(local)", ProjectFolder));
 
@@ -98,9 +99,12 @@ namespace TruePlanningApi_16_4
         public DataSet GetDataSet(GridOptions GridOptions)
         {
             var options = (GridOptionsClass)GridOptions;
+            DataSet catalog = CatalogDataSet.For(options);
+            if (catalog != null) return catalog;
             string token = options.GetFeatureValue("ProjectToken");
             ProjectClass project = OpenProjects.FirstOrDefault(p => p.Id == token);
             if (project == null) throw new COMException("No open project has the token " + token);
+            if (options.GridType == "CProjectResourceMonthlyDataEngine") return new ResourceMonthlyDataSet(project, options);
             return new DataSetClass(project, options);
         }
 
@@ -133,7 +137,7 @@ namespace TruePlanningApi_16_4
             var root = new XElement("Project", new XAttribute("Country", options.GetFeatureValue("DefaultCountry") ?? ""),
                 new XAttribute("Escalation", options.GetFeatureValue("DefaultEscalation") ?? ""), new XAttribute("FiscalYear", options.GetFeatureValue("DefaultPPPYear") ?? "1"),
                 rows.Values.Select(r => new XElement("CostObject", new XAttribute("Name", Get(r, "Name") ?? ""), new XAttribute("Level", Get(r, "Indent") ?? "1"),
-                    new XAttribute("Definition", Get(r, "Cost Object Name") ?? ""), new XAttribute("EstimatedCost", "0"))));
+                    new XAttribute("Definition", Get(r, "Cost Object Name") ?? ""), new XAttribute("EstimatedCost", "0"), CatalogDataSet.NewItems(Get(r, "Cost Object Name")))));
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".tpprj");
             new XDocument(root).Save(file);
             var project = new ProjectClass(this, file);

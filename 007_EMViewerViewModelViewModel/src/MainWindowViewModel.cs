@@ -1507,7 +1507,7 @@ namespace EMViewerViewModel.ViewModel
             //i.e. convert pattern DB to pattern
             tpProj.SetPattern(ConvertPatternDBToPattern());
 
-            string wbsElementId = ConstructPatternApplyParaString(lastSelectedWBSTreeItem.UniqueId.ToString(), lastSelectedPBSTreeCO.UniqueId.ToString());
+            string wbsElementId = ConstructPatternApplyParaString(lastSelectedWBSTreeItem.UniqueId.ToString(), lastSelectedPBSTreeCO.Id.ToString());
             PatternApply(wbsElementId);
         }
         /// <summary>

@@ -33,6 +33,11 @@ namespace EMViewerViewModel.ViewModel
             return _parent.GetParentCOId();
         }
 
+        public Guid GetActId()
+        {
+            return _parent.Id;
+        }
+
         public override void ClearAssignments()
         {
             _res.ClearAssignments();

@@ -26,10 +26,12 @@ namespace EMViewerViewModel.ViewModel
         SortedDictionary<string, string> envVars;
         readonly IImageHandler myImgHandler;
         readonly IEMVLog myLog;
+        readonly Messenger myMsg;
 
         protected TreeViewItemViewModel(TreeViewItemViewModel parent, Messenger msg, SortedDictionary<string, string> inEnvVars, IImageHandler inIH, IEMVLog log)
         {
             _parent = parent;
+            myMsg = msg;
             envVars = inEnvVars;
             myImgHandler = inIH;
             myLog = log;
@@ -43,7 +45,7 @@ namespace EMViewerViewModel.ViewModel
         {
         }
 
-        public TreeViewItemViewModel GetParent() { return _parent; }
+        public TreeViewItemViewModel Parent { get { return _parent; } }
         protected SortedDictionary<string, string> GetEnvVars() { return envVars; }
         protected IImageHandler GetImageHandler() { return myImgHandler; }
         protected IEMVLog GetLog() { return myLog; }
@@ -63,6 +65,12 @@ namespace EMViewerViewModel.ViewModel
                 {
                     _isSelected = value;
                     RaisePropertyChanged("IsSelected");
+                    // A selected cost object is announced, as the WBS elements announce theirs;
+                    // the WBS copy dialog takes it as its target.
+                    if (_isSelected && myMsg != null && this is TPCostObjectViewModel)
+                    {
+                        myMsg.NotifyColleagues("PbsTreeItemSelected", UniqueId);
+                    }
                 }
             }
         }

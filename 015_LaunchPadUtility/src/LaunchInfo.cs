@@ -60,6 +60,11 @@ namespace LaunchPadUtility
             CurExternalProduct = product;
         }
 
+        public LaunchInfo(LaunchMode mode, string launchFileName)
+            : this(mode, launchFileName, string.Empty, new ExternalProduct())
+        {
+        }
+
         public LaunchInfo(LaunchInfo inLI)
         {
             curLaunchMode = inLI.curLaunchMode;

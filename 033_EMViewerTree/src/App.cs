@@ -77,7 +77,7 @@ namespace EMViewerTree
                 // Load EMVTreeR using the commandline behavior and supply it wwith a 
                 // dummy External Product.
                 LaunchInfo launchInfo = 
-                    new LaunchInfo(LaunchInfo.LaunchMode.ProgramStartup, TPCurFile);
+                    new LaunchInfo(LaunchInfo.LaunchMode.CommandLine, TPCurFile);
                 // The name "commandline" tells the window it was started in command-line mode,
                 // with no real external product.
                 launchInfo.CurExternalProduct.Name = "commandline";

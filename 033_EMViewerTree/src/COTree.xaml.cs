@@ -126,7 +126,7 @@ namespace EMViewerTree
         private void COClearMapping_Click (object sender, RoutedEventArgs e)
         {
             // The command check comes before the dialog, so a disallowed clear shows nothing.
-            if (!myMVM.CommonCommandControl.CanRunCommand(EMViewerViewModel.ViewModel.CommandControl.Commands.ClearMappingConfirm))
+            if (!myMVM.CommonCommandControl.CanRunCommand(EMViewerViewModel.ViewModel.CommandControl.Commands.MakeAssignment))
                 return;
             ClearMappingConfirm theConfirmDlg = new ClearMappingConfirm(App.Current.MainWindow);
             theConfirmDlg.ShowDialog();

@@ -8,7 +8,6 @@ using System.Resources;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using EMViewerViewModel.Model;
 using EMViewerViewModel.ViewModel;
 using LaunchPadUtility;
 using LicenseManager;
@@ -559,7 +558,7 @@ namespace EMViewerTree
         {
             // When Save is not currently allowed, the user can only discard (OK) or cancel, never
             // save.
-            if (myMainVM.CommonCommandControl.CanRunCommand(CommandControl.Commands.SaveFile))
+            if (myMainVM.CommonCommandControl.CanRunCommand(CommandControl.Commands.SaveTPMap))
             {
                 MessageBoxButton but = MessageBoxButton.YesNoCancel;
                 MessageBoxImage img = MessageBoxImage.Question;
@@ -1056,7 +1055,8 @@ namespace EMViewerTree
             dlg.myPBSTree.DataContext = myMainVM.GetPbsVMForWbsCopy();
 
             dlg.DataContext = myMainVM;
-                        
+            dlg.SetMessenger(myMsg);
+
             dlg.ShowDialog();
         }
 
@@ -1085,12 +1085,12 @@ namespace EMViewerTree
             bool bEnable = false;
 
             // MENU_NEW_1:
-            bEnable = cList.Contains(CommandControl.Commands.NewMapping);
+            bEnable = cList.Contains(CommandControl.Commands.NewTPMap);
             AppMenu_New.IsEnabled = bEnable;
             qaNew.IsEnabled = bEnable;
 
             // MENU_CLOSE_1
-            bEnable = cList.Contains(CommandControl.Commands.CloseFile);
+            bEnable = cList.Contains(CommandControl.Commands.CloseTPMap);
             AppMenu_Close.IsEnabled = bEnable;
             qaClose.IsEnabled = bEnable;
 
@@ -1115,7 +1115,7 @@ namespace EMViewerTree
             Export_BOEMax.IsEnabled = bEnable;
 
             // MENU_EXPORTTOTP_1
-            bEnable = cList.Contains(CommandControl.Commands.ExportToTruePlanning);
+            bEnable = cList.Contains(CommandControl.Commands.ExportTPGen);
             Export_TPGen.IsEnabled = bEnable;
 
             // MENU_EXPORTTOPP_1
@@ -1124,66 +1124,66 @@ namespace EMViewerTree
             Export_QDV.IsEnabled = bEnable;
 
             // MENU_IMPORTFROMGENERIC_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromGenericWBSFile);
+            bEnable = cList.Contains(CommandControl.Commands.ImportTPGen);
             Import_WbsGen.IsEnabled = bEnable;   
 
             // MENU_IMPORTFROMQDVMAPPER_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportToQDV);
+            bEnable = cList.Contains(CommandControl.Commands.ImportTPMapToQDV);
             TPMap_IntoQDV.IsEnabled = bEnable;
 
             // MENU_IMPORTFROMQDV_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromQDV);
+            bEnable = cList.Contains(CommandControl.Commands.ImportWbsFromQDV);
             // The ACEIT import button is enabled by the ImportFromQDV command.
             Import_Aceit.IsEnabled = bEnable;
 
             // MENU_IMPORTFROMBOEMax_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromBOEMax);
+            bEnable = cList.Contains(CommandControl.Commands.ImportWbsFromBOEMax);
             Import_WBSBOEMax.IsEnabled = bEnable;
 
             // MENU_IMPORTFROMEXCELWBS_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromExcelWBSFile);
+            bEnable = cList.Contains(CommandControl.Commands.ImportWbsFromExcel);
             Import_WbsExcel.IsEnabled = bEnable;
 
             // MENU_IMPORTFROMEXCELMAPPING_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromExcelMappingFile);
+            bEnable = cList.Contains(CommandControl.Commands.ImportWbsWithMappingsFromExcel);
             Import_MappingExcel.IsEnabled = bEnable;
 
             // MENU_OPENWEXTERNALTOOL_1
-            bEnable = cList.Contains(CommandControl.Commands.OpenWExternalTool);
+            bEnable = cList.Contains(CommandControl.Commands.ImportWbsFromQDV);
             Import_WbsQDV.IsEnabled = bEnable;            
 
             // MENU_OPEN_1
-            bEnable = cList.Contains(CommandControl.Commands.OpenFile);
+            bEnable = cList.Contains(CommandControl.Commands.OpenTPMap);
             AppMenu_Open.IsEnabled = bEnable;
             qaOpen.IsEnabled = bEnable;
 
             // MENU_IMPORTFLOWTPMAP_1
-            bEnable = cList.Contains(CommandControl.Commands.ImportFromTPProject);
+            bEnable = cList.Contains(CommandControl.Commands.OpenTPProject);
             Import_TPProj.IsEnabled = bEnable;
 
             // MENU_SAVEAS_1
-            bEnable = cList.Contains(CommandControl.Commands.SaveFileAs);
+            bEnable = cList.Contains(CommandControl.Commands.SaveAsTPMap);
             AppMenu_SaveAs.IsEnabled = bEnable;
             qaSaveAs.IsEnabled = bEnable;
 
             // MENU_SAVE_1
-            bEnable = cList.Contains(CommandControl.Commands.SaveFile);
+            bEnable = cList.Contains(CommandControl.Commands.SaveTPMap);
             AppMenu_Save.IsEnabled = bEnable;
             qaSave.IsEnabled = bEnable;
 
             // MENU_CREATEPATTERN_1
-            bEnable = cList.Contains(CommandControl.Commands.PatternCreate);
+            bEnable = cList.Contains(CommandControl.Commands.CreatePattern);
             Mapping_CreatePattern.IsEnabled = bEnable;
 
             // MENU_APPLYPATTERN_1
-            bEnable = cList.Contains(CommandControl.Commands.PatternApply);
+            bEnable = cList.Contains(CommandControl.Commands.ApplyPattern);
             Mapping_ApplyPattern.IsEnabled = bEnable;
 
             // MENU_IbCheck_1
-            bEnable = cList.Contains(CommandControl.Commands.IbCheck);
+            bEnable = cList.Contains(CommandControl.Commands.EditMapping);
 
             // MENU_SUSPEND_GRID_UPDATE_1
-            bEnable = cList.Contains(CommandControl.Commands.SuspendGridUpdates);
+            bEnable = cList.Contains(CommandControl.Commands.SuspendGridUpdate);
             this.SuspendGridUpdateBtn.IsEnabled = bEnable;
         }
 
@@ -1762,9 +1762,9 @@ namespace EMViewerTree
                         // differently on the labor and cost sheets.
                         switch (keyVal.Value.GetColorForSheet(workbookName))
                         {
-                            case DataFormatViewModel.CellColor.Blue:
-                                // Despite the Blue case name, this is an RGB green (0, 153, 0),
-                                // applied together with bold to the cell and its line total.
+                            case DataFormatViewModel.CellColor.Green:
+                                // An RGB green (0, 153, 0), applied together with bold to the
+                                // cell and its line total.
                                 Color clr = Color.FromArgb(0, 153, 0);
                                 tmp.Font.Color = clr;
                                 lineTotal.Font.Color = clr;
@@ -1773,12 +1773,12 @@ namespace EMViewerTree
                                 lineTotal.Font.Bold = true;
                                 break;
 
-                            case DataFormatViewModel.CellColor.Grey:
+                            case DataFormatViewModel.CellColor.Red:
                                 tmp.Font.ColorIndex = 2;
                                 lineTotal.Font.ColorIndex = 2;
                                 break;
 
-                            case DataFormatViewModel.CellColor.Orange:
+                            case DataFormatViewModel.CellColor.Yellow:
                                 tmp.Font.Color = Colors.Orange; // Orange 
                                 lineTotal.Font.Color = Colors.Orange;
                                 break;

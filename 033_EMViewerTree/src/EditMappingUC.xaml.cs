@@ -561,11 +561,11 @@ namespace EMViewerTree
 			
 			if (showWarning)
 			{
-				_mvm.CommonCommandControl.UpdateCommandState(CommandControl.Commands.MappingHasIssue);
+				_mvm.CommonCommandControl.UpdateCommandState(CommandControl.Commands.MappingValidationFailed);
 			}
 			else
 			{
-				_mvm.CommonCommandControl.UpdateCommandState(CommandControl.Commands.MappingHasNoIssue);
+				_mvm.CommonCommandControl.UpdateCommandState(CommandControl.Commands.MappingValidationSucceed);
 			}
 
 			_mvm.UpdateMenus();

@@ -1,4 +1,3 @@
-using EMViewerViewModel.Elements;
 using System.Windows;
 using System.Windows.Controls;
 

@@ -41,6 +41,23 @@ namespace Microsoft.Office.Interop.Excel
         public XlFileFormat DefaultSaveFormat { get; set; } = XlFileFormat.xlOpenXMLWorkbook;
         public CommandBars CommandBars { get { return _commandBars; } }
         public event AppEvents_WorkbookActivateEventHandler WorkbookActivate;
+        public event AppEvents_WorkbookBeforeCloseEventHandler WorkbookBeforeClose;
+        public event AppEvents_SheetChangeEventHandler SheetChange;
+
+        internal void Changed(XlWorksheet sheet, Range target)
+        {
+            try { SheetChange?.Invoke(sheet, target); }
+            catch (Exception) { }
+        }
+
+        // Raises WorkbookBeforeClose; true when a handler cancels the close. Excel ignores a handler's failure.
+        internal bool BeforeClose(XlWorkbook book)
+        {
+            bool cancel = false;
+            try { WorkbookBeforeClose?.Invoke(book, ref cancel); }
+            catch (Exception) { }
+            return cancel;
+        }
 
         public void Quit()
         {
@@ -143,13 +160,20 @@ namespace Microsoft.Office.Interop.Excel
             object ConflictResolution = null, object AddToMru = null, object TextCodepage = null, object TextVisualLayout = null, object Local = null)
         {
             string path = System.IO.Path.GetFullPath(Variant.IsMissing(Filename) ? FullName : (string)Filename);
-            File.WriteAllBytes(path, Package.GetAsByteArray());
+            byte[] bytes = Package.GetAsByteArray();
+            File.WriteAllBytes(path, bytes);
+            // EPPlus closes a package once it has written it: go on with the saved copy, as Excel does.
+            string active = _activeSheet == null ? null : _activeSheet.Name;
+            Package = new ExcelPackage(new MemoryStream(bytes));
+            _sheets.Clear();
+            _activeSheet = active == null ? null : Wrap(Package.Workbook.Worksheets[active]);
             FullName = path;
             Name = System.IO.Path.GetFileName(path);
         }
 
         public void Close(object SaveChanges = null, object Filename = null, object RouteWorkbook = null)
         {
+            if (_app.BeforeClose(this)) return;
             if (!Variant.IsMissing(SaveChanges) && Convert.ToBoolean(SaveChanges))
                 SaveAs(Variant.IsMissing(Filename) ? FullName : Filename);
             _app.Remove(this);
@@ -516,7 +540,14 @@ namespace Microsoft.Office.Interop.Excel
             return values;
         }
 
+        // Excel raises SheetChange after each write, the add-ins' own writes too.
         private void WriteAll(object value)
+        {
+            WriteCells(value);
+            _sheet.App.Changed(_sheet, this);
+        }
+
+        private void WriteCells(object value)
         {
             var values = value as Array;
             if (values != null && values.Rank == 2)

@@ -10,6 +10,8 @@ using Microsoft.Office.Core;
 namespace Microsoft.Office.Interop.Excel
 {
     public delegate void AppEvents_WorkbookActivateEventHandler(Workbook Wb);
+    public delegate void AppEvents_WorkbookBeforeCloseEventHandler(Workbook Wb, ref bool Cancel);
+    public delegate void AppEvents_SheetChangeEventHandler(object Sh, Range Target);
 
     public enum XlDirection { xlDown = -4121, xlToLeft = -4159, xlToRight = -4161, xlUp = -4162 }
     public enum XlSheetVisibility { xlSheetVisible = -1, xlSheetHidden = 0, xlSheetVeryHidden = 2 }
@@ -30,6 +32,8 @@ namespace Microsoft.Office.Interop.Excel
     public interface Application
     {
         event AppEvents_WorkbookActivateEventHandler WorkbookActivate;
+        event AppEvents_WorkbookBeforeCloseEventHandler WorkbookBeforeClose;
+        event AppEvents_SheetChangeEventHandler SheetChange;
         Workbooks Workbooks { get; }
         Workbook ActiveWorkbook { get; }
         dynamic ActiveSheet { get; }

@@ -32,7 +32,7 @@ internal partial class InflateDelegate : IDisposable
         // When HasObject comes back false, the found appropriation is added to the cache's
         // Appropriations list; when true, the list is left alone, so it gains the object only
         // once.
-        Appropriation Obj = m_Cache.FindAppropriation(code, IncludeActiveTables, ref HasObject);
+        Appropriation Obj = m_Cache.FindAppropriationByCode(code, IncludeActiveTables, ref HasObject);
         if (Obj != null)
         {
             if (!HasObject)
@@ -55,7 +55,7 @@ internal partial class InflateDelegate : IDisposable
 
         // term must point to a null-terminated 8-bit string; new string(sbyte*) decodes it with
         // the system's default ANSI code page.
-        Appropriation Obj = m_Cache.FindAppropriation(new string(term), IncludeActiveTables, ref HasObject);
+        Appropriation Obj = m_Cache.FindAppropriationByTerm(new string(term), IncludeActiveTables, ref HasObject);
         if (Obj != null)
         {
             if (!HasObject)
@@ -90,7 +90,7 @@ internal partial class InflateDelegate : IDisposable
     private unsafe double InflateTerm(sbyte* term, double value, short fromYear, short toYear, int method)
     {
         // The method int is cast to InflationMethodEnum without a range check.
-        return m_Cache.Inflate(new string(term), value, fromYear, toYear, (InflationMethodEnum)method);
+        return m_Cache.InflateByTerm(new string(term), value, fromYear, toYear, (InflationMethodEnum)method);
     }
 
     private delegate double CodeDelegate(int code, double value, short fromYear, short toYear, int method);
@@ -98,7 +98,7 @@ internal partial class InflateDelegate : IDisposable
 
     private double InflateCode(Int32 code, Double value, Int16 fromYear, Int16 toYear, Int32 method)
     {
-        return m_Cache.Inflate(code, value, fromYear, toYear, (InflationMethodEnum)method);
+        return m_Cache.InflateByCode(code, value, fromYear, toYear, (InflationMethodEnum)method);
     }
 
     protected virtual void Dispose([MarshalAs(UnmanagedType.I1)] bool disposing)

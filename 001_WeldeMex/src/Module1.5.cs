@@ -483,14 +483,6 @@ internal partial class Module1
 		return (TSection*)(*(long*)sections);
 	}
 
-	/// <summary>
-	/// The owner's first word points to the section array.
-	/// </summary>
-	internal static unsafe TSectionArray* GetSectionArray(FormulaRef* owner)
-	{
-		return (TSectionArray*)(*(long*)owner);
-	}
-
 	internal static unsafe void delete(void* pointer, void* place, ax.__clr_placement_new_t tag)
 	{
 	}

@@ -156,14 +156,6 @@ internal partial class Module1
         return (a & 1) != 0;
     }
 
-    internal static unsafe long GetTime(long* _Time) {
-        return _time64(_Time);
-    }
-
-    internal static unsafe long GetTimeStamp(long* _Time) {
-        return _time64(_Time);
-    }
-
     internal static unsafe TSessionFormat* GetSessionFormat(DrawingAnchor* a) {
         return *((TSessionFormat**)a);
     }
@@ -583,10 +575,6 @@ internal partial class Module1
 
     internal static unsafe TTagManager* GetTagManager(MergedRegion* a) {
         return *((TTagManager**)a);
-    }
-
-    internal static unsafe TItemManager* GetItemManager(RawRecordAr* a) {
-        return *((TItemManager**)a);
     }
 
     internal static unsafe std.TagIterator* CopyTagIterator(std.TagVector* a, std.TagIterator* b) {

@@ -6,7 +6,7 @@ using System.Runtime.ConstrainedExecution;
 using System.Runtime.InteropServices;
 using System.Security;
 using System.Threading;
-using f;
+using static f;
 using std;
 using WeldeMex.Aceit.AceEngine;
 
@@ -81,17 +81,6 @@ internal partial class Module1
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    internal static unsafe extern void delete(void* pointer, ulong size);
-
-
-    [DllImport("", CallingConvention=CallingConvention.Cdecl, EntryPoint="", ExactSpelling=false, SetLastError=true)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    internal static unsafe extern long _time64(long* time);
-
-
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    [SuppressUnmanagedCodeSecurity]
     internal static unsafe extern void DirectorDo(TActivityDirector* director, TActivityDirector.TAction* action);
 
 
@@ -106,7 +95,7 @@ internal partial class Module1
 
 
     [MethodImpl(MethodImplOptions.Unmanaged)]
-    [DllImport("", CallingConvention=CallingConvention.Cdecl, EntryPoint="", ExactSpelling=false, SetLastError=true)]
+    [DllImport("msvcrt", CallingConvention=CallingConvention.Cdecl, EntryPoint="_cexit", ExactSpelling=false, SetLastError=true)]
     [SuppressUnmanagedCodeSecurity]
     internal static extern void _cexit();
 
@@ -416,11 +405,6 @@ internal partial class Module1
     internal static unsafe void InitNodeFromList(zl* self)
     {
         *(void**)self = jou((rk*)self);
-    }
-
-    internal static unsafe long GetTime(long* _Time)
-    {
-        return _time64(_Time);
     }
 
     internal static unsafe long GetCurrentTime(long* _Time)

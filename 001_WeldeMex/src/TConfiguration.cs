@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 /// is declared.
 /// </summary>
 [StructLayout( LayoutKind.Sequential, Size = 376), NativeCppClass, UnsafeValueType]
-public struct TConfiguration
+public partial struct TConfiguration
 {
     private long m_Storage;
     [SpecialName]

@@ -7,6 +7,8 @@ using WeldeMex.Aceit.Util;
 using Excel = Microsoft.Office.Interop.Excel;
 using LaunchPadUtility;
 using System.Text.RegularExpressions;
+using AceitElement = LaunchPadUtility.WBSElement;
+using Convert = System.Convert;
 namespace AceitInt
 {
     /// <summary>
@@ -285,7 +287,7 @@ namespace AceitInt
             }
 
             // Indexed access is used here because rows can come back null, and those are skipped.
-            for (int i = 0; i < session.Estimate.Count; i++)
+            for (int i = 0; i <= session.Estimate.Count; i++)
             {
                 var row = session.Estimate[i];
                 if (row == null) { continue; }

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using WeldeMex.Aceit.AceFile;
+using WeldeMex.Aceit.AcesFile;
 using WeldeMex.Aceit.Util;
 
 namespace WeldeMex.Aceit.AceEngine

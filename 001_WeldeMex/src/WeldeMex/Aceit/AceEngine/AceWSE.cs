@@ -1,14 +1,11 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using Newtonsoft.Json;
 using System.Runtime.InteropServices;
 using System.Data.SqlClient;
 using System.Collections.ObjectModel;
 
-using static Aceit.Util.Com.Stringizer;
 
-using WeldeMex.Aceit.Managed.AceEngine;
 
 namespace WeldeMex.Aceit.AceEngine
 {

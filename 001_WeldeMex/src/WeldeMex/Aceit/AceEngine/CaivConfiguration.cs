@@ -161,7 +161,7 @@ namespace WeldeMex.Aceit.AceEngine
                 // Reads the int at offset 0 of the native options block directly rather than
                 // through a native getter. It matches what the setter wrote only while the year
                 // count is the first 4-byte field there.
-                int base1 = Convert.ToInt32(Marshal.PtrToStructure(this.m_Options, typeof(int)));
+                int base1 = System.Convert.ToInt32(Marshal.PtrToStructure(this.m_Options, typeof(int)));
                 GC.KeepAlive(this);
                 return base1;
             }

@@ -1,5 +1,5 @@
 using System;
-using WeldeMex.Aceit.AceFile;
+using WeldeMex.Aceit.AcesFile;
 using WeldeMex.Aceit.Util;
 
 namespace WeldeMex.Aceit.AceEngine

@@ -4,7 +4,7 @@ namespace WeldeMex.Aceit.AceEngine
 {
 	public partial class CaseInputs
 	{
-		public class Entry : IDisposable
+		public partial class Entry : IDisposable
 		{
 			private unsafe TCase.TEntry* m_Entry;
 

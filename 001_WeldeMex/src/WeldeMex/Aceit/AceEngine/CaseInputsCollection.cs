@@ -112,7 +112,7 @@ namespace WeldeMex.Aceit.AceEngine
         /// </summary>
         /// <param name="myArr"></param>
         /// <param name="index"></param>
-        public virtual void CopyTo(Array myArr, int index)
+        public virtual void CopyTo(System.Array myArr, int index)
         {
             // myArr must have room from index onward. With three cases and index 2, slots 2, 3 and
             // 4 are written. Nothing is checked first: SetValue throws on an out-of-range slot or

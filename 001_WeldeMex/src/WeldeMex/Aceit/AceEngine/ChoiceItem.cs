@@ -1,10 +1,10 @@
 using System;
 using System.Runtime.CompilerServices;
-using Aceit.Librarian;
-using Aceit.Licenser;
+using WeldeMex.Aceit.Librarian;
+using WeldeMex.Aceit.Licenser;
 using WeldeMex.Aceit.AceEngine;
-using Aceit.Packager;
-using Aceit.AcesFile;
+using WeldeMex.Aceit.Workspace;
+using WeldeMex.Aceit.AcesFile;
 
 namespace WeldeMex.Aceit.AceEngine
 {

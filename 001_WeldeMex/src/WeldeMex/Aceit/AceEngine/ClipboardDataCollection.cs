@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.ConstrainedExecution;
 using System.Runtime.InteropServices;
-using SheetEvents;
+using static SheetEvents;
 
 namespace WeldeMex.Aceit.AceEngine
 {

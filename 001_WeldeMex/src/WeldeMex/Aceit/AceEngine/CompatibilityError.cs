@@ -1,7 +1,7 @@
 using System;
 using System.ComponentModel;
 
-using AceItAceFile;
+using WeldeMex.Aceit.AcesFile;
 using WeldeMex.Aceit.Util.Wpf;
 
 namespace WeldeMex.Aceit.AceEngine {

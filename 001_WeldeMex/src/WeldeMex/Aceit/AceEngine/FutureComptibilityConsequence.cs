@@ -2,7 +2,7 @@ using System;
 using System.Xml;
 using WeldeMex.Aceit.Util;
 using WeldeMex.Aceit.Util.Wpf;
-using static WeldeMex.Aceit.Librarian.CompatibilityError;
+using static WeldeMex.Aceit.AceEngine.CompatibilityError;
 
 namespace WeldeMex.Aceit.AceEngine
 {
@@ -65,7 +65,7 @@ namespace WeldeMex.Aceit.AceEngine
                             // A failed parse leaves m_Severity null rather than storing the
                             // default level.
                             SeverityEnum level = 0;
-                            if (Enum.TryParse(node.InnerText, out level))
+                            if (System.Enum.TryParse(node.InnerText, out level))
                                 m_Severity = level;
                         }
                     }
@@ -77,7 +77,7 @@ namespace WeldeMex.Aceit.AceEngine
                         {
                             BlockingLevelEnum level = BlockingLevelEnum.None;
                             // An unrecognised value leaves the previous blocking level in place.
-                            if (Enum.TryParse(node.InnerText, out level))
+                            if (System.Enum.TryParse(node.InnerText, out level))
                                 m_BlockingLevel = level;
                         }
                     }

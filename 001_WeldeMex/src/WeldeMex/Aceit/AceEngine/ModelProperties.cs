@@ -50,6 +50,7 @@ namespace WeldeMex.Aceit.AceEngine
 
         public unsafe int FirstYear
         {
+            get { return Module1.TModelProperties_GetFirstYear(m_MPConfig); }
             set
             {
                 Module1.TModelProperties_SetFirstYear(m_MPConfig, value);
@@ -61,6 +62,7 @@ namespace WeldeMex.Aceit.AceEngine
 
         public unsafe int LastYear
         {
+            get { return Module1.TModelProperties_GetLastYear(m_MPConfig); }
             set
             {
                 Module1.TModelProperties_SetLastYear(m_MPConfig, value);

@@ -343,22 +343,22 @@ namespace WeldeMex.Aceit.AceEngine {
         /// <summary>
         /// Skew value for a left-skewed distribution
         /// </summary>
-        public static double LEFT_SKEW = TICEInflator.TICEInflator.TICEINFLATOR_LEFT_SKEW;
+        public static double LEFT_SKEW = TICEInflator.TICEINFLATOR_LEFT_SKEW;
 
         /// <summary>
         /// Skew value for a centered distribution
         /// </summary>
-        public static double CENTER_SKEW = TICEInflator.TICEInflator.TICEINFLATOR_CENTER_SKEW;
+        public static double CENTER_SKEW = TICEInflator.TICEINFLATOR_CENTER_SKEW;
 
         /// <summary>
         /// Skew value for a right-skewed distribution
         /// </summary>
-        public static double RIGHT_SKEW = TICEInflator.TICEInflator.TICEINFLATOR_RIGHT_SKEW;
+        public static double RIGHT_SKEW = TICEInflator.TICEINFLATOR_RIGHT_SKEW;
 
         /// <summary>
         /// Dbl Unknown
         /// </summary>
-        public static double UNASSIGNED = TICEInflator.TICEInflator.TICEINFLATOR_UNASSIGNED;
+        public static double UNASSIGNED = TICEInflator.TICEINFLATOR_UNASSIGNED;
 
 		/// <summary>
 		/// The underlying risk parameter pointer.
@@ -371,6 +371,7 @@ namespace WeldeMex.Aceit.AceEngine {
         /// Sets the kind of the parameter.
         /// </summary>
         public unsafe KindOfEnum Kind {
+            get { return (KindOfEnum)(int)TICEInflator.InflatorFFI.RiskParameterFFI.GetKind(m_RiskParameter); }
             set {
                 // The kind crosses to the native TKindOf by integer value, so KindOfEnum must keep
                 // the engine's numbering; because each member is defined as the previous plus
@@ -394,7 +395,7 @@ namespace WeldeMex.Aceit.AceEngine {
             get {
                 // This is GetValue with UNASSIGNED as the basis; the result is whatever the engine
                 // returns for that basis.
-                double ret = TICEInflator.InflatorFFI.RiskParameterFFI.GetValue(m_RiskParameter, TICEInflator.TICEInflator.TICEINFLATOR_UNASSIGNED);
+                double ret = TICEInflator.InflatorFFI.RiskParameterFFI.GetValue(m_RiskParameter, TICEInflator.TICEINFLATOR_UNASSIGNED);
                 GC.KeepAlive(this);
                 return ret;
             }

@@ -135,6 +135,7 @@ namespace WeldeMex.Aceit.AceEngine
     public Boolean IsLinked
     {
       get {return !m_IsPersonal;}
+      set {m_IsPersonal = !value;}
     }
 
     public virtual string Key

@@ -21,7 +21,7 @@ public partial class Tag : ChangeNotifyingBase, IDisposable {
 		if (disposing) {
 			olf();
 		} else {
-			base.Finalize();
+			// base.Finalize() runs after this destructor by itself.
 		}
 	}
 

@@ -32,7 +32,7 @@ public partial class TagManager : ChangeNotifyingHandle, IDisposable {
 		if (disposing) {
 			olh();
 		} else {
-			base.Finalize();
+			// base.Finalize() runs after this destructor by itself.
 		}
 	}
 

@@ -1,0 +1,549 @@
+// Stand-in for the native ACE engine (not in the tree; a whole cost engine is not rebuilt here).
+// It keeps an estimate's rows, columns and cells in memory, reads and saves them through 009's
+// AcesFile ("estimate.xml" in the session files), and keeps the undo and redo stacks. The native
+// blocks the wrappers hold (TItemManager*, TItem*, TModelProperties*, RawRecordAi*,
+// TSessionActivities*) are 8-byte slots holding a GCHandle to the managed object behind them.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Xml.Linq;
+using WeldeMex.Aceit.AcesFile;
+using AcesFile = WeldeMex.Aceit.AcesFile.AcesFile;
+
+internal static unsafe class EngineHandle
+{
+    /// <summary>A new 8-byte native slot holding a handle to Target.</summary>
+    public static void* Alloc(object Target)
+    {
+        void* slot = Marshal.AllocHGlobal(8).ToPointer();
+        *(IntPtr*)slot = GCHandle.ToIntPtr(GCHandle.Alloc(Target));
+        return slot;
+    }
+
+    public static T Get<T>(void* Slot) where T : class
+    {
+        return Slot == null ? null : GCHandle.FromIntPtr(*(IntPtr*)Slot).Target as T;
+    }
+}
+
+/// <summary>One row: its cells by column ID.</summary>
+internal sealed unsafe class EngineRow
+{
+    public readonly Dictionary<int, string> Cells = new Dictionary<int, string>();
+    private TItem* m_Slot;
+
+    public TItem* Slot
+    {
+        get
+        {
+            if (m_Slot == null)
+                m_Slot = (TItem*)EngineHandle.Alloc(this);
+            return m_Slot;
+        }
+    }
+
+    public string Get(int ColumnID)
+    {
+        return Cells.TryGetValue(ColumnID, out string value) ? value : string.Empty;
+    }
+}
+
+/// <summary>One column of the estimate.</summary>
+internal sealed class EngineColumn
+{
+    public int ID;
+    public string Title;
+    public string UniqueID;
+    public WeldeMex.Aceit.AceEngine.Column.Content Content;
+}
+
+/// <summary>The estimate: rows (one-based for the wrappers), columns and the year range.</summary>
+internal sealed unsafe class EngineEstimate
+{
+    public const string FileName = "estimate.xml";
+    public readonly List<EngineRow> Rows = new List<EngineRow>();
+    public readonly List<EngineColumn> Columns = new List<EngineColumn>();
+    public int FirstYear = DateTime.Today.Year;
+    public int LastYear = DateTime.Today.Year;
+    public void* Slot;
+
+    public EngineEstimate()
+    {
+        Slot = EngineHandle.Alloc(this);
+        foreach (var column in new[] {
+            Tuple.Create((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.ID, "ID"),
+            Tuple.Create((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.Name, "Name"),
+            Tuple.Create((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.TrueIndent, "Indent"),
+            Tuple.Create((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.UniqueID, "Unique ID"),
+            Tuple.Create(23, "Phasing Method"), Tuple.Create(24, "Equation / Throughput"),
+            Tuple.Create(25, "Fiscal Year"), Tuple.Create(26, "Units") })
+            Columns.Add(new EngineColumn { ID = column.Item1, Title = column.Item2, UniqueID = column.Item2 });
+    }
+
+    public EngineColumn FindColumn(string Title)
+    {
+        return Columns.FirstOrDefault(c => string.Equals(c.Title, Title, StringComparison.OrdinalIgnoreCase));
+    }
+
+    public EngineColumn AddColumn(string Title, string UniqueID, WeldeMex.Aceit.AceEngine.Column.Content Content)
+    {
+        if (FindColumn(Title) != null)
+            return null;
+        var column = new EngineColumn { ID = Columns.Max(c => c.ID) + 1, Title = Title, UniqueID = UniqueID, Content = Content };
+        Columns.Add(column);
+        return column;
+    }
+
+    public void Load(AcesFile File)
+    {
+        string xml = File.GetFileContent(FileName);
+        if (string.IsNullOrEmpty(xml))
+            return;
+        XElement root = XElement.Parse(xml);
+        FirstYear = (int)root.Attribute("FirstYear");
+        LastYear = (int)root.Attribute("LastYear");
+        Columns.Clear();
+        foreach (XElement c in root.Elements("Column"))
+            Columns.Add(new EngineColumn { ID = (int)c.Attribute("ID"), Title = (string)c.Attribute("Title"), UniqueID = (string)c.Attribute("UniqueID"),
+                Content = (WeldeMex.Aceit.AceEngine.Column.Content)Enum.Parse(typeof(WeldeMex.Aceit.AceEngine.Column.Content), (string)c.Attribute("Content")) });
+        Rows.Clear();
+        foreach (XElement r in root.Elements("Row"))
+        {
+            var row = new EngineRow();
+            foreach (XElement cell in r.Elements("Cell"))
+                row.Cells[(int)cell.Attribute("Column")] = cell.Value;
+            Rows.Add(row);
+        }
+    }
+
+    public bool Save(AcesFile File)
+    {
+        var root = new XElement("Estimate", new XAttribute("FirstYear", FirstYear), new XAttribute("LastYear", LastYear),
+            Columns.Select(c => new XElement("Column", new XAttribute("ID", c.ID), new XAttribute("Title", c.Title),
+                new XAttribute("UniqueID", c.UniqueID ?? string.Empty), new XAttribute("Content", c.Content))),
+            Rows.Select(r => new XElement("Row", r.Cells.Where(c => !string.IsNullOrEmpty(c.Value))
+                .Select(c => new XElement("Cell", new XAttribute("Column", c.Key), c.Value)))));
+        return File.WriteFileContent(FileName, root.ToString(), FileCategoryEnum.SessionFiles);
+    }
+
+    public bool Insert(int Position, int Count)
+    {
+        if (Position < 1 || Position > Rows.Count + 1 || Count < 1)
+            return false;
+        Rows.InsertRange(Position - 1, Enumerable.Range(0, Count).Select(i => new EngineRow()));
+        return true;
+    }
+
+    public bool Remove(int First, int Count)
+    {
+        if (First < 1 || Count < 1 || First + Count - 1 > Rows.Count)
+            return false;
+        Rows.RemoveRange(First - 1, Count);
+        return true;
+    }
+
+    /// <summary>Moves Count rows from First to stand before the row now at InsertionPoint.</summary>
+    public bool Move(int First, int Count, int InsertionPoint)
+    {
+        if (First < 1 || Count < 1 || First + Count - 1 > Rows.Count || InsertionPoint < 1 || InsertionPoint > Rows.Count + 1)
+            return false;
+        if (InsertionPoint >= First && InsertionPoint <= First + Count)
+            return true;
+        List<EngineRow> block = Rows.GetRange(First - 1, Count);
+        Rows.RemoveRange(First - 1, Count);
+        Rows.InsertRange(InsertionPoint > First ? InsertionPoint - 1 - Count : InsertionPoint - 1, block);
+        return true;
+    }
+}
+
+/// <summary>The undo and redo stacks behind TSessionActivities.</summary>
+internal sealed unsafe class EngineActivities
+{
+    public readonly Stack<IntPtr> Undo = new Stack<IntPtr>();
+    public readonly Stack<IntPtr> Redo = new Stack<IntPtr>();
+    public readonly List<WeldeMex.Aceit.AceEngine.IListener> Listeners = new List<WeldeMex.Aceit.AceEngine.IListener>();
+}
+
+public unsafe partial struct TSessionActivities
+{
+    private EngineActivities Activities
+    {
+        get
+        {
+            fixed (TSessionActivities* self = &this)
+                return EngineHandle.Get<EngineActivities>(self);
+        }
+    }
+
+    public bool UndoStackEmpty() { return Activities.Undo.Count == 0; }
+    public bool RedoStackEmpty() { return Activities.Redo.Count == 0; }
+    public bool HasUndo() { return !UndoStackEmpty(); }
+    public bool HasRedo() { return !RedoStackEmpty(); }
+
+    public TActivityDirector.TAction* PeekUndoStack(bool Remove)
+    {
+        return (TActivityDirector.TAction*)(Remove ? Activities.Undo.Pop() : Activities.Undo.Peek());
+    }
+
+    public TActivityDirector.TAction* PeekRedoStack(bool Remove)
+    {
+        return (TActivityDirector.TAction*)(Remove ? Activities.Redo.Pop() : Activities.Redo.Peek());
+    }
+
+    public void ClearUndoStack() { Activities.Undo.Clear(); }
+    public void ClearRedoStack() { Activities.Redo.Clear(); }
+    public void Register(WeldeMex.Aceit.AceEngine.IListener Listener) { Activities.Listeners.Add(Listener); }
+    public void Unregister(WeldeMex.Aceit.AceEngine.IListener Listener) { Activities.Listeners.Remove(Listener); }
+}
+
+public unsafe partial struct TConfiguration
+{
+    public void PercCmplStartFromZero(bool Value) { throw new NotSupportedException(); }
+    public void PercCmplStartToHundred(bool Value) { throw new NotSupportedException(); }
+}
+
+[StructLayout(LayoutKind.Sequential, Size = 8)]
+public partial struct TMilestoneDates
+{
+    private long m_Storage;
+}
+
+internal unsafe partial class Module1
+{
+    /// <summary>The characters besides letters and digits that names may hold.</summary>
+    internal static sbyte* hpu = (sbyte*)Marshal.StringToHGlobalAnsi("_").ToPointer();
+
+    internal static int isalnum(byte Character)
+    {
+        return Character < 128 && char.IsLetterOrDigit((char)Character) ? 1 : 0;
+    }
+
+    internal static sbyte* strchr(sbyte* Text, sbyte Character)
+    {
+        for (; *Text != 0; Text++)
+            if (*Text == Character)
+                return Text;
+        return null;
+    }
+
+    /// <summary>Rayleigh's curve is the Weibull curve of shape 2.</summary>
+    internal static double RayleighWeibullShape = 2.0;
+
+    /// <summary>
+    /// The share spent by Fraction (0 to 1) of the span on a Weibull curve of this shape, scaled
+    /// so that FinishPercentSpent percent is spent at the end of the span.
+    /// </summary>
+    internal static double GetWeibullCumulativePercent(double Shape, double FinishPercentSpent, double Fraction)
+    {
+        return 1.0 - Math.Pow(1.0 - FinishPercentSpent / 100.0, Math.Pow(Math.Max(Fraction, 0.0), Shape));
+    }
+
+    /// <summary>The regularized incomplete beta function I_x(A, B), x held to 0..1.</summary>
+    internal static double CumulativeBeta(double A, double B, double X)
+    {
+        return MathNet.Numerics.SpecialFunctions.BetaRegularized(A, B, Math.Min(Math.Max(X, 0.0), 1.0));
+    }
+
+    internal static int ItemCountLocal(TItemManager* Items) { return EngineHandle.Get<EngineEstimate>(Items).Rows.Count; }
+    internal static int LastItemNumberLocal(TItemManager* Items) { return ItemCountLocal(Items); }
+
+    internal static TItem* ItemLocal(TItemManager* Items, int Position)
+    {
+        List<EngineRow> rows = EngineHandle.Get<EngineEstimate>(Items).Rows;
+        return Position >= 1 && Position <= rows.Count ? rows[Position - 1].Slot : null;
+    }
+
+    internal static bool RemoveAtLocal(TItemManager* Items, int First, int Count) { return EngineHandle.Get<EngineEstimate>(Items).Remove(First, Count); }
+    internal static int TModelProperties_GetFirstYear(TModelProperties* Properties) { return EngineHandle.Get<EngineEstimate>(Properties).FirstYear; }
+    internal static int TModelProperties_GetLastYear(TModelProperties* Properties) { return EngineHandle.Get<EngineEstimate>(Properties).LastYear; }
+    internal static void TModelProperties_SetFirstYear(TModelProperties* Properties, int Year) { EngineHandle.Get<EngineEstimate>(Properties).FirstYear = Year; }
+    internal static void TModelProperties_SetLastYear(TModelProperties* Properties, int Year) { EngineHandle.Get<EngineEstimate>(Properties).LastYear = Year; }
+}
+
+namespace WeldeMex.Aceit.AceEngine
+{
+    public partial class Session
+    {
+        private static readonly AcesLibrary s_Library = new AcesLibrary();
+        private global::WeldeMex.Aceit.AcesFile.AcesFile m_File;
+        private string m_FilePath;
+
+        public WeldeMex.Aceit.Workspace.Packager Packager { get; set; }
+
+        public WeldeMex.Aceit.Librarian.AceitLibrarian Librarian { get; set; }
+
+        /// <summary>Opens an estimate file; a file that does not exist yet starts an empty estimate.</summary>
+        public unsafe AceError.Code Open(string FilePath)
+        {
+            if (string.IsNullOrEmpty(FilePath))
+                return AceError.Code.InvalidFilePath;
+            try
+            {
+                m_File = s_Library.Open(FilePath, string.Empty);
+            }
+            catch (Exception)
+            {
+                return AceError.Code.CannotOpenSession;
+            }
+            if (m_File == null)
+                return AceError.Code.CannotOpenSession;
+            m_FilePath = FilePath;
+            var estimate = new EngineEstimate();
+            estimate.Load(m_File);
+            Estimate = new Estimate(estimate);
+            return AceError.Code.NoError;
+        }
+
+        public AceError.Code SaveAs(string FilePath)
+        {
+            if (m_File == null || string.IsNullOrEmpty(FilePath))
+                return AceError.Code.InvalidFilePath;
+            if (!Estimate.Engine.Save(m_File) || !m_File.SaveAs(FilePath))
+                return AceError.Code.CannotSaveSession;
+            return AceError.Code.NoError;
+        }
+
+        public void Close()
+        {
+            Close(false);
+        }
+
+        /// <summary>Closes the file; its unsaved changes are dropped.</summary>
+        public void Close(bool Discard)
+        {
+            if (m_File != null)
+                s_Library.Close(m_FilePath);
+            m_File = null;
+            Estimate = null;
+        }
+    }
+
+    public partial class Estimate
+    {
+        internal readonly EngineEstimate Engine;
+
+        internal unsafe Estimate(EngineEstimate Engine)
+        {
+            this.Engine = Engine;
+            SetItems((TItemManager*)Engine.Slot);
+            Properties = new ModelProperties((TModelProperties*)Engine.Slot);
+            Columns = new ColumnCollection((RawRecordAi*)Engine.Slot);
+        }
+
+        public ColumnCollection Columns { get; private set; }
+    }
+
+    public partial class ModelProperties
+    {
+        internal unsafe ModelProperties(TModelProperties* Properties)
+        {
+            m_MPConfig = Properties;
+        }
+    }
+
+    public partial class Column
+    {
+        internal readonly EngineColumn Engine;
+
+        internal Column(EngineColumn Engine)
+        {
+            this.Engine = Engine;
+        }
+
+        public int ID { get { return Engine.ID; } }
+
+        public string Title { get { return Engine.Title; } }
+    }
+
+    public partial class ColumnCollection
+    {
+        internal unsafe ColumnCollection(RawRecordAi* Estimate)
+        {
+            m_InternalRef = Estimate;
+        }
+
+        private unsafe EngineEstimate Engine { get { return EngineHandle.Get<EngineEstimate>(m_InternalRef); } }
+
+        /// <summary>The ID of the column with this title, or 0 when there is none.</summary>
+        public int GetColumnID(string Title)
+        {
+            EngineColumn column = Engine.FindColumn(Title);
+            return column == null ? 0 : column.ID;
+        }
+
+        /// <summary>Adds a column; null when one of that title exists already.</summary>
+        public Column Add(string Title, string UniqueID, Column.Content Content)
+        {
+            EngineColumn column = Engine.AddColumn(Title, UniqueID, Content);
+            return column == null ? null : new Column(column);
+        }
+
+        public IEnumerator<Column> GetEnumerator()
+        {
+            return Engine.Columns.Select(c => new Column(c)).ToList().GetEnumerator();
+        }
+
+        IEnumerator<Column> IEnumerable<Column>.GetEnumerator() { return GetEnumerator(); }
+
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+    }
+
+    public partial class Row
+    {
+        public enum AttributeID { ID = 1, Name = 2, TrueIndent = 3, UniqueID = 22 }
+
+        public unsafe Row(Row Source)
+        {
+            m_Item = Source.m_Item;
+        }
+
+        private unsafe EngineRow Engine { get { return EngineHandle.Get<EngineRow>(m_Item); } }
+
+        public string GetAttribute(int ColumnID)
+        {
+            return Engine.Get(ColumnID);
+        }
+
+        /// <summary>Sets a cell; false when the text is already there.</summary>
+        public bool SetAttribute(int ColumnID, string Text)
+        {
+            if (Engine.Get(ColumnID) == (Text ?? string.Empty))
+                return false;
+            Engine.Cells[ColumnID] = Text ?? string.Empty;
+            return true;
+        }
+    }
+
+    public partial class Model
+    {
+        internal unsafe void SetItems(TItemManager* Items)
+        {
+            m_Items = Items;
+        }
+
+        public unsafe bool InsertAt(int InsertionPoint, int NumItemsToAdd, AceAction ParentAction)
+        {
+            return EngineHandle.Get<EngineEstimate>(m_Items).Insert(InsertionPoint, NumItemsToAdd);
+        }
+
+        /// <summary>Inserts Count rows above (or below) InsertionPoint and returns the first.</summary>
+        public Row InsertNew(int InsertionPoint, int Count, bool Above, AceAction ParentAction)
+        {
+            int position = Above ? InsertionPoint : InsertionPoint + 1;
+            return InsertAt(position, Count, ParentAction) ? this[position] : null;
+        }
+
+        public unsafe bool MoveAt(int FirstItemPosition, int NumItems, int InsertionPoint, AceAction ParentAction)
+        {
+            return EngineHandle.Get<EngineEstimate>(m_Items).Move(FirstItemPosition, NumItems, InsertionPoint);
+        }
+
+        IEnumerator IEnumerable.GetEnumerator()
+        {
+            for (int i = 1; i <= Count; i++)
+                yield return this[i];
+        }
+
+        public List<string> GetColumnContent(int ColRef, int FirstRow, int LastRow, bool SkipComments)
+        {
+            var content = new List<string>();
+            for (int i = FirstRow; i <= LastRow; i++)
+                content.Add(this[i].GetAttribute(ColRef));
+            return content;
+        }
+    }
+
+    public partial class FindReplacer
+    {
+        public List<FindResult> Find(string FindText, int FirstRow, int LastRow)
+        {
+            m_FindText = FindText;
+            m_FindResults = new List<FindResult>();
+            Estimate estimate = m_Session.Estimate;
+            for (int i = FirstRow; i <= LastRow; i++)
+            {
+                Row row = estimate[i];
+                foreach (Column column in estimate.Columns)
+                {
+                    string content = row.GetAttribute(column.ID);
+                    int count = CountMatchesInString(content, FindText);
+                    if (count > 0)
+                        m_FindResults.Add(new FindResult(i, column.ID, column.Title, content, count));
+                }
+            }
+            return m_FindResults;
+        }
+
+        /// <summary>Replaces every match found in the rows and returns where it replaced.</summary>
+        public List<FindResult> Replace(string FindText, string ReplaceText, int FirstRow, int LastRow)
+        {
+            m_ReplaceText = ReplaceText;
+            List<FindResult> results = Find(FindText, FirstRow, LastRow);
+            foreach (FindResult result in results)
+            {
+                string content = result.Content;
+                var text = new System.Text.StringBuilder();
+                int index = 0;
+                while (index < content.Length)
+                {
+                    bool match = string.Compare(content, index, FindText, 0, FindText.Length, m_MatchCase ? StringComparison.Ordinal : StringComparison.OrdinalIgnoreCase) == 0
+                        && (!m_MatchWholeWord || IsWholeWordMatched(content, index, FindText));
+                    text.Append(match ? ReplaceText : content[index].ToString());
+                    index += match ? FindText.Length : 1;
+                }
+                m_Session.Estimate[result.RowIndex].SetAttribute(result.ColumnID, text.ToString());
+            }
+            return results;
+        }
+    }
+
+    public partial class ActivityDirector
+    {
+        public AceAction GetCurrentDelegateAction(string DelegateName)
+        {
+            throw new NotSupportedException();
+        }
+    }
+
+    public partial class CaseInputsCollection
+    {
+        public CaseInputs Add(CaseInputs CaseToAdd, int ID)
+        {
+            throw new NotSupportedException();
+        }
+    }
+
+    /// <summary>The engine's random numbers for distribution seeds.</summary>
+    internal static class NativeMethods
+    {
+        private static readonly Random s_Random = new Random();
+
+        public static int RandomSeed() { return s_Random.Next(); }
+
+        public static double RandomUnit(int Seed) { return new Random(Seed).NextDouble(); }
+    }
+
+    public partial class RiskCDF
+    {
+        public unsafe RiskCDF(TRiskCDFSpec* Spec, bool IsPersonal)
+        {
+            m_Spec = Spec;
+            m_IsPersonal = IsPersonal;
+        }
+    }
+
+    public partial class RiskCDFEntry
+    {
+        public RiskCDFEntry(double NewConf, double NewMultiplier, double NewValue)
+        {
+            throw new NotSupportedException();
+        }
+    }
+
+    public partial class ModelProperties
+    {
+        public string Currency { get { throw new NotSupportedException(); } }
+    }
+}

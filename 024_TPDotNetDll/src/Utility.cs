@@ -30,6 +30,8 @@ namespace TPDotNetDll
             {
                 windowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
             }
+            // The shell looks for fileName in directory first; Mono's shell start looks only in the current one.
+            if (File.Exists(Path.Combine(directory, fileName))) fileName = Path.Combine(directory, fileName);
 
             var process = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(fileName, argList)
             {

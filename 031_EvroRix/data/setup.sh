@@ -12,4 +12,7 @@ for db in CatalogCache Cache; do
   rm -f "$appdata/TruePlanning_0_0/$db/$db"
   sqlite3 "$appdata/TruePlanning_0_0/$db/$db" < "$here/ReferenceData.sql"
 done
+# The cost tool's data-set cache (DataSetCache/DataSet), with no data set yet: Save Data Set reads its tags.
+mkdir -p "$appdata/TruePlanning_16_4/DataSetCache"
+sqlite3 "$appdata/TruePlanning_16_4/DataSetCache/DataSet" "CREATE TABLE IF NOT EXISTS DataSet (DataSetId TEXT PRIMARY KEY, Name TEXT NOT NULL UNIQUE, Description TEXT, Tags TEXT, DatabaseType TEXT, ConnectionString TEXT NOT NULL, TimeStamp TEXT);"
 csharp -e "foreach (var v in new[] { \"16_4\", \"0_0\" }) foreach (var k in new[] { @\"Software\\PRICE Systems\\TruePlanning_\" + v, @\"Software\\TorsaNo\\TruePlanning_\" + v }) { var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(k); key.SetValue(\"AppDataPath\", \"$appdata\"); key.SetValue(\"DataSetsDirectory\", \"$appdata/DataSets\"); key.Close(); }"

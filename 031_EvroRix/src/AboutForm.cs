@@ -145,7 +145,7 @@ namespace EvroRix
                 // run the license client tool to show the license details
                 ProcessStartInfo startInfo = new ProcessStartInfo
                 {
-                    FileName = "LicenseClientTool.exe",
+                    FileName = System.IO.Path.Combine(ApplicationInfo.InstallDir, "LicenseClientTool.exe"),
                     Arguments = "-d",
                     CreateNoWindow = false,
                     UseShellExecute = true,

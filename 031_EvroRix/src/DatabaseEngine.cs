@@ -34,7 +34,7 @@ namespace EvroRix
         {
             // The shared dataset database always lives under the cache path, whatever file is
             // being deleted.
-            var dataSetDBFilePath = GlobalDefinitions.GetEvroRixDataSetCachePath() + "\\" + Globals.DATABASE_NAME_DATASET;
+            var dataSetDBFilePath = Path.Combine(GlobalDefinitions.GetEvroRixDataSetCachePath(), Globals.DATABASE_NAME_DATASET);
             var dataSetDBConnectionString = CreateConnectionString(dataSetDBFilePath);
             ConnectDatabase(Globals.MAIN_DATASETID, dataSetDBConnectionString);
 

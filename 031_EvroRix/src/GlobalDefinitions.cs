@@ -4312,17 +4312,17 @@ namespace EvroRix
 
         public static string GetApplicationInAppDataPath()
         {
-            return GetAppDataPath() + "\\" + ApplicationSpace.ApplicationInfo.GetTruePlanningName();
+            return Path.Combine(GetAppDataPath(), ApplicationSpace.ApplicationInfo.GetTruePlanningName());
         }
 
         public static string GetEvroRixDataSetCachePath()
         {
-            return GetApplicationInAppDataPath() + "\\DataSetCache";
+            return Path.Combine(GetApplicationInAppDataPath(), "DataSetCache");
         }
 
         public static string GetEvroRixDataSetsPath()
         {
-            return GetApplicationInAppDataPath() + "\\DataSets";
+            return Path.Combine(GetApplicationInAppDataPath(), "DataSets");
         }
 
         public static string GetTruePlanningInstallDirPath()

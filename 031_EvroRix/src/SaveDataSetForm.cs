@@ -314,7 +314,7 @@ namespace EvroRix
 
             // The main data set database is opened only long enough to read its DataSet table and
             // then disconnected, so no connection stays open while the dialog is showing.
-            string mainDataSetPath = GlobalDefinitions.GetEvroRixDataSetCachePath() + "\\" + Globals.DATABASE_NAME_DATASET;
+            string mainDataSetPath = Path.Combine(GlobalDefinitions.GetEvroRixDataSetCachePath(), Globals.DATABASE_NAME_DATASET);
             string mainDataSetConnectionString = ApplicationSpace.Workspace.DatabaseEngine.CreateConnectionString(mainDataSetPath);
             ApplicationSpace.Workspace.DatabaseEngine.ConnectDatabase(Globals.MAIN_DATASETID, mainDataSetConnectionString);
             DataTable mainDataSetDBInfo = ApplicationSpace.Workspace.DatabaseEngine.GetTableData(Globals.MAIN_DATASETID, "DataSet", "Select * FROM DataSet", null, int.MinValue);

@@ -4434,7 +4434,7 @@ namespace EvroRix
             if (addToTruePlanningDB)
             {
                 string tpInstallDir = GlobalDefinitions.GetTruePlanningInstallDirPath();
-                string tpToolPath = tpInstallDir + @"\TPTool.exe";
+                string tpToolPath = System.IO.Path.Combine(tpInstallDir, "TPTool.exe");
 
                 if (string.IsNullOrEmpty(tpInstallDir))
                 {
@@ -4451,7 +4451,7 @@ namespace EvroRix
                 windowStyle = ProcessWindowStyle.Hidden;
                 string cmdArg = "AddDataSet -f \"" + dataSetDBInfo.FullPath + "\"";
 
-                startInfo = new ProcessStartInfo("TPTool.exe", cmdArg)
+                startInfo = new ProcessStartInfo(tpToolPath, cmdArg)
                 {
                     CreateNoWindow = false,
                     UseShellExecute = true,

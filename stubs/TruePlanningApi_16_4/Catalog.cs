@@ -149,4 +149,48 @@ namespace TruePlanningApi_16_4
         public void ClearData() => _cleared = true;
         public void ClearDataButKeepThisGrid(string gridName) => _cleared = !_grids.Any(g => GetGridName(_grids.IndexOf(g)) == gridName);
     }
+
+    /// <summary>
+    /// The input differences of a project: one cell holding {"inputDiffData": [...]}, a row per cost
+    /// object that has inputs off its definition's defaults (costObjectName, costObjectType, category,
+    /// notes) followed by a row per such input (inputName, defaultValue, defaultUnits, value, units).
+    /// </summary>
+    public class InputDiffDataSet : DataSet
+    {
+        readonly string _json;
+
+        public InputDiffDataSet(ProjectClass project)
+        {
+            var rows = new List<Dictionary<string, string>>();
+            foreach (CostObjectClass co in project.AllCostObjects)
+            {
+                XElement def = CatalogDataSet.Catalog.Elements("CostObjectDefinition").FirstOrDefault(d => (string)d.Attribute("Name") == co.DefinitionName);
+                var changed = co.Element.Elements("Input").Select(i => new { Input = i, Def = def?.Elements("Input").FirstOrDefault(d => (string)d.Attribute("Name") == (string)i.Attribute("Name")) })
+                    .Where(x => x.Def == null || (string)x.Def.Attribute("DefaultValue") != (string)x.Input.Attribute("Value") || ((string)x.Def.Attribute("Units") ?? "") != ((string)x.Input.Attribute("Unit") ?? "")).ToList();
+                if (changed.Count == 0) continue;
+                rows.Add(new Dictionary<string, string> { ["costObjectName"] = co.Name, ["costObjectType"] = co.DefinitionName, ["category"] = "Cost Object", ["notes"] = co.Note });
+                rows.AddRange(changed.Select(x => new Dictionary<string, string>
+                {
+                    ["costObjectType"] = "", ["inputName"] = (string)x.Input.Attribute("Name"), ["defaultValue"] = (string)x.Def?.Attribute("DefaultValue") ?? "",
+                    ["defaultUnits"] = (string)x.Def?.Attribute("Units") ?? "", ["value"] = (string)x.Input.Attribute("Value") ?? "", ["units"] = (string)x.Input.Attribute("Unit") ?? "",
+                    ["category"] = x.Def == null ? "Added" : "Changed", ["notes"] = (string)x.Input.Attribute("Note") ?? ""
+                }));
+            }
+            _json = new System.Web.Script.Serialization.JavaScriptSerializer().Serialize(new Dictionary<string, object> { ["inputDiffData"] = rows });
+        }
+
+        public int GetDataGridCount() => 1;
+        public int GetRowCount(int gridIndex) => 1;
+        public int GetColumnCount(int gridIndex) => 1;
+        public string GetGridName(int gridIndex) => "InputDiff";
+        public Array GetGrid(int gridIndex) => new object[,] { { 0, 0, _json } };
+        public Array GetColumnDescriptor(int gridIndex) => new object[,] { { "InputDiff" } };
+        public Array GetRowDescriptor(int gridIndex) => new object[,] { { "", "", 0 } };
+        public Value GetValue(int gridIndex, int rowIndex, int columnIndex) => new ValueClass(_json);
+        public void SetString(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, string pVal) => throw new COMException("Read only");
+        public void SetValue(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, Value pVal) => throw new COMException("Read only");
+        public void SetGrid(int gridIndex, GridOptions GridOptions, Array pVal) => throw new COMException("Read only");
+        public void ClearData() { }
+        public void ClearDataButKeepThisGrid(string gridName) { }
+    }
 }

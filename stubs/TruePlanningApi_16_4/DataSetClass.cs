@@ -14,7 +14,7 @@ namespace TruePlanningApi_16_4
     /// row per cost object with its inputs as columns. The "ColumnInfo" list (names joined by ";") picks
     /// the columns. A cell is the row element's attribute of the column's name without spaces, else the
     /// value of the cost object's input or metric of that name, else the cost object's attribute; "Row",
-    /// "Indent", "Full Path", "Item Name", "IOType" and "CostOject Row" are worked out.
+    /// "Indent", "Cost Object Name" (the definition), "Full Path", "Item Name", "IOType" and "CostOject Row" are worked out.
     /// </summary>
     public class DataSetClass : DataSet
     {
@@ -123,6 +123,7 @@ namespace TruePlanningApi_16_4
             {
                 case "Row": return row + 1;
                 case "Indent": return co.Level;
+                case "Cost Object Name": return co.DefinitionName;
                 case "Full Path": return co.Path;
                 case "Item Name": return (string)_rows[row].Attribute("Name");
                 case "IOType": return _rows[row].Name == "Metric" ? 1 : 0;

@@ -94,6 +94,14 @@ namespace TruePlanningApi_16_4
         {
             var options = (GridOptionsClass)GridOptions;
             if (options.GetFeatureValue("GridName") == null) options.SetFeatureValue("GridName", options.GridType);
+            // The input and metric engines' default columns: the PBS (for inputs with the worksheet columns and
+            // the start date), then every input or metric of the project.
+            ProjectClass project = OpenProjects.FirstOrDefault(p => p.Id == options.GetFeatureValue("ProjectToken"));
+            string child = options.GridType == "CProjectElementInputDataEngine" ? "Input" : options.GridType == "CProjectElementMetricDataEngine" ? "Metric" : null;
+            if (project == null || child == null) return;
+            var columns = new List<string> { "Indent", "Row", "Name", "Cost Object Name" };
+            if (child == "Input") columns.AddRange(new[] { "WorksheetSetName", "SkipRun", "LinkPath", "Start Date" });
+            options.SetFeatureList("ColumnInfo", string.Join(";", columns.Union(project.AllCostObjects.SelectMany(c => c.Element.Elements(child)).Select(e => (string)e.Attribute("Name")))));
         }
 
         public DataSet GetDataSet(GridOptions GridOptions)
@@ -105,6 +113,7 @@ namespace TruePlanningApi_16_4
             ProjectClass project = OpenProjects.FirstOrDefault(p => p.Id == token);
             if (project == null) throw new COMException("No open project has the token " + token);
             if (options.GridType == "CProjectResourceMonthlyDataEngine") return new ResourceMonthlyDataSet(project, options);
+            if (options.GridType == "CProjectElementInputDiffDataEngine") return new InputDiffDataSet(project);
             return new DataSetClass(project, options);
         }
 

@@ -3,6 +3,8 @@ using System.Data.SQLite;
 using System.IO;
 using EvroRix;
 using Microsoft.Win32;
+using ValvoVex.Engine.SQLite;
+using ValvoVex.Model;
 using Xunit;
 
 // The program keeps its state in ApplicationSpace's static members, so the tests run one at a time.
@@ -49,6 +51,13 @@ namespace EvroRix.Tests
                     using (var command = new SQLiteCommand(script, connection)) command.ExecuteNonQuery();
                 }
             }
+            // The cost tool's data-set cache, with no data set yet, built as 019's callers build it.
+            string dataSetCache = Path.Combine(AppData, "TruePlanning_16_4", "DataSetCache");
+            Directory.CreateDirectory(dataSetCache);
+            var engine = new SQLiteDBEngine();
+            engine.CreateDatabase(Globals.MAIN_DATASETID, Path.Combine(dataSetCache, Globals.DATABASE_NAME_DATASET));
+            engine.CreateTable(Globals.MAIN_DATASETID, Globals.CreateDataSetTableStructure(), Globals.CreateDataSetDBTableColDefs(), false);
+            engine.DisconnectAllDatabases();
             Assert.True(new ApplicationSpace(GlobalDefinitions.ApplicationOwner.EvroRixFixture).Initialize(new string[0]));
         }
 

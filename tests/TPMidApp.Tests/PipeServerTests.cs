@@ -41,7 +41,7 @@ namespace TPMidApp.Tests
 
             Assert.Equal("", client.OpenProject(project, reg, TPVersion));
             List<TPTuple> inputs = client.GetInputData(project, reg, TPVersion)[0];
-            Assert.Contains(inputs, t => t.Row == 1 && t.Column == 2 && t.Value.ToString() == "10");
+            Assert.Contains(inputs, t => t.Row == 1 && t.Column == 8 && t.Value.ToString() == "10");
             // Column 0 of the ColumnInfo list "Weight" on the second cost object's row.
             string status = client.UpdateProjectData(reg, new List<TPTuple> { new TPTuple { Row = 1, Column = 0, Value = "25" } }, project + ";Weight", TPVersion);
             Assert.Contains("Success", status);

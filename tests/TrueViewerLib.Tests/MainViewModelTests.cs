@@ -133,6 +133,21 @@ namespace TrueViewerLib.Tests
         }
 
         [Fact]
+        public void FindingsFileOnSearchCriteriaKeepsTheFoundSubtreeUnderItsHeaders()
+        {
+            ImportAndSearch("Antenna");
+            string output = Path.Combine(dir, "findings.xlsx");
+            vm.BuildFindingsFile(output, true);
+            Assert.Equal("Findings file " + output + " created", eng.WaitForTask());
+
+            object[,] cells = Sheet(output, "Cost Objects");
+            Assert.Equal(2, cells.GetLength(0));
+            var antenna = Enumerable.Range(0, cells.GetLength(1)).ToDictionary(c => (string)cells[0, c], c => Convert.ToString(cells[1, c]));
+            Assert.Equal(new[] { "2", "Antenna", "Hardware", "120", "900" },
+                new[] { "Level", "Name", "Definition Name", "Weight (Number;;Input)", "Estimated Cost (Number;;Metric)" }.Select(h => antenna[h]));
+        }
+
+        [Fact]
         public void FindingsFromTemplateKeepsTheSearchedRowsAndTemplateColumns()
         {
             ImportAndSearch("Antenna");

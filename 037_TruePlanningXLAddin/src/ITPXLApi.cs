@@ -3,15 +3,7 @@ using System.Runtime.InteropServices;
 using TruePlanningXLAddin.DAL;
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
-using TruePlanningXLDomain.Interfaces;
-using TruePlanningXLDomain.Modules.BackEnd;
-using TruePlanningXLDomain.Modules.Common;
-using TruePlanningXLDomain.Modules.FrontEnd.Disconnected;
-using TruePlanningXLDomain.Modules.FrontEnd.Interfaces;
-using TruePlanningXLDomain.Modules.FrontEnd.SelfContained;
-using TruePlanningXLDomain.Modules.FrontEnd.Selection;
 using TruePlanningXLVM;
-using TruePlanningXLVM.Interfaces;
 using WinForms = System.Windows.Forms;
 
 using Application = Microsoft.Office.Interop.Excel.Application;

@@ -143,7 +143,7 @@ namespace TruePlanningXLAddin
         public string[] LookUpValueInputValues(string sheetName, int row, int col)
         {
             myVM.SetIsAPI(!displayErrorMsgs);
-            (String[] input, String[] values) results = myVM.LookUpValueInputInfo(Globals.ThisAddIn.Application.ActiveWorkbook.Name, sheetName, row,col);
+            var results = myVM.LookUpValueInputInfo(Globals.ThisAddIn.Application.ActiveWorkbook.Name, sheetName, row,col);
             myVM.SetIsAPI(false);
             // This runs the same lookup as LookUpValueInputInfo but returns only the values half
             // of the pair. A script that wants both halves pays for two lookups.
@@ -153,7 +153,7 @@ namespace TruePlanningXLAddin
         public string[] LookUpValueInputInfo(string sheetName, int row, int col)
         {
             myVM.SetIsAPI(!displayErrorMsgs);
-            (String[] input, String[] values) results = myVM.LookUpValueInputInfo(Globals.ThisAddIn.Application.ActiveWorkbook.Name, sheetName, row, col);
+            var results = myVM.LookUpValueInputInfo(Globals.ThisAddIn.Application.ActiveWorkbook.Name, sheetName, row, col);
             myVM.SetIsAPI(false);
             // This returns only the input half of the lookup pair; LookUpValueInputValues returns
             // the other half.

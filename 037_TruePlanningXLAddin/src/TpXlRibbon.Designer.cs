@@ -543,13 +543,37 @@ namespace TruePlanningXLAddin
         internal Microsoft.Office.Tools.Ribbon.RibbonGroup group11;
         internal Microsoft.Office.Tools.Ribbon.RibbonGroup group12;
         internal Microsoft.Office.Tools.Ribbon.RibbonSeparator separator1;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Open;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Save;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SaveAs;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Create;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Calc;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton button1;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_RunCalc;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_calcLookup;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SetupCalibration;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_RunCalib;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SelInpMet;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SelCalculators;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SelTemporals;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Prefs;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_FilterPbsSheet;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_findingsFull;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_InputDiff;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_SetupMCOptimizer;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_DetailedMCResults;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_GetPivot;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_About;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Help;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_Notification;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_NotificationGreen;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_ProjectFile_Red;
+        internal Microsoft.Office.Tools.Ribbon.RibbonButton btn_ProjectFile_Green;
+        internal Microsoft.Office.Tools.Ribbon.RibbonMenu menu_MC;
+        internal Microsoft.Office.Tools.Ribbon.RibbonMenu menu_Help;
     }
 
     partial class ThisRibbonCollection
     {
-        internal TpXlRibbon TpXlRibbon
-        {
-            get { return this.GetRibbon<TpXlRibbon>(); }
-        }
     }
 }

@@ -444,9 +444,9 @@ namespace Microsoft.Office.Interop.Excel
         private bool WholeColumns { get { return _r1 == 1 && _r2 == XlWorksheet.MaxRow; } }
         private bool WholeRows { get { return _c1 == 1 && _c2 == XlWorksheet.MaxColumn; } }
 
-        // Whole rows and columns are bounded by the sheet's used area.
-        internal int LastRow { get { var d = Sheet.Dimension; return !WholeColumns ? _r2 : d == null ? _r1 : Math.Max(_r1, Math.Min(_r2, d.End.Row)); } }
-        internal int LastColumn { get { var d = Sheet.Dimension; return !WholeRows ? _c2 : d == null ? _c1 : Math.Max(_c1, Math.Min(_c2, d.End.Column)); } }
+        // Ranges that run to the sheet's last row or column are bounded by the sheet's used area.
+        internal int LastRow { get { var d = Sheet.Dimension; return _r2 != XlWorksheet.MaxRow ? _r2 : d == null ? _r1 : Math.Max(_r1, Math.Min(_r2, d.End.Row)); } }
+        internal int LastColumn { get { var d = Sheet.Dimension; return _c2 != XlWorksheet.MaxColumn ? _c2 : d == null ? _c1 : Math.Max(_c1, Math.Min(_c2, d.End.Column)); } }
 
         public Worksheet Worksheet { get { return _sheet; } }
         public Range Cells { get { return new XlRange(_sheet, _r1, _c1, _r2, _c2); } }

@@ -6,6 +6,7 @@ using Xunit;
 
 namespace TruePlanningXL.Tests
 {
+    [Collection("Excel")]
     public class EngineTests
     {
         private readonly ExcelHost host = ExcelHost.Instance;

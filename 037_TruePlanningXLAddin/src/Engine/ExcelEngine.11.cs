@@ -48,8 +48,8 @@ namespace TruePlanningXLAddin.Engine
                 var ed = new ExcelData();
                 // Only the row count is meaningful here. Data is set separately, and one column is
                 // always reported.
-                ed.SetDataSize(rows: maxRow, cols: 1);
-                ed.Data = destinationArray;
+                ed.SetDataSize(inRow: maxRow, inCol: 1);
+                ed.Data = (object[,])destinationArray;
                 ed.SheetName = workSheet.Name;
                 ed.SheetId = esi.SheetId;
                 this.myBrain.SetExcelData(new List<ExcelData> { ed });
@@ -81,7 +81,7 @@ namespace TruePlanningXLAddin.Engine
                 var maxRow = this.GetLastRowInColumn(colNum, workSheet);
 
                 var ed = new ExcelData();
-                ed.SetDataSize(rows: maxRow, cols: 1);
+                ed.SetDataSize(inRow: maxRow, inCol: 1);
                 ed.SheetName = workSheet.Name;
                 ed.SheetId = esi.SheetId;
                 this.myBrain.SetExcelData(new List<ExcelData> { ed });
@@ -104,11 +104,11 @@ namespace TruePlanningXLAddin.Engine
             {
                 // A null list signals that the sheet is absent, and an empty list signals that it
                 // is present. Callers tell the two apart.
-                this.myBrain.SetExcelData(excelDataRows: null);
+                this.myBrain.SetExcelData(inData: null);
             }
             else
             {
-                this.myBrain.SetExcelData(excelDataRows: new List<ExcelData>());
+                this.myBrain.SetExcelData(inData: new List<ExcelData>());
             }
         }
 
@@ -123,17 +123,17 @@ namespace TruePlanningXLAddin.Engine
                 var ws = this.GetWorksheetByTwoPartSheetId(esi.SheetId, esi.CmdData);
                 if (ws == null)
                 {
-                    this.myBrain.SetExcelData(excelDataRows: null);
+                    this.myBrain.SetExcelData(inData: null);
                 }
                 else
                 {
-                    this.myBrain.SetExcelData(excelDataRows: new List<ExcelData>());
+                    this.myBrain.SetExcelData(inData: new List<ExcelData>());
                 }
             }
             catch
             {
                 // Any failure during the lookup is reported the same way as a missing sheet.
-                this.myBrain.SetExcelData(excelDataRows: null);
+                this.myBrain.SetExcelData(inData: null);
             }
         }
 
@@ -189,7 +189,7 @@ namespace TruePlanningXLAddin.Engine
                         if (validIds.Contains(possibleMatchingId))
                         {
                             var ed = new ExcelData();
-                            ed.SetDataSize(rows: 2, cols: maxCol);
+                            ed.SetDataSize(inRow: 2, inCol: maxCol);
                             for (var j = 1; j <= maxCol; j++)
                             {
                                 // A row-1 value is copied only where row 2 has a header. The

@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using Microsoft.Office.Tools;
 using Microsoft.Office.Tools.Excel;
-using TruePlanningXLAddin.Domain;
 using TruePlanningXLDomain;
-using tApp = TruePlanningXLAddin.Common.FApplication;
 using TruePlanningXLDAL;
 
 namespace TruePlanningXLAddin.Engine

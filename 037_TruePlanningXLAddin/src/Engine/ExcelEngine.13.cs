@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using Microsoft.Office.Interop.Excel;
 using TruePlanningXLDomain;
-using TruePlanningXLAddin.Utility;
 
 namespace TruePlanningXLAddin.Engine
 {

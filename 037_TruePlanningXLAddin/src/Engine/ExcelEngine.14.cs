@@ -1,4 +1,3 @@
-using TruePlanningXLAddin.Properties;
 using TruePlanningXLDomain;
 using Excel = Microsoft.Office.Interop.Excel;
 using System;
@@ -10,8 +9,6 @@ namespace TruePlanningXLAddin.Engine
 {
     public partial class ExcelEngine
     {
-        private IBrain myBrain;
-
 
         private void ScanInputViewSheets()
         {

@@ -2,7 +2,6 @@ using System;
 using System.CodeDom.Compiler;
 using Microsoft.Office.Interop.Excel;
 using System.Runtime.CompilerServices;
-using TruePlanningXLDAL.Hlh.TP2CostModel;
 using Microsoft.CSharp.RuntimeBinder;
 
 namespace TruePlanningXLAddin.Engine

@@ -3,11 +3,9 @@ using Excel = Microsoft.Office.Interop.Excel;
 using System;
 using System.Linq;
 
-using TruePlanningXLAddin.Utility;
 using TruePlanningXLBrain;
 using TruePlanningXLDAL;
 using TruePlanningXLDomain;
-using TruePlanningXLDomain.Utility;
 using System.Data;
 
 namespace TruePlanningXLAddin.Engine

@@ -2,11 +2,8 @@ using System.Collections.Generic;
 using System.Data;
 using Microsoft.Office.Interop.Excel;
 using System;
-using TruePlanningXLBrain.Model.Tree;
-using TruePlanningXLBrain.Model.Database;
 using TruePlanningXLDomain;
 using Excel = Microsoft.Office.Interop.Excel;
-using RoR;
 using System.Collections.Concurrent;
 using System.Linq;
 using System.Text;
@@ -15,7 +12,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Runtime.CompilerServices;
 using OfficeOpenXml.Drawing.Chart;
-using Word = Microsoft.Office.Interop.Word;
 
 #pragma warning disable CS0169, 0162, IDE0060
 

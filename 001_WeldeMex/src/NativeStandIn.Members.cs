@@ -299,21 +299,9 @@ unsafe partial class OffSheetIteratorBase {
 }
 }
 unsafe partial class Module1 {
-	internal static unsafe double GetDraw(global::TRiskRow* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void DestroyRiskCDFSpec(global::TRiskCDFSpec* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetOutputDraw(global::TRiskRow* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void DestroyConfiguration(global::TConfiguration* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int GetRankOrder(global::TRiskRow* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void DestroySessionFormat(global::TSessionFormat* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void hzm(global::std.NodeList* a0, global::std.NodeAllocatorBase* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool IsPointDistribution(global::TRiskRow* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe global::TRiskCDFSpec* @new(ulong a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe global::TRiskCDFSpec* CreateOutputCDF(global::TRiskRow* a0, global::TRiskCDFSpec* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetCost(global::TRiskRow* a0, double a1, object a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetConfidence(global::TRiskRow* a0, double a1, object a2, double a3) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetStdDeviation(global::TRiskRow* a0, object a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetMean(global::TRiskRow* a0, object a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetPointEstimate(global::TRiskRow* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void CopyNativeBuffer(global::std.NativeBuffer* a0, global::std.NativeBuffer* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void DestroyNativeBuffer(global::std.NativeBuffer* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void CopyNativeVector(global::std.NativeVector* a0, global::std.NativeVector* a1) { throw new global::System.NotSupportedException(); }
@@ -383,11 +371,11 @@ unsafe partial class Module1 {
 	internal static unsafe long NewEntryCountHead(global::std.EntryCountAllocator* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool IsProperDepSharedItem(global::TVariableWeb* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::LC_INFO* GetProperLearningProperties(global::TVariableWeb* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe char* _StartingWithBuildTag;
-	internal static unsafe char* _SeverityTag;
-	internal static unsafe char* _BlockingLevelTag;
-	internal static unsafe char* _MessageTag;
-	internal static unsafe char* _RtfHelpIdTag;
+	internal static unsafe char* _StartingWithBuildTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("StartingWithBuild");
+	internal static unsafe char* _SeverityTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Severity");
+	internal static unsafe char* _BlockingLevelTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("BlockingLevel");
+	internal static unsafe char* _MessageTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Message");
+	internal static unsafe char* _RtfHelpIdTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpID");
 	internal static unsafe void LocalRiskClampClear(global::TRiskSpecList* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void CopyItemCollection(global::ItemCollection* a0, global::ItemCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::HyperlinkRef* ihq(global::HyperlinkRef* a0, global::HyperlinkRef* a1) { throw new global::System.NotSupportedException(); }
@@ -413,15 +401,15 @@ unsafe partial class Module1 {
 	internal static unsafe char* get_ConfigFunctions_GetFunctionName(global::TConfigFunctionList.TConfigFunction a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* get_ConfigFunctions_GetFunctionDescription(global::TConfigFunctionList.TConfigFunction a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void ili(global::ItemCollection.iterator* a0, global::ItemCollection* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe char* _SummaryTag;
-	internal static unsafe char* _DescriptionTag;
-	internal static unsafe char* _BuildRequiredTag;
-	internal static unsafe char* _VersionDescriptionTag;
+	internal static unsafe char* _SummaryTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Summary");
+	internal static unsafe char* _DescriptionTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Description");
+	internal static unsafe char* _BuildRequiredTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("BuildRequired");
+	internal static unsafe char* _VersionDescriptionTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("VersionDescription");
 	internal static unsafe bool TMSProfile_RemoveEmptyMilestones(global::TMilestoneDates* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe char* _FutureCompatibilityItemListTag;
-	internal static unsafe char* _RtfHelpItemListTag;
-	internal static unsafe char* _RtfHelpItemTag;
-	internal static unsafe char* _IdTag;
+	internal static unsafe char* _FutureCompatibilityItemListTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("FutureCompatibilityItemList");
+	internal static unsafe char* _RtfHelpItemListTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpItemList");
+	internal static unsafe char* _RtfHelpItemTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpItem");
+	internal static unsafe char* _IdTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Id");
 	internal static unsafe void ngc(global::TTag* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static void htp() { throw new global::System.NotSupportedException(); }
 	internal static unsafe void* htq(ulong a0) { throw new global::System.NotSupportedException(); }
@@ -483,7 +471,6 @@ unsafe partial class Module1 {
 	internal static unsafe void FreeChoiceItems(global::ChoiceItemVector* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void FreeColumns(global::ColumnVector* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void FreeConfigFunctions(global::ConfigFunctionVector* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void DestroyRiskGroup(global::TRiskGroup* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int GetNsnValue(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
 	internal static int UndefinedValue;
 	internal static unsafe int GetNsoValue(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
@@ -605,7 +592,7 @@ unsafe partial class CaseResultsCollection {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskStatistics {
-	public void ReleaseNative() { throw new global::System.NotSupportedException(); }
+	public void ReleaseNative() { }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -750,21 +737,6 @@ unsafe partial class Externs {
 	public static double TRS_MAX_WEIBULL_ALPHA { get; set; }
 	public static double TRS_MIN_WEIBULL_SCALE { get; set; }
 	public static double TRS_MAX_WEIBULL_SCALE { get; set; }
-	public static unsafe global::TRiskParameter* spec_param(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe void spec_sending_string_changed(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
-	public static unsafe global::TRiskParameter.TPreset spec_get_preset(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool spec_search(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool spec_add_empty(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool HasSpecialRiskPreset(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool spec_replace_preset(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1, global::TRiskParameter.TPreset a2, int a3) { throw new global::System.NotSupportedException(); }
-	public static unsafe void spec_erase_cdf(global::TRiskCDFSpec* a0, int a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool spec_has_param(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe global::TRiskParameter.TPreset spec_read_preset(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe void spec_reset(global::TRiskCDFSpec* a0) { throw new global::System.NotSupportedException(); }
-	public static unsafe sbyte* spec_param_value(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe bool spec_unlink(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	public static unsafe void spec_set_cdf_input(global::TRiskCDFSpec* a0, int a1, double a2, double a3, double a4) { throw new global::System.NotSupportedException(); }
-	public static unsafe void spec_set_pe(global::TRiskSpecification* a0, double a1) { throw new global::System.NotSupportedException(); }
 	public static global::WeldeMex.Aceit.AceEngine.RiskParameter.KindOfEnum spec_param_kind_from_OOColID(int a0) { throw new global::System.NotSupportedException(); }
 	public static int spec_OOColID_from_param_kind(global::TRiskParameter.TKindOf a0) { throw new global::System.NotSupportedException(); }
 	public static global::WeldeMex.Aceit.AceEngine.RiskParameter.PresetEnum spec_default_pe_pos(global::TRiskParameter.TPreset a0) { throw new global::System.NotSupportedException(); }
@@ -773,14 +745,11 @@ unsafe partial class Externs {
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskCDF {
 	public string Key { get; set; }
-	public void ReleaseHandle() { throw new global::System.NotSupportedException(); }
+	public void ReleaseHandle() { }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskSpecification {
-	public global::WeldeMex.Aceit.AceEngine.RiskCDFEntry GetCDFEntry(int a0) { throw new global::System.NotSupportedException(); }
-	public void UpdateParams() { throw new global::System.NotSupportedException(); }
-	public void ReleaseNative() { throw new global::System.NotSupportedException(); }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -885,7 +854,7 @@ unsafe partial class ReferenceCollection {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskGroup {
-	public void Destroy() { throw new global::System.NotSupportedException(); }
+	public unsafe void Destroy() { if (m_Group != null) global::Module1.DestroyRiskGroup(m_Group); m_Group = null; }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -973,9 +942,6 @@ unsafe partial struct ValidationErrorLoggerFFI {
 unsafe partial struct TICEInflator {
 unsafe partial struct InflatorFFI {
 unsafe partial struct RiskParameterFFI {
-	internal static unsafe void SetKind(global::TRiskParameter* a0, global::TRiskParameter.TKindOf a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe global::TRiskParameter.TKindOf GetKind(global::TRiskParameter* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double GetValue(global::TRiskParameter* a0, double a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* GetKindStringP(global::TRiskParameter.TKindOf a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* GetPresetStringP(global::TRiskParameter.TPreset a0) { throw new global::System.NotSupportedException(); }
 }
@@ -995,8 +961,6 @@ unsafe partial struct RowFormatFFI {
 unsafe partial struct TICEInflator {
 unsafe partial struct InflatorFFI {
 unsafe partial struct RiskSpecificationFFI {
-	internal static unsafe bool HasSpecialRiskPreset(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void SetValueByParm(global::TRiskSpecification* a0, global::TRiskParameter.TKindOf a1, global::TRiskParameter.TPreset a2, int a3) { throw new global::System.NotSupportedException(); }
 }
 }
 }
@@ -1011,7 +975,7 @@ unsafe partial struct TICEInflator {
 	public enum TType { }
 }
 unsafe partial struct TRiskRow {
-	public enum TReturnType { }
+	public enum TReturnType { Factor, Percent, Value }
 }
 unsafe partial struct TResults {
 	public enum TLearnResultType { }
@@ -1145,12 +1109,11 @@ unsafe partial class LearningProperties {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskGroup {
-	public RiskGroup(string a0) { }
+	public unsafe RiskGroup(string a0) { m_Group = (global::TRiskGroup*)global::EngineHandle.Alloc(a0); }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskSpecification {
-	public unsafe RiskSpecification(global::TRiskCDFSpec* a0) { m_Spec = a0; }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {

@@ -993,11 +993,13 @@ using System.Runtime.InteropServices;
 [StructLayout(LayoutKind.Sequential, Size = 8)] public partial struct TRiskParameter
 {
 	private long m_Storage;
+	// The wrappers cast these to and from RiskParameter.KindOfEnum and PresetEnum by value, so
+	// the names they use carry those numbers.
 	public enum TKindOf
-	{ low_value_kind, high_value_kind, low_relative_pe_kind, low_percentile_kind, high_relative_pe_kind, high_percentile_kind, reference_kind, pdf_form_kind, kpIsDiscrete, Preset, kldPlace, kldCorrMatrix,
+	{ pdf_form_kind = 1, low_value_kind = 10, low_relative_pe_kind, low_percentile_kind, high_value_kind, high_relative_pe_kind, high_percentile_kind, reference_kind = 26, kpIsDiscrete = 33, Preset = 38, kldPlace, kldCorrMatrix,
 	}
 	public enum TPreset
-	{ pe_low, pe_high, pn_discrete, pn_risk, pn_no_pn, ppYesPreset, ppNoPreset, KindA, kpSummer, kpCustom,
+	{ pn_no_pn = 0, pe_low = 4, pe_high = 5, ppYesPreset = 13, ppNoPreset = 14, pn_risk = 29, pn_discrete = 30, KindA, kpSummer, kpCustom,
 	}
 }
 [StructLayout(LayoutKind.Sequential, Size = 8)] public partial struct TRiskRow

@@ -1,6 +1,7 @@
 // Stand-in for the native ACE engine (not in the tree; a whole cost engine is not rebuilt here).
 // It keeps an estimate's rows, columns and cells in memory, reads and saves them through 009's
-// AcesFile ("estimate.xml" in the session files), and keeps the undo and redo stacks. The native
+// AcesFile ("estimate.xml" in the session files), and keeps the undo and redo stacks, risk
+// specifications (parameters by kind, CDF table), a row's risk draws and their statistics. The native
 // blocks the wrappers hold (TItemManager*, TItem*, TModelProperties*, RawRecordAi*,
 // TSessionActivities*) are 8-byte slots holding a GCHandle to the managed object behind them.
 using System;
@@ -11,6 +12,8 @@ using System.Runtime.InteropServices;
 using System.Xml.Linq;
 using WeldeMex.Aceit.AcesFile;
 using AcesFile = WeldeMex.Aceit.AcesFile.AcesFile;
+
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("AceEngine.Tests")]
 
 internal static unsafe class EngineHandle
 {
@@ -26,6 +29,27 @@ internal static unsafe class EngineHandle
     {
         return Slot == null ? null : GCHandle.FromIntPtr(*(IntPtr*)Slot).Target as T;
     }
+
+    public static void Free(void* Slot)
+    {
+        GCHandle.FromIntPtr(*(IntPtr*)Slot).Free();
+        Marshal.FreeHGlobal((IntPtr)Slot);
+    }
+
+    /// <summary>The native module's start: the XML tags of the classes that write themselves.</summary>
+    [System.Runtime.CompilerServices.ModuleInitializer]
+    internal static void Start()
+    {
+        WeldeMex.Aceit.AceEngine.FutureCompatibilityInformation.ClassXMLTag = (sbyte*)Marshal.StringToHGlobalAnsi("FutureCompatibilityInformation");
+        WeldeMex.Aceit.AceEngine.FutureCompatibilityItem.ClassXMLTag = (sbyte*)Marshal.StringToHGlobalAnsi("FutureCompatibilityItem");
+        WeldeMex.Aceit.AceEngine.FutureCompatibilityConsequence.ClassXMLTag = (sbyte*)Marshal.StringToHGlobalAnsi("FutureCompatibilityConsequence");
+    }
+}
+
+namespace System.Runtime.CompilerServices
+{
+    [AttributeUsage(AttributeTargets.Method)]
+    internal sealed class ModuleInitializerAttribute : Attribute { }
 }
 
 /// <summary>One row: its cells by column ID.</summary>
@@ -245,6 +269,8 @@ internal unsafe partial class Module1
     {
         return MathNet.Numerics.SpecialFunctions.BetaRegularized(A, B, Math.Min(Math.Max(X, 0.0), 1.0));
     }
+
+    internal static void DestroyRiskGroup(TRiskGroup* Group) { EngineHandle.Free(Group); }
 
     internal static int ItemCountLocal(TItemManager* Items) { return EngineHandle.Get<EngineEstimate>(Items).Rows.Count; }
     internal static int LastItemNumberLocal(TItemManager* Items) { return ItemCountLocal(Items); }
@@ -538,12 +564,330 @@ namespace WeldeMex.Aceit.AceEngine
     {
         public RiskCDFEntry(double NewConf, double NewMultiplier, double NewValue)
         {
-            throw new NotSupportedException();
+            Confidence = NewConf;
+            Multiplier = NewMultiplier;
+            Value = NewValue;
         }
     }
 
     public partial class ModelProperties
     {
         public string Currency { get { throw new NotSupportedException(); } }
+    }
+}
+
+/// <summary>One parameter of a risk specification: its kind, preset and text.</summary>
+internal sealed unsafe class EngineRiskParameter
+{
+    public TRiskParameter.TKindOf Kind;
+    public TRiskParameter.TPreset Preset = TRiskParameter.TPreset.pn_no_pn;
+    public string Text = string.Empty;
+    public sbyte* TextSlot;
+    public readonly TRiskParameter* Slot;
+
+    public EngineRiskParameter(TRiskParameter.TKindOf Kind)
+    {
+        this.Kind = Kind;
+        Slot = (TRiskParameter*)EngineHandle.Alloc(this);
+    }
+}
+
+/// <summary>A risk specification (TRiskSpecification and TRiskCDFSpec): parameters by kind, the CDF table, the point estimate.</summary>
+internal sealed unsafe class EngineRiskSpec
+{
+    public readonly SortedDictionary<TRiskParameter.TKindOf, EngineRiskParameter> Params = new SortedDictionary<TRiskParameter.TKindOf, EngineRiskParameter>();
+    public readonly List<double[]> CDF = new List<double[]>();
+    public double PointEstimate = double.NaN;
+    public readonly TRiskCDFSpec* Slot;
+
+    public EngineRiskSpec()
+    {
+        Slot = (TRiskCDFSpec*)EngineHandle.Alloc(this);
+    }
+
+    /// <summary>A specification held in a block the wrappers allocated.</summary>
+    public EngineRiskSpec(TRiskCDFSpec* Block)
+    {
+        *(IntPtr*)Block = GCHandle.ToIntPtr(GCHandle.Alloc(this));
+        Slot = Block;
+    }
+
+    public static EngineRiskSpec Of(void* Spec) { return EngineHandle.Get<EngineRiskSpec>(Spec); }
+
+    public EngineRiskParameter Find(TRiskParameter.TKindOf Kind)
+    {
+        return Params.TryGetValue(Kind, out EngineRiskParameter param) ? param : null;
+    }
+
+    public EngineRiskParameter Add(TRiskParameter.TKindOf Kind)
+    {
+        EngineRiskParameter param = Find(Kind);
+        if (param == null)
+            Params[Kind] = param = new EngineRiskParameter(Kind);
+        return param;
+    }
+
+    public TRiskParameter.TPreset ReadPreset(TRiskParameter.TKindOf Kind)
+    {
+        EngineRiskParameter param = Find(Kind);
+        return param == null ? TRiskParameter.TPreset.pn_no_pn : param.Preset;
+    }
+}
+
+namespace WeldeMex.Aceit.AceEngine
+{
+    internal unsafe partial class Externs
+    {
+        public static TRiskParameter* spec_param(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind)
+        {
+            EngineRiskParameter param = EngineRiskSpec.Of(Spec).Find(Kind);
+            return param == null ? null : param.Slot;
+        }
+
+        /// <summary>Tells the engine that the specification's text changed; nothing here caches it.</summary>
+        public static void spec_sending_string_changed(TRiskSpecification* Spec) { }
+
+        /// <summary>The point estimate's position is the preset of the PE position parameter.</summary>
+        public static TRiskParameter.TPreset spec_get_preset(TRiskSpecification* Spec)
+        {
+            return EngineRiskSpec.Of(Spec).ReadPreset((TRiskParameter.TKindOf)RiskParameter.KindOfEnum.PEPosition);
+        }
+
+        public static bool spec_search(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind) { return EngineRiskSpec.Of(Spec).Params.ContainsKey(Kind); }
+
+        public static bool spec_add_empty(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind)
+        {
+            if (spec_search(Spec, Kind))
+                return false;
+            EngineRiskSpec.Of(Spec).Add(Kind);
+            return true;
+        }
+
+        /// <summary>Discrete either through the reference parameter or through the IsDiscrete parameter.</summary>
+        public static bool HasSpecialRiskPreset(TRiskSpecification* Spec)
+        {
+            EngineRiskSpec spec = EngineRiskSpec.Of(Spec);
+            return spec.ReadPreset(TRiskParameter.TKindOf.reference_kind) == TRiskParameter.TPreset.pn_discrete
+                || spec.ReadPreset(TRiskParameter.TKindOf.kpIsDiscrete) == TRiskParameter.TPreset.ppYesPreset;
+        }
+
+        public static bool spec_replace_preset(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind, TRiskParameter.TPreset Preset, int Index)
+        {
+            EngineRiskSpec.Of(Spec).Add(Kind).Preset = Preset;
+            return true;
+        }
+
+        public static void spec_erase_cdf(TRiskCDFSpec* Spec, int Size)
+        {
+            List<double[]> cdf = EngineRiskSpec.Of(Spec).CDF;
+            cdf.Clear();
+            for (int i = 0; i < Size; i++)
+                cdf.Add(new[] { double.NaN, double.NaN, double.NaN });
+        }
+
+        /// <summary>A parameter counts once it holds a preset or text.</summary>
+        public static bool spec_has_param(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind)
+        {
+            EngineRiskParameter param = EngineRiskSpec.Of(Spec).Find(Kind);
+            return param != null && (param.Preset != TRiskParameter.TPreset.pn_no_pn || param.Text.Length > 0);
+        }
+
+        public static TRiskParameter.TPreset spec_read_preset(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind) { return EngineRiskSpec.Of(Spec).ReadPreset(Kind); }
+
+        public static void spec_reset(TRiskCDFSpec* Spec)
+        {
+            EngineRiskSpec spec = EngineRiskSpec.Of(Spec);
+            spec.Params.Clear();
+            spec.CDF.Clear();
+            spec.PointEstimate = double.NaN;
+        }
+
+        public static sbyte* spec_param_value(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind)
+        {
+            EngineRiskParameter param = EngineRiskSpec.Of(Spec).Find(Kind);
+            if (param == null)
+                return null;
+            if (param.TextSlot == null)
+                param.TextSlot = (sbyte*)Marshal.StringToHGlobalAnsi(param.Text);
+            return param.TextSlot;
+        }
+
+        public static bool spec_unlink(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind) { return EngineRiskSpec.Of(Spec).Params.Remove(Kind); }
+
+        public static void spec_set_cdf_input(TRiskCDFSpec* Spec, int Index, double Confidence, double Multiplier, double Value)
+        {
+            EngineRiskSpec.Of(Spec).CDF[Index] = new[] { Confidence, Multiplier, Value };
+        }
+
+        public static void spec_set_pe(TRiskSpecification* Spec, double Value) { EngineRiskSpec.Of(Spec).PointEstimate = Value; }
+    }
+
+    public partial class RiskSpecification
+    {
+        public unsafe RiskSpecification(TRiskCDFSpec* Spec)
+        {
+            m_Spec = Spec;
+            m_PropertyChangedEventHandler = OnParamPropertyChanged;
+            UpdateParams();
+        }
+
+        /// <summary>Rebuilds the parameter wrappers from the engine's parameters.</summary>
+        public unsafe void UpdateParams()
+        {
+            m_Params.Clear();
+            foreach (EngineRiskParameter param in EngineRiskSpec.Of(m_Spec).Params.Values)
+            {
+                var wrapper = new RiskParameter(param.Slot);
+                wrapper.PropertyChanged += m_PropertyChangedEventHandler;
+                m_Params.Add(wrapper);
+            }
+        }
+
+        public unsafe RiskCDFEntry GetCDFEntry(int Index)
+        {
+            double[] entry = EngineRiskSpec.Of(m_Spec).CDF[Index];
+            return new RiskCDFEntry(entry[0], entry[1], entry[2]);
+        }
+
+        public void ReleaseNative()
+        {
+            m_Params.Clear();
+        }
+    }
+}
+
+public unsafe partial struct TICEInflator
+{
+    public unsafe partial struct InflatorFFI
+    {
+        public unsafe partial struct RiskSpecificationFFI
+        {
+            internal static bool HasSpecialRiskPreset(TRiskSpecification* Spec) { return WeldeMex.Aceit.AceEngine.Externs.HasSpecialRiskPreset(Spec); }
+
+            internal static void SetValueByParm(TRiskSpecification* Spec, TRiskParameter.TKindOf Kind, TRiskParameter.TPreset Preset, int Index)
+            {
+                WeldeMex.Aceit.AceEngine.Externs.spec_replace_preset(Spec, Kind, Preset, Index);
+            }
+        }
+
+        public unsafe partial struct RiskParameterFFI
+        {
+            internal static TRiskParameter.TKindOf GetKind(TRiskParameter* Param) { return EngineHandle.Get<EngineRiskParameter>(Param).Kind; }
+
+            internal static void SetKind(TRiskParameter* Param, TRiskParameter.TKindOf Kind) { EngineHandle.Get<EngineRiskParameter>(Param).Kind = Kind; }
+
+            /// <summary>The parameter's number; NaN while it holds no text.</summary>
+            internal static double GetValue(TRiskParameter* Param, double Basis)
+            {
+                string text = EngineHandle.Get<EngineRiskParameter>(Param).Text;
+                return double.TryParse(text, out double value) ? value : double.NaN;
+            }
+        }
+    }
+}
+
+/// <summary>A row's risk results (TRiskRow): the point estimate and the simulated draws of each phase, by iteration from 0.</summary>
+internal sealed unsafe class EngineRiskRow
+{
+    public double PointEstimate;
+    public readonly List<double[]> Draws = new List<double[]>();
+    public readonly TRiskRow* Slot;
+
+    public EngineRiskRow(double PointEstimate, params double[][] Draws)
+    {
+        this.PointEstimate = PointEstimate;
+        this.Draws.AddRange(Draws);
+        Slot = (TRiskRow*)EngineHandle.Alloc(this);
+    }
+
+    public static EngineRiskRow Of(TRiskRow* Row) { return EngineHandle.Get<EngineRiskRow>(Row); }
+
+    public double[] Sorted(int Index) { return Draws[Index].OrderBy(d => d).ToArray(); }
+
+    /// <summary>A value as a factor of the point estimate, a percent of it, or as it is.</summary>
+    public double As(double Value, TRiskRow.TReturnType Type)
+    {
+        return Type == TRiskRow.TReturnType.Value ? Value : Value / PointEstimate * (Type == TRiskRow.TReturnType.Percent ? 100.0 : 1.0);
+    }
+}
+
+internal unsafe partial class Module1
+{
+    /// <summary>A native block; the engine objects put their handle in its first 8 bytes.</summary>
+    internal static TRiskCDFSpec* @new(ulong Size) { return (TRiskCDFSpec*)Marshal.AllocHGlobal((int)Size).ToPointer(); }
+
+    internal static void DestroyRiskCDFSpec(TRiskCDFSpec* Spec) { GCHandle.FromIntPtr(*(IntPtr*)Spec).Free(); }
+
+    internal static double GetDraw(TRiskRow* Row, int Iteration, int Index) { return EngineRiskRow.Of(Row).Draws[Index][Iteration]; }
+
+    /// <summary>The output draws are the draws in ascending order.</summary>
+    internal static double GetOutputDraw(TRiskRow* Row, int Iteration, int Index) { return EngineRiskRow.Of(Row).Sorted(Index)[Iteration]; }
+
+    /// <summary>The place (from 1) of an iteration's draw among the ascending draws.</summary>
+    internal static int GetRankOrder(TRiskRow* Row, int Iteration)
+    {
+        double[] draws = EngineRiskRow.Of(Row).Draws[0];
+        return draws.Count(d => d < draws[Iteration]) + 1;
+    }
+
+    internal static bool IsPointDistribution(TRiskRow* Row)
+    {
+        double[] draws = EngineRiskRow.Of(Row).Draws[0];
+        return draws.Length == 0 || draws.All(d => d == draws[0]);
+    }
+
+    /// <summary>The cost at a confidence percent, interpolated between the ascending draws.</summary>
+    internal static double GetCost(TRiskRow* Row, double ConfidencePercent, TRiskRow.TReturnType Type)
+    {
+        EngineRiskRow row = EngineRiskRow.Of(Row);
+        double[] sorted = row.Sorted(0);
+        double place = Math.Min(Math.Max(ConfidencePercent, 0.0), 100.0) / 100.0 * (sorted.Length - 1);
+        int below = (int)Math.Floor(place);
+        double cost = below + 1 < sorted.Length ? sorted[below] + (place - below) * (sorted[below + 1] - sorted[below]) : sorted[below];
+        return row.As(cost, Type);
+    }
+
+    /// <summary>The confidence at a cost: the share of draws at or below it, as a factor or percent.</summary>
+    internal static double GetConfidence(TRiskRow* Row, double Cost, TRiskRow.TReturnType Type, double Tolerance)
+    {
+        double[] draws = EngineRiskRow.Of(Row).Draws[0];
+        double share = (double)draws.Count(d => d <= Cost + Tolerance) / draws.Length;
+        return Type == TRiskRow.TReturnType.Percent ? share * 100.0 : share;
+    }
+
+    internal static double GetMean(TRiskRow* Row, TRiskRow.TReturnType Type, int Index)
+    {
+        EngineRiskRow row = EngineRiskRow.Of(Row);
+        return row.As(row.Draws[Index].Average(), Type);
+    }
+
+    internal static double GetStdDeviation(TRiskRow* Row, TRiskRow.TReturnType Type, int Index)
+    {
+        EngineRiskRow row = EngineRiskRow.Of(Row);
+        return row.As(MathNet.Numerics.Statistics.Statistics.StandardDeviation(row.Draws[Index]), Type);
+    }
+
+    internal static double GetPointEstimate(TRiskRow* Row, int Index) { return EngineRiskRow.Of(Row).PointEstimate; }
+
+    /// <summary>The output CDF: the cost at every fifth percent from 5 to 95, built in the given block.</summary>
+    internal static TRiskCDFSpec* CreateOutputCDF(TRiskRow* Row, TRiskCDFSpec* Block)
+    {
+        var spec = new EngineRiskSpec(Block);
+        for (int percent = 5; percent <= 95; percent += 5)
+            spec.CDF.Add(new[] { percent / 100.0, GetCost(Row, percent, TRiskRow.TReturnType.Factor), GetCost(Row, percent, TRiskRow.TReturnType.Value) });
+        return Block;
+    }
+}
+
+namespace WeldeMex.Aceit.AceEngine
+{
+    public partial class RiskStatistics
+    {
+        /// <summary>The engine hands a row's risk results out through this.</summary>
+        internal unsafe RiskStatistics(TRiskRow* Stats, int Index)
+        {
+            m_Stats = Stats;
+            m_Index = Index;
+        }
     }
 }

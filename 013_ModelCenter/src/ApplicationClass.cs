@@ -394,6 +394,10 @@ namespace ModelCenter
         public virtual extern bool guiLoadFile([MarshalAs(UnmanagedType.BStr)] string fileName);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall), DispId(0x79)]
         public virtual extern void guiSaveModel();
+        public virtual extern string modelDirectory { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+        public virtual extern string appFullPath { [MethodImpl(MethodImplOptions.InternalCall)] get; }
+        public virtual extern event ITradeStudyEvents_StartToolRunEventHandler StartToolRun;
+        public virtual extern event ITradeStudyEvents_EndToolRunEventHandler EndToolRun;
     }
 
 

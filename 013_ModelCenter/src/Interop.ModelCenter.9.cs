@@ -638,5 +638,9 @@ namespace ModelCenter
         [DispId(121)]
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void guiSaveModel();
+
+        /// <summary>The folder of the model that is open, and the full path of the application.</summary>
+        string modelDirectory { [return: MarshalAs(UnmanagedType.BStr)] get; }
+        string appFullPath { [return: MarshalAs(UnmanagedType.BStr)] get; }
     }
 }

@@ -63,7 +63,11 @@ namespace Melnoro.CAD {
 		}
 
 		~LANVEMEXRemoteCADClient() {
-			_cleanup();
+			// The service or its proxy may be gone by now, and a finalizer must not throw.
+			try {
+				_cleanup();
+			} catch(Exception) {
+			}
 		}
 
 		private void _cleanup() {
@@ -98,7 +102,7 @@ namespace Melnoro.CAD {
 		private void _updateRemoteSettings() {
 			try {
 				if(_cadService != null && _cadService.connected) {
-					_cadService.settings = _settings;
+					_cadService.settings = _settings.cloneForRemote();
 				}
 			} catch(SocketException) {
 			}
@@ -156,8 +160,8 @@ namespace Melnoro.CAD {
 					_cadService.connected = value;
 				} catch(Exception e) {
 					if(e.Message.Contains("turn off customErrors")) {
-						string startCADExceptionTitle = PHXCADStrings.ERR_START;
-						string startCADExceptionText = PHXCADStrings.ERR_REMOTE_SERVICE;
+						string startCADExceptionTitle = Resources.PHXCADStrings.ERR_START;
+						string startCADExceptionText = Resources.PHXCADStrings.ERR_REMOTE_SERVICE;
 						PHXCADStrings translator = new PHXCADStrings(toolName);
 						startCADExceptionTitle = translator.form(startCADExceptionTitle);
 						startCADExceptionText = translator.form(startCADExceptionText, _settings.remoteServer);

@@ -12,6 +12,7 @@ namespace Melnoro.PlugIn {
 		STRING_ARRAY,
 		BOOLEAN_ARRAY,
 		FILE_ARRAY, //String array, but needs to be operate upon w/file dialogs
-		NONE //Groups won't have types
+		NONE, //Groups won't have types
+		INTEGER = INT
 	}
 }

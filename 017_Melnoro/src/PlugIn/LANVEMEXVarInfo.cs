@@ -550,7 +550,7 @@ namespace Melnoro.PlugIn {
     private ReleaseType _releaseType;
     private string _releaseName;
     private int _build;
-    private LANVEMEXModelCenterHost _host;
+    [NonSerialized] private LANVEMEXModelCenterHost _host;
     private int[] _version = new int[3];
 
     public LANVEMEXVersion(string version, ReleaseType releaseType, string releaseName, int build)

@@ -10,7 +10,7 @@ namespace ComponentPlugIn
     /// change.
     /// </summary>
     [ComImport]
-    [Guid("BDE1B2FF-1745-438C-B7CE-F671BE78BE01"), TypeIdentifier]
+    [Guid("BDE1B2FF-1745-438C-B7CE-F671BE78BE01")]
     [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface IComponentPlugIn
     {

@@ -9,7 +9,7 @@ namespace PlugInMetaData
     /// Dispatch interface for descriptive plug-in data; each member returns one string.
     /// </summary>
     [ComImport]
-    [Guid("BDE7EDB6-6FBD-4B71-8374-4CD42914F312"), TypeIdentifier]
+    [Guid("BDE7EDB6-6FBD-4B71-8374-4CD42914F312")]
     [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface IPlugInMetaData
     {

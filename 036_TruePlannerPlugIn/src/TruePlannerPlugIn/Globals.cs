@@ -7,6 +7,7 @@ using System.Linq;
 using System.Security.Policy;
 using System.Windows.Forms;
 using TruePlanningApi_16_4;
+using DataSet = System.Data.DataSet;
 
 namespace TruePlannerPlugIn
 {
@@ -380,7 +381,7 @@ namespace TruePlannerPlugIn
             if (intrinsicType == IntrinsicType.DOUBLE)
                 return LANVEMEXType.DOUBLE;
             else if (intrinsicType == IntrinsicType.LONG)
-                return LANVEMEXType.LONG;
+                return LANVEMEXType.INT;
             else
                 return LANVEMEXType.STRING;
         }

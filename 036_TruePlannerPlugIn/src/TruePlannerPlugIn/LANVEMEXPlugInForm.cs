@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Melnoro.PlugIn;
 using Melnoro.PlugIn.Forms;
 using TruePlanningApi_16_4;
+using DataSet = System.Data.DataSet;
 
 namespace TruePlannerPlugIn
 {
@@ -448,11 +449,11 @@ namespace TruePlannerPlugIn
             Globals.KindType kindType = (Globals.KindType)Convert.ToInt32(columnDict[Globals.DataItemViewColumns.Kind]);
             if (iOType == Globals.IOType.INPUT || iOType == Globals.IOType.ATTRIBUTE)
             {
-                lanvemexVarInfo.state = LANVEMEXState.Input;
+                lanvemexVarInfo.state = LANVEMEXState.INPUT;
             }
             else if (iOType == Globals.IOType.OUTPUT)
             {
-                lanvemexVarInfo.state = LANVEMEXState.Output;
+                lanvemexVarInfo.state = LANVEMEXState.OUTPUT;
             }
             lanvemexVarInfo.units = columnDict[Globals.DataItemViewColumns.Unit];
             int numberOfDecimals = Convert.ToInt32(columnDict[Globals.DataItemViewColumns.NumberOfDecimals]);
@@ -477,7 +478,7 @@ namespace TruePlannerPlugIn
             }
             else if (iOType == Globals.IOType.OUTPUT)
             {
-                if (kindType == Globals.KindType.REGULAR)
+                if (kindType == Globals.KindType.METRIC)
                 {
                     lanvemexVarInfo.name = nameList[0] + ".Outputs." + PHXMCUtil.mcName(itemName) + CO_row;
                     lanvemexVarInfo.userData = fullPath + "::" + itemName;
@@ -528,9 +529,9 @@ namespace TruePlannerPlugIn
             if (_programmatic) { return; }
             switch (e.action)
             {
-                case LANVEMEXVarInfoAction.Add:
-                case LANVEMEXVarInfoAction.Modify:
-                case LANVEMEXVarInfoAction.Delete:
+                case LANVEMEXVarInfoAction.ADD:
+                case LANVEMEXVarInfoAction.CHANGE:
+                case LANVEMEXVarInfoAction.DELETE:
                     break;
                 default:
                     return;

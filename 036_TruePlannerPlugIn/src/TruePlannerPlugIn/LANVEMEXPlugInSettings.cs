@@ -308,7 +308,7 @@ namespace TruePlannerPlugIn
 				string lanvemexType = attStr(varNode, XML_LANVEMEX_TYPE_ATT);
 				if (lanvemexType == "")
 				{
-					varType = LANVEMEXType.REAL;
+					varType = LANVEMEXType.DOUBLE;
 				}
 				else
 				{

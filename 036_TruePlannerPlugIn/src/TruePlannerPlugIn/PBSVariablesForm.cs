@@ -1,4 +1,3 @@
-using Melnoro.Project.Data;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -6,8 +5,6 @@ using System.Data;
 using System.Linq;
 using System.Text;
 using System.Windows.Forms;
-using Melnoro.Core.DataItemView;
-using Melnoro.Core;
 using Melnoro.PlugIn;
 
 namespace TruePlannerPlugIn

@@ -31,7 +31,7 @@ namespace TruePlannerPlugIn
         public TruePlanner()
         {
             _project = null;
-            _app = (TruePlanningApi_16_4.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("3BAE8E9D-BB27-4EEB-A41F-E9C4D5D06612")));
+            _app = new TruePlanningApi_16_4.Application();
 
             _tpApiSupport = new TPApiSupport_16_4.TPApiSupport();
 

@@ -364,11 +364,13 @@ namespace Melnoro.PlugIn.Forms
               _varInfo.lowerBound   = int.Parse(lbTextBox.Text).ToString();
               break;
             default:
+            {
               eString               = Resources.PHXCADStrings.ERR_BOUNDS_NOT_SUPPORTED;
               eString               = strings.form(eString, _varInfo.typeString);
               var ex                = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
               ex.show();
               return;
+            }
           }
         }
 
@@ -413,11 +415,13 @@ namespace Melnoro.PlugIn.Forms
               _varInfo.upperBound   = int.Parse(ubTextBox.Text).ToString();
               break;
             default:
+            {
               eString               = Resources.PHXCADStrings.ERR_BOUNDS_NOT_SUPPORTED;
               eString               = strings.form(eString, _varInfo.typeString);
               var ex                = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
               ex.show();
               return;
+            }
           }
         }
 

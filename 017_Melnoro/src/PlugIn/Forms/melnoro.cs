@@ -415,8 +415,8 @@ namespace Melnoro.PlugIn.Forms {
 					gvi.name = splits[i];
 					gvi.state = LANVEMEXState.GROUP;
 					// Inserting at Count-1 puts the new node just before the trailing "<click to
-					// add...>" placeholder, which must stay the last child.
-					tn = tn.Nodes.Insert(tn.Nodes.Count-1, splits[i], splits[i]);
+					// add...>" placeholder, which must stay the last child; a node with no children takes it at 0.
+					tn = tn.Nodes.Insert(Math.Max(tn.Nodes.Count-1, 0), splits[i], splits[i]);
 					tn.Tag = gvi;
 					tn.ImageKey = "group";
 					tn.SelectedImageKey = "group";
@@ -438,7 +438,7 @@ namespace Melnoro.PlugIn.Forms {
 			// vi.name is cut down to its last segment, so a node stores only its leaf name.
 			// _listVars rebuilds the dotted path, e.g. "a.b.x" is stored as "x" under groups "a"
 			// and "b".
-			tn = tn.Nodes.Insert(tn.Nodes.Count-1, label, label);
+			tn = tn.Nodes.Insert(Math.Max(tn.Nodes.Count-1, 0), label, label);
 			tn.Tag = vi;
 			tn.ImageKey = vi.stateString;
 			tn.SelectedImageKey = vi.stateString;

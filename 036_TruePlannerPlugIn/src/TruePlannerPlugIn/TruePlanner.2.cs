@@ -1,0 +1,7 @@
+namespace TruePlannerPlugIn
+{
+    public partial class TruePlanner
+    {
+        private TPApiSupport_16_4.TPApiSupport _tpApiSupport;
+    }
+}

@@ -7,6 +7,7 @@
 //   api:Method[;arg...]                                        call TPXLApi (the add-in's automation object)
 //   editmode                                                   Excel enters cell edit mode
 //   type:Sheet;row;col;value                                    type into a cell (the sheet is added if missing)
+//   select:Sheet;row;col                                       click a cell of that sheet (it becomes the active cell)
 //   save                                                       save the workbook
 using System;
 using System.Collections.Generic;
@@ -55,6 +56,8 @@ namespace ExcelHost
                     excel.ActiveWorkbook.Save();
                 else if (step.StartsWith("type:"))
                     TypeIntoCell(excel, parts[0].Substring(5), int.Parse(parts[1]), int.Parse(parts[2]), parts[3]);
+                else if (step.StartsWith("select:"))
+                    ((Excel.Worksheet)excel.ActiveWorkbook.Worksheets[parts[0].Substring(7)]).Cells[int.Parse(parts[1]), int.Parse(parts[2])].Select();
                 else if (step.StartsWith("api:"))
                     CallApi(addIn.GetAutomationObject(), parts[0].Substring(4), parts.Skip(1).ToArray());
                 else

@@ -30,7 +30,7 @@ namespace Microsoft.Office.Interop.Excel
         public Workbooks Workbooks { get { return this; } }
         public Workbook ActiveWorkbook { get { return _active != null && _books.Contains(_active) ? _active : _books.LastOrDefault(); } }
         public dynamic ActiveSheet { get { var book = (XlWorkbook)ActiveWorkbook; return book == null ? null : book.ActiveSheet; } }
-        public Range ActiveCell { get { var sheet = (XlWorksheet)ActiveSheet; return sheet == null ? null : sheet.Cells[1, 1]; } }
+        public Range ActiveCell { get { var sheet = (XlWorksheet)ActiveSheet; return sheet == null ? null : sheet.ActiveCell ?? sheet.Cells[1, 1]; } }
         public Sheets Worksheets { get { return ActiveWorkbook == null ? null : ActiveWorkbook.Worksheets; } }
         public bool ScreenUpdating { get; set; } = true;
         public bool DisplayAlerts { get; set; } = true;
@@ -265,6 +265,8 @@ namespace Microsoft.Office.Interop.Excel
 
         internal ExcelWorksheet Sheet { get; private set; }
         internal ApplicationClass App { get { return _book.App; } }
+        // The sheet's active cell: the first cell of the range last selected on it (A1 until then).
+        internal Range ActiveCell { get; set; }
         public string Name { get { return Sheet.Name; } set { Sheet.Name = value; } }
         public int Index { get { return _book.Package.Workbook.Worksheets.ToList().IndexOf(Sheet) + 1; } }
         public Workbook Parent { get { return _book; } }
@@ -784,8 +786,8 @@ namespace Microsoft.Office.Interop.Excel
             return true;
         }
 
-        public dynamic Select() { _sheet.Activate(); return true; }
-        public dynamic Activate() { _sheet.Activate(); return true; }
+        public dynamic Select() { _sheet.ActiveCell = Cell(_r1, _c1); _sheet.Activate(); return true; }
+        public dynamic Activate() { return Select(); }
 
         public IEnumerator GetEnumerator()
         {

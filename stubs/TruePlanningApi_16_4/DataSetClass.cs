@@ -9,14 +9,17 @@ using System.Xml.Linq;
 namespace TruePlanningApi_16_4
 {
     /// <summary>
-    /// Grid types whose name holds "DataItem" have one row per Input and Metric of each cost object;
+    /// Grid types whose name holds "DataItem" have one row per cost object and per each of its Inputs and Metrics (DataItemGrid.cs);
     /// "Metric" or "Output" grids one row per cost object with its metrics as columns; any other grid one
     /// row per cost object with its inputs as columns. The "ColumnInfo" list (names joined by ";") picks
     /// the columns. A cell is the row element's attribute of the column's name without spaces, else the
     /// value of the cost object's input or metric of that name, else the cost object's attribute; "Row",
-    /// "Indent", "Cost Object Name" (the definition), "Full Path", "Item Name", "IOType" and "CostOject Row" are worked out.
+    /// "Indent", "Cost Object Name" (the definition), "Full Path", "Include" ("Yes" unless set) and "CostOject Row" are worked out.
+    /// The calculator engines (feature CalculatorName) have one row per cost object of the catalog calculator's
+    /// definition, its inputs (kept in the cost object's Calculator element) or outputs as columns; GridName
+    /// "Units" asks for the units grid.
     /// </summary>
-    public class DataSetClass : DataSet
+    public partial class DataSetClass : DataSet
     {
         readonly ProjectClass _project;
         readonly string _gridName;
@@ -27,6 +30,7 @@ namespace TruePlanningApi_16_4
         bool _cleared;
         DataSetClass _units;
         bool _isUnits;
+        readonly XElement _calculator;
 
         public DataSetClass(ProjectClass project, GridOptionsClass options)
         {
@@ -34,16 +38,18 @@ namespace TruePlanningApi_16_4
             _gridName = options.GetFeatureValue("GridName") ?? options.GridType;
             _items = options.GridType.Contains("DataItem");
             string child = options.GridType.Contains("Metric") || options.GridType.Contains("Output") ? "Metric" : "Input";
-            _costObjects = project.AllCostObjects.ToList();
-            _rows = _items ? _costObjects.SelectMany(c => c.Element.Elements().Where(e => e.Name == "Input" || e.Name == "Metric")).ToList()
+            _calculator = options.GridType.StartsWith("CProjectElementCalculator") ? CatalogDataSet.Catalog.Elements("Calculator").FirstOrDefault(c => (string)c.Attribute("Name") == options.GetFeatureValue("CalculatorName")) : null;
+            _isUnits = _calculator != null && _gridName == "Units";
+            _costObjects = project.AllCostObjects.Where(c => _calculator == null || _calculator.Elements("Input").Any(i => (string)i.Attribute("CODefName") == c.DefinitionName)).ToList();
+            _rows = _items ? _costObjects.SelectMany(c => c.Element.Elements().Where(e => e.Name == "Input" || e.Name == "Metric").Prepend(c.Element)).ToList()
                            : _costObjects.Select(c => c.Element).ToList();
             string columnInfo = options.GetFeatureList("ColumnInfo");
             _columns = columnInfo != "" ? columnInfo.Split(';').Where(c => c != "").ToArray()
-                : _items ? new[] { "Item Name", "Full Path", "IOType", "Value", "Unit" }
+                : _calculator != null ? new[] { "Indent", "Row", "Name", "Cost Object Name", "Id" }.Take(child == "Input" ? 5 : 4).Concat(_calculator.Elements(child == "Input" ? "Input" : "Output").Select(e => (string)e.Attribute("Name"))).ToArray()
                 : new[] { "Name", "Indent" }.Concat(_rows.SelectMany(r => r.Elements(child)).Select(e => (string)e.Attribute("Name")).Distinct()).ToArray();
         }
 
-        public int GetDataGridCount() => _cleared ? 0 : 1;
+        public int GetDataGridCount() => _cleared ? 0 : _items ? 2 : 1;
         public int GetRowCount(int gridIndex) => Grid(gridIndex)._rows.Count;
         public int GetColumnCount(int gridIndex) => Grid(gridIndex)._columns.Length;
         public string GetGridName(int gridIndex) => Grid(gridIndex)._gridName;
@@ -51,7 +57,8 @@ namespace TruePlanningApi_16_4
         /// <summary>One row per column: [i, 0] is its caption.</summary>
         public Array GetColumnDescriptor(int gridIndex)
         {
-            var descriptor = new object[Grid(gridIndex)._columns.Length, 1];
+            if (gridIndex != 0) return Grid(gridIndex).GetColumnDescriptor(0);
+            var descriptor = new object[_columns.Length, 1];
             for (int i = 0; i < _columns.Length; i++) descriptor[i, 0] = _columns[i];
             return descriptor;
         }
@@ -59,7 +66,8 @@ namespace TruePlanningApi_16_4
         /// <summary>One row per grid row: [j, 0] the Id, [j, 1] the name, [j, 2] the cost object's level.</summary>
         public Array GetRowDescriptor(int gridIndex)
         {
-            var descriptor = new object[Grid(gridIndex)._rows.Count, 3];
+            if (gridIndex != 0) return Grid(gridIndex).GetRowDescriptor(0);
+            var descriptor = new object[_rows.Count, 3];
             for (int j = 0; j < _rows.Count; j++)
             {
                 descriptor[j, 0] = (string)_rows[j].Attribute("Id");
@@ -72,6 +80,7 @@ namespace TruePlanningApi_16_4
         /// <summary>The cells that hold a value, one per row as (row, column, value); none once the data is cleared.</summary>
         public Array GetGrid(int gridIndex)
         {
+            if (gridIndex != 0) return Grid(gridIndex).GetGrid(0);
             var cells = new List<object[]>();
             for (int j = 0; j < (Grid(gridIndex)._cleared ? 0 : _rows.Count); j++)
                 for (int i = 0; i < _columns.Length; i++)
@@ -100,9 +109,10 @@ namespace TruePlanningApi_16_4
         public void ClearData() => _cleared = true;
         public void ClearDataButKeepThisGrid(string gridName) => _cleared = gridName != _gridName;
 
-        /// <summary>Grid 1 holds the units of grid 0's inputs and metrics.</summary>
+        /// <summary>Grid 1 holds the units of grid 0's inputs and metrics, or a data item grid's cost object properties.</summary>
         DataSetClass Grid(int gridIndex)
         {
+            if (gridIndex == 1 && _items) return Properties();
             if (gridIndex == 1 && !_isUnits)
             {
                 if (_units == null) { _units = (DataSetClass)MemberwiseClone(); _units._isUnits = true; }
@@ -112,12 +122,15 @@ namespace TruePlanningApi_16_4
             return this;
         }
 
-        CostObjectClass CostObjectOf(int row) => _costObjects.First(c => c.Element == (_items ? _rows[row].Parent : _rows[row]));
+        CostObjectClass CostObjectOf(int row) => _costObjects.First(c => c.Element == (_rows[row].Name == "CostObject" ? _rows[row] : _rows[row].Parent));
 
         object Cell(int row, int column)
         {
+            if (_items && ItemCell(row, _columns[column]) is object item) return item;
             XElement target = Target(row, column, out string attribute);
-            if (target != null) return _isUnits ? (attribute == "Value" ? (string)target.Attribute("Unit") : null) : (string)target.Attribute(attribute);
+            string unit = (string)_calculator?.Elements("Input").FirstOrDefault(i => (string)i.Attribute("Name") == _columns[column])?.Attribute("Units");
+            if (target != null) return _isUnits ? (attribute == "Value" ? (string)target.Attribute("Unit") ?? unit : null) : (string)target.Attribute(attribute);
+            if (_isUnits) return unit;
             CostObjectClass co = CostObjectOf(row);
             switch (_columns[column])
             {
@@ -125,8 +138,7 @@ namespace TruePlanningApi_16_4
                 case "Indent": return co.Level;
                 case "Cost Object Name": return co.DefinitionName;
                 case "Full Path": return co.Path;
-                case "Item Name": return (string)_rows[row].Attribute("Name");
-                case "IOType": return _rows[row].Name == "Metric" ? 1 : 0;
+                case "Include": return "Yes";
                 case "CostOject Row": return co.Row + 1;
                 default: return null;
             }
@@ -134,22 +146,34 @@ namespace TruePlanningApi_16_4
 
         void Write(int row, int column, object value)
         {
-            XElement target = Target(row, column, out string attribute) ?? _rows[row];
+            XElement target = Target(row, column, out string attribute);
+            if (target == null && _calculator?.Elements("Input").Any(i => (string)i.Attribute("Name") == _columns[column]) == true)
+            {
+                XElement calculator = CalculatorOf(row) ?? new XElement("Calculator", new XAttribute("Name", (string)_calculator.Attribute("Name")));
+                if (calculator.Parent == null) _rows[row].Add(calculator);
+                calculator.Add(target = new XElement("Input", new XAttribute("Name", _columns[column])));
+                attribute = _isUnits ? "Unit" : "Value";
+            }
+            target = target ?? _rows[row];
             target.SetAttributeValue(attribute, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
             _project.MarkDirty();
         }
+
+        /// <summary>The row's Calculator element of this grid's calculator, if it holds any input yet.</summary>
+        XElement CalculatorOf(int row) => _calculator == null ? null : _rows[row].Elements("Calculator").FirstOrDefault(c => (string)c.Attribute("Name") == (string)_calculator.Attribute("Name"));
 
         /// <summary>The element and attribute that hold a cell, or null when no element holds it.</summary>
         XElement Target(int row, int column, out string attribute)
         {
             string name = _columns[column];
-            attribute = name.Replace(" ", "");
+            string local = attribute = name.Replace(" ", "");
             XElement element = _rows[row];
-            if (element.Attribute(attribute) != null) return element;
-            XElement item = CostObjectOf(row).Element.Elements().FirstOrDefault(e => (e.Name == "Input" || e.Name == "Metric") && (string)e.Attribute("Name") == name);
+            if (element.Attributes().Any(a => a.Name.LocalName == local)) return element;
+            XElement item = (CalculatorOf(row)?.Elements() ?? Enumerable.Empty<XElement>()).Concat(CostObjectOf(row).Element.Elements())
+                .FirstOrDefault(e => (e.Name == "Input" || e.Name == "Metric") && (string)e.Attribute("Name") == name);
             if (item != null) { attribute = "Value"; return item; }
             XElement parent = _items ? element.Parent : null;
-            return parent?.Attribute(attribute) != null ? parent : null;
+            return parent != null && parent.Attributes().Any(a => a.Name.LocalName == local) ? parent : null;
         }
     }
 }

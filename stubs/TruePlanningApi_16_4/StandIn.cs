@@ -215,7 +215,7 @@ namespace TruePlanningApi_16_4
     public class GridOptionsClass : GridOptions
     {
         readonly Dictionary<string, string> _features = new Dictionary<string, string>();
-        public GridOptionsClass(string gridType) { GridType = gridType; }
+        public GridOptionsClass(string gridType) { GridType = gridType; if (gridType.Contains("DataItem")) SetFeatureList("ColumnInfo", DataSetClass.ItemColumns); }
         public string GridType { get; }
         public void SetFeatureValue(string featureName, string Value) => _features[featureName] = Value;
         public string GetFeatureValue(string featureName) => _features.TryGetValue(featureName, out string v) ? v : null;

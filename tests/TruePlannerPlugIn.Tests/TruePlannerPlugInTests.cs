@@ -136,4 +136,35 @@ public class TruePlannerPlugInTests
         Assert.Equal(Path.Combine(_dir, "Radar.xml"), form.Controls.Find("textBoxProject", true).Single().Text);
         form.Close();
     }
+
+    static void Click(Form form, string button) => ((Button)form.Controls.Find(button, true).Single()).PerformClick();
+
+    [Fact]
+    public void TheVariableSelectionTicksAllVariablesOfTheProjectAndTheRunReturnsTheNewOutputs()
+    {
+        System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+        ModelCenterApplication app;
+        IComponentPlugIn plugIn = PlugIn(Setup(Project()), out app);
+        plugIn.show();
+        LANVEMEXPlugInForm form = Application.OpenForms.OfType<LANVEMEXPlugInForm>().Single();
+        EventHandler pick = null;
+        pick = (s, e) =>
+        {
+            PBSVariablesForm pbs = Application.OpenForms.OfType<PBSVariablesForm>().SingleOrDefault();
+            if (pbs == null || !pbs.Visible) return;
+            Application.Idle -= pick;
+            Click(pbs, "selectAllButton");
+            Click(pbs, "buttonOK");
+        };
+        Application.Idle += pick;
+
+        Click(form, "editVariablesButton");
+        Click(form, "applyButton");
+        form.Close();
+        plugIn.run();
+
+        Assert.Equal("1200", app.Component.Variable("System.Outputs.EstimatedCost_2").Value);
+        Assert.Equal("300", app.Component.Variable("System.Outputs.EstimatedCost_3").Value);
+        Assert.Contains("UserData=\"System.Antenna:Input:Weight\"", plugIn.toString());
+    }
 }

@@ -182,6 +182,18 @@ namespace TruePlanningXL.Tests
             var sheet = host.Sheets.Values.Single(d => (string)d.GetCell(0, 0) == "Calculator");
             Assert.Equal("Hardware.Hardware Component.Hardware Calculators.Weight Calculator", sheet.GetCell(0, 1));
             Assert.Contains("Board", ((object[,])sheet.Data).Cast<object>());
+            Assert.Equal(new object[] { "Weight Calculator : Density", "Weight Calculator : Volume", "Weight" }, Enumerable.Range(5, 3).Select(c => sheet.GetCell(1, c)));
+
+            // The calculator runs on its own inputs: the edited row's value reaches the calculator in the project
+            // (the add-in's ExcelEngine marks the row to run; this host keeps the sheet as data).
+            string name = host.Sheets.Single(d => d.Value == sheet).Key;
+            sheet.SetCell(2, 5, 0.25);
+            sheet.SetCell(2, 4, "Yes");
+            host.VM.ExcelSheetChanged(name, 3, 6, new object[,] { { 0.25 } }, "Calculator");
+            host.VM.RunCalculators("Book1");
+            host.VM.SaveProject("Book1", false);
+            var calculator = XDocument.Load(project).Root.Elements("CostObject").Single(c => (string)c.Attribute("Name") == "Board").Element("Calculator");
+            Assert.Equal("0.25", (string)calculator.Elements("Input").Single(i => (string)i.Attribute("Name") == "Weight Calculator : Density").Attribute("Value"));
         }
     }
 }

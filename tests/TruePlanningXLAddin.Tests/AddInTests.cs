@@ -77,6 +77,62 @@ namespace TruePlanningXLAddin.Tests
             Assert.Equal(new[] { "MessageForm: Select the PBS sheet." }, Click("button1"));
         }
 
+        /// <summary>A project created through the API from a PBS sheet of an assembly and two boards.</summary>
+        private Excel.Worksheet CreateProject()
+        {
+            Excel.Worksheet pbs = host.Sheet("PBS", "Cost Objects");
+            object[] cells = { "Order", "Level", "Name", "Cost Object Type", 1.0, 1.0, "Sat", "Assembly", 2.0, 2.0, "Board", "Hardware Component", 3.0, 2.0, "Frame", "Hardware Component" };
+            for (int i = 0; i < cells.Length; i++) pbs.Cells[2 + i / 4, 1 + i % 4].Value2 = cells[i];
+            host.Api.CreateProject("United States", "Default", "2024", System.IO.Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid() + ".tpprj"));
+            return pbs;
+        }
+
+        private void CloseProject()
+        {
+            TruePlanningXLBrain.Brain.GetBrains(null).SetTPFileName("");
+            foreach (Excel.Worksheet sheet in host.Excel.ActiveWorkbook.Worksheets.Cast<Excel.Worksheet>().Where(w => w.Name != "Sheet1").ToList()) sheet.Delete();
+        }
+
+        [Fact]
+        public void GenerateReport_IsForTheSelectedPbsRow()
+        {
+            try
+            {
+                CreateProject().Cells[4, 3].Select();
+
+                Assert.StartsWith("FavoriteReportForm", Click("button1").Single());
+                Assert.Contains("Report Board", host.Excel.ActiveWorkbook.Worksheets.Cast<Excel.Worksheet>().Select(w => w.Name));
+            }
+            finally
+            {
+                CloseProject();
+            }
+        }
+
+        [Fact]
+        public void LookUpValue_IsForTheSelectedCalculatorCell()
+        {
+            try
+            {
+                CreateProject();
+                host.Api.LaunchCalculatorSelector();
+                host.Api.SelectCalculators_SelectForAdd("Hardware~!~Hardware Component~!~Hardware Calculators~!~Weight Calculator");
+                host.Api.SelectCalculators_Add();
+                host.Api.SelectCalculators_OK();
+                Excel.Worksheet calculator = host.Excel.ActiveWorkbook.Worksheets["Weight Calculator"];
+                calculator.Cells[4, 7].Select();
+
+                string dialog = Click("btn_calcLookup").Single();
+
+                Assert.StartsWith("LookupCalcVal", dialog);
+                Assert.Contains("Weight Calculator : Density Units", dialog);
+            }
+            finally
+            {
+                CloseProject();
+            }
+        }
+
         [Fact]
         public void Preferences_OKFillsTheChosenSheets()
         {

@@ -49,10 +49,6 @@ unsafe partial class CaseConfigurationList {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class ColumnCollection {
-}
-}
-namespace WeldeMex.Aceit.AceEngine {
-unsafe partial class ColumnCollection {
 unsafe partial class Iterator {
 	bool global::System.Collections.IEnumerator.MoveNext() { throw new global::System.NotSupportedException(); }
 	void global::System.Collections.IEnumerator.Reset() { throw new global::System.NotSupportedException(); }
@@ -256,6 +252,7 @@ unsafe partial class CaseInputsCollection {
 	global::System.Collections.IEnumerator global::System.Collections.IEnumerable.GetEnumerator() { throw new global::System.NotSupportedException(); }
 	public global::System.Collections.IEnumerator GetEnumerator() { throw new global::System.NotSupportedException(); }
 	public void DisposeUnmanagedResources() { throw new global::System.NotSupportedException(); }
+	public global::WeldeMex.Aceit.AceEngine.CaseInputs Add(global::WeldeMex.Aceit.AceEngine.CaseInputs a0, int a1) { throw new global::System.NotSupportedException(); }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -645,10 +642,6 @@ unsafe partial class RowFormat {
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
-unsafe partial class UniqueIDReplacer {
-}
-}
-namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class ModelProperties {
 	public void ReleaseNative() { throw new global::System.NotSupportedException(); }
 }
@@ -749,10 +742,6 @@ unsafe partial class RiskCDF {
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
-unsafe partial class RiskSpecification {
-}
-}
-namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class NavigationTraceback {
 	public void DisposeUnmanagedResources() { throw new global::System.NotSupportedException(); }
 }
@@ -779,6 +768,7 @@ unsafe partial class ActivityDirector {
 	public global::WeldeMex.Aceit.Util.Wpf.ObservableCollection<global::WeldeMex.Aceit.AceEngine.AceAction> GetUndoStack(bool a0) { throw new global::System.NotSupportedException(); }
 	public bool IsUndoing { get; set; }
 	public bool IsRedoing { get; set; }
+	public global::WeldeMex.Aceit.AceEngine.AceAction GetCurrentDelegateAction(string a0) { throw new global::System.NotSupportedException(); }
 	public void ReleaseResources() { throw new global::System.NotSupportedException(); }
 }
 }
@@ -958,19 +948,12 @@ unsafe partial struct RowFormatFFI {
 }
 }
 }
-unsafe partial struct TICEInflator {
-unsafe partial struct InflatorFFI {
-unsafe partial struct RiskSpecificationFFI {
-}
-}
-}
 unsafe partial class ModuleUninitializer {
 unsafe partial struct _ModuleUninitializer {
 	internal static void AddHandler(global::System.EventHandler a0) { throw new global::System.NotSupportedException(); }
 }
 }
 unsafe partial struct TICEInflator {
-	public partial struct InflatorFFI { }
 	public partial struct TSearchMode { }
 	public enum TType { }
 }
@@ -986,6 +969,8 @@ unsafe partial struct TModelProperties {
 unsafe partial struct TConfiguration {
 	public enum TGroupingActivation { }
 	public enum TResultType { }
+	public void PercCmplStartFromZero(bool a0) { throw new global::System.NotSupportedException(); }
+	public void PercCmplStartToHundred(bool a0) { throw new global::System.NotSupportedException(); }
 }
 unsafe partial struct TCase {
 unsafe partial struct TEntry {
@@ -1013,21 +998,24 @@ unsafe partial struct AccessCollection {
 unsafe partial struct TICEInflator {
 unsafe partial struct InflatorFFI {
 	public partial struct ValidationErrorLoggerFFI { }
-	public partial struct RiskParameterFFI { }
 	public partial struct RowFormatFFI { }
-	public partial struct RiskSpecificationFFI { }
 }
 }
 unsafe partial class ModuleUninitializer {
 	public partial struct _ModuleUninitializer { }
 }
-namespace WeldeMex.Aceit.AceEngine { internal partial class NativeEngine { } }
-namespace WeldeMex.Aceit.AceEngine { internal partial class Externs { } }
-namespace WeldeMex.Aceit.AceEngine { internal partial class UnsafeNativeMethods { } }
-namespace WeldeMex.Aceit.AceEngine { internal partial class GoalSeek { } }
-namespace WeldeMex.Aceit.AceEngine { internal partial class NativeMemory { } }
-namespace WeldeMex.Aceit.AceEngine { internal partial class TColumnIDs { } }
-internal partial class ModuleUninitializer { }
+unsafe partial struct TSessionActivities {
+	public bool UndoStackEmpty() { throw new global::System.NotSupportedException(); }
+	public bool RedoStackEmpty() { throw new global::System.NotSupportedException(); }
+	public bool HasUndo() { throw new global::System.NotSupportedException(); }
+	public bool HasRedo() { throw new global::System.NotSupportedException(); }
+	public global::TActivityDirector.TAction* PeekUndoStack(bool a0) { throw new global::System.NotSupportedException(); }
+	public global::TActivityDirector.TAction* PeekRedoStack(bool a0) { throw new global::System.NotSupportedException(); }
+	public void ClearUndoStack() { throw new global::System.NotSupportedException(); }
+	public void ClearRedoStack() { throw new global::System.NotSupportedException(); }
+	public void Register(global::WeldeMex.Aceit.AceEngine.IListener a0) { throw new global::System.NotSupportedException(); }
+	public void Unregister(global::WeldeMex.Aceit.AceEngine.IListener a0) { throw new global::System.NotSupportedException(); }
+}
 namespace WeldeMex.Aceit.AceEngine {
 partial class MilestoneProfile { partial class Iterator { object global::System.Collections.IEnumerator.Current { get { throw new global::System.NotSupportedException(); } } } }
 partial class CaseInputs { partial class Iterator { object global::System.Collections.IEnumerator.Current { get { throw new global::System.NotSupportedException(); } } } }
@@ -1069,6 +1057,7 @@ unsafe partial class SessionFormat {
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class ModelProperties {
 	public object StartMonth { get; set; }
+	public string Currency { get { throw new global::System.NotSupportedException(); } }
 }
 }
 
@@ -1113,10 +1102,6 @@ unsafe partial class RiskGroup {
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
-unsafe partial class RiskSpecification {
-}
-}
-namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class CaseInputs {
 unsafe partial class Entry {
 	public Entry(string a0, int a1, double a2, global::WeldeMex.Aceit.AceEngine.CaseInputs.Entry.Type a3) { throw new global::System.NotSupportedException(); }
@@ -1136,7 +1121,7 @@ unsafe partial class AceAction {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class Results {
-	public Results(global::System.IntPtr a0) { }
+	public unsafe Results(global::System.IntPtr a0) : this((global::TResults*)a0) { }
 	public unsafe Results(global::TResults* a0) { m_Results = a0; }
 }
 }

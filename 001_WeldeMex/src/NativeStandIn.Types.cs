@@ -939,6 +939,10 @@ using System.Runtime.InteropServices;
 {
 	private long m_Storage;
 }
+[StructLayout(LayoutKind.Sequential, Size = 8)] public partial struct TMilestoneDates
+{
+	private long m_Storage;
+}
 [StructLayout(LayoutKind.Sequential, Size = 8)] public partial struct TModelProperties
 {
 	private long m_Storage;

@@ -1,9 +1,9 @@
 // Stand-in for the native ACE engine (not in the tree; a whole cost engine is not rebuilt here).
 // It keeps an estimate's rows, columns and cells in memory, reads and saves them through 009's
-// AcesFile ("estimate.xml" in the session files), and keeps the undo and redo stacks, risk
-// specifications (parameters by kind, CDF table), a row's risk draws and their statistics. The native
-// blocks the wrappers hold (TItemManager*, TItem*, TModelProperties*, RawRecordAi*,
-// TSessionActivities*) are 8-byte slots holding a GCHandle to the managed object behind them.
+// AcesFile ("estimate.xml" in the session files), and keeps risk specifications (parameters by kind,
+// CDF table), a row's risk draws and their statistics. The native blocks the wrappers hold
+// (TItemManager*, TItem*, TModelProperties*, RawRecordAi*) are 8-byte slots holding a GCHandle to the
+// managed object behind them.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -180,58 +180,6 @@ internal sealed unsafe class EngineEstimate
         Rows.InsertRange(InsertionPoint > First ? InsertionPoint - 1 - Count : InsertionPoint - 1, block);
         return true;
     }
-}
-
-/// <summary>The undo and redo stacks behind TSessionActivities.</summary>
-internal sealed unsafe class EngineActivities
-{
-    public readonly Stack<IntPtr> Undo = new Stack<IntPtr>();
-    public readonly Stack<IntPtr> Redo = new Stack<IntPtr>();
-    public readonly List<WeldeMex.Aceit.AceEngine.IListener> Listeners = new List<WeldeMex.Aceit.AceEngine.IListener>();
-}
-
-public unsafe partial struct TSessionActivities
-{
-    private EngineActivities Activities
-    {
-        get
-        {
-            fixed (TSessionActivities* self = &this)
-                return EngineHandle.Get<EngineActivities>(self);
-        }
-    }
-
-    public bool UndoStackEmpty() { return Activities.Undo.Count == 0; }
-    public bool RedoStackEmpty() { return Activities.Redo.Count == 0; }
-    public bool HasUndo() { return !UndoStackEmpty(); }
-    public bool HasRedo() { return !RedoStackEmpty(); }
-
-    public TActivityDirector.TAction* PeekUndoStack(bool Remove)
-    {
-        return (TActivityDirector.TAction*)(Remove ? Activities.Undo.Pop() : Activities.Undo.Peek());
-    }
-
-    public TActivityDirector.TAction* PeekRedoStack(bool Remove)
-    {
-        return (TActivityDirector.TAction*)(Remove ? Activities.Redo.Pop() : Activities.Redo.Peek());
-    }
-
-    public void ClearUndoStack() { Activities.Undo.Clear(); }
-    public void ClearRedoStack() { Activities.Redo.Clear(); }
-    public void Register(WeldeMex.Aceit.AceEngine.IListener Listener) { Activities.Listeners.Add(Listener); }
-    public void Unregister(WeldeMex.Aceit.AceEngine.IListener Listener) { Activities.Listeners.Remove(Listener); }
-}
-
-public unsafe partial struct TConfiguration
-{
-    public void PercCmplStartFromZero(bool Value) { throw new NotSupportedException(); }
-    public void PercCmplStartToHundred(bool Value) { throw new NotSupportedException(); }
-}
-
-[StructLayout(LayoutKind.Sequential, Size = 8)]
-public partial struct TMilestoneDates
-{
-    private long m_Storage;
 }
 
 internal unsafe partial class Module1
@@ -525,22 +473,6 @@ namespace WeldeMex.Aceit.AceEngine
         }
     }
 
-    public partial class ActivityDirector
-    {
-        public AceAction GetCurrentDelegateAction(string DelegateName)
-        {
-            throw new NotSupportedException();
-        }
-    }
-
-    public partial class CaseInputsCollection
-    {
-        public CaseInputs Add(CaseInputs CaseToAdd, int ID)
-        {
-            throw new NotSupportedException();
-        }
-    }
-
     /// <summary>The engine's random numbers for distribution seeds.</summary>
     internal static class NativeMethods
     {
@@ -568,11 +500,6 @@ namespace WeldeMex.Aceit.AceEngine
             Multiplier = NewMultiplier;
             Value = NewValue;
         }
-    }
-
-    public partial class ModelProperties
-    {
-        public string Currency { get { throw new NotSupportedException(); } }
     }
 }
 

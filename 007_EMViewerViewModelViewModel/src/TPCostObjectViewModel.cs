@@ -30,9 +30,6 @@ namespace EMViewerViewModel.ViewModel
 
         public string Name { get { return _node.Name; } }
         public Guid CostObjectId { get { return _node.Id; } }
-        public string InternalName { get { return _node.InternalName; } }
-
-        public byte[] ImageName { get { return GetImageHandler() == null ? null : GetImageHandler().GetImageData(_node.InternalName); } }
 
         protected override void LoadChildren()
         {

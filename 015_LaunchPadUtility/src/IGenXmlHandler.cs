@@ -12,7 +12,6 @@ namespace LaunchPadUtility
         SortedDictionary<int, List<string>> GetWBSMapFromMapFile(string fileName, string appPath);
         SortedDictionary<Guid, List<List<string>>> GetHoursByMonthPerWbsElement(string fileName, string appPath);
         SortedDictionary<Guid, List<string>> GetWBSResultsFromMapFile(string fileName, string appPath);
-        string GetXmlFromFile(string fileName);
         void UpdateXMLForLaunchTypeAndTargetPath(string inboundFileName, string targetPath, string appPath, string outboundFileName);
         string GetTargetFileFromTPMap(string targetpath, string appPath);
         string GetLaunchType(string targetpath, string appPath);

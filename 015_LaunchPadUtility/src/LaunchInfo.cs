@@ -10,7 +10,6 @@ namespace LaunchPadUtility
         {
             Undefined,
             NormalLaunch,
-            ProgramStartup,
             CommandLine,
             NewFile,
             FileOpened,

@@ -66,16 +66,15 @@ namespace System.Windows.Forms.DataVisualization.Charting
         /// <summary>Gives each series (each point of a pie) without a colour the colour of the palette at its place.</summary>
         public void ApplyPaletteColors()
         {
-            Color[] colors = Palettes.Get(Palette);
             for (int i = 0; i < Series.Count; i++)
             {
                 Series s = Series[i];
-                if (s.Color.IsEmpty) s.Color = colors[i % colors.Length];
+                if (s.Color.IsEmpty) s.Color = Palettes.At(Palette, i);
                 if (IsPie(s.ChartType))
                 {
                     for (int j = 0; j < s.Points.Count; j++)
                     {
-                        if (s.Points[j].Color.IsEmpty) s.Points[j].Color = colors[j % colors.Length];
+                        if (s.Points[j].Color.IsEmpty) s.Points[j].Color = Palettes.At(Palette, j);
                     }
                 }
             }
@@ -144,9 +143,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
         private Color ColorOf(Series s, int seriesIndex)
         {
-            if (!s.Color.IsEmpty) return s.Color;
-            Color[] colors = Palettes.Get(Palette);
-            return colors[seriesIndex % colors.Length];
+            return s.Color.IsEmpty ? Palettes.At(Palette, seriesIndex) : s.Color;
         }
 
         private void Draw(Graphics g, Rectangle bounds)
@@ -161,7 +158,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 SizeF size = g.MeasureString(title.Text, title.Font, (int)rest.Width);
                 RectangleF r = new RectangleF(rest.X, rest.Y, rest.Width, size.Height);
                 using (StringFormat format = new StringFormat { Alignment = StringAlignment.Center }) g.DrawString(title.Text, title.Font, Brushes.Black, r, format);
-                Add(r, new HitTestResult { ChartElementType = ChartElementType.Title });
                 rest.Y += size.Height + 4;
                 rest.Height -= size.Height + 4;
             }
@@ -204,12 +200,11 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 if (!s.Enabled || !s.IsVisibleInLegend || !(s.Legend == legend.Name || (first && Legends.FindByName(s.Legend) == null))) continue;
                 if (IsPie(s.ChartType))
                 {
-                    Color[] colors = Palettes.Get(Palette);
                     for (int j = 0; j < s.Points.Count; j++)
                     {
                         DataPoint p = s.Points[j];
                         string text = p.AxisLabel ?? p.XValue.ToString(CultureInfo.CurrentCulture);
-                        items.Add(new KeyValuePair<LegendItem, string>(new LegendItem { Color = p.Color.IsEmpty ? colors[j % colors.Length] : p.Color }, text));
+                        items.Add(new KeyValuePair<LegendItem, string>(new LegendItem { Color = p.Color.IsEmpty ? Palettes.At(Palette, j) : p.Color }, text));
                     }
                     continue;
                 }
@@ -222,38 +217,23 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
         private static readonly Font LegendFont = new Font("Microsoft Sans Serif", 8f);
 
-        /// <summary>Draws the legend's items beside the free space (or at its Position) and returns the space left.</summary>
+        /// <summary>Draws the legend's items at the right of the free space and returns the space left.</summary>
         private RectangleF DrawLegend(Graphics g, Legend legend, RectangleF rest, Rectangle bounds)
         {
             List<KeyValuePair<LegendItem, string>> items = LegendItems(legend);
             if (items.Count == 0) return rest;
             float rowHeight = LegendFont.GetHeight(g) + 4;
             float textWidth = items.Max(i => g.MeasureString(i.Value ?? "", LegendFont).Width);
-            bool vertical = legend.Docking == Docking.Left || legend.Docking == Docking.Right;
             float width = Math.Min(rest.Width / 2, textWidth + 34);
-            float height = vertical ? Math.Min(rest.Height, rowHeight * items.Count + 6) : rowHeight + 6;
-            RectangleF r;
-            if (!legend.Position.Auto) r = legend.Position.Resolve(bounds);
-            else
-            {
-                switch (legend.Docking)
-                {
-                    case Docking.Left: r = new RectangleF(rest.X, rest.Y, width, height); rest.X += width + 4; rest.Width -= width + 4; break;
-                    case Docking.Top: r = new RectangleF(rest.X, rest.Y, rest.Width, height); rest.Y += height + 4; rest.Height -= height + 4; break;
-                    case Docking.Bottom: r = new RectangleF(rest.X, rest.Bottom - height, rest.Width, height); rest.Height -= height + 4; break;
-                    default: r = new RectangleF(rest.Right - width, rest.Y, width, height); rest.Width -= width + 4; break;
-                }
-            }
+            RectangleF r = new RectangleF(rest.Right - width, rest.Y, width, Math.Min(rest.Height, rowHeight * items.Count + 6));
+            rest.Width -= width + 4;
             legend.Position.LaidOut(r, bounds);
             if (!legend.BackColor.IsEmpty) using (Brush b = new SolidBrush(legend.BackColor)) g.FillRectangle(b, r);
             if (!legend.BorderColor.IsEmpty) using (Pen p = MakePen(legend.BorderColor, legend.BorderWidth, legend.BorderDashStyle)) g.DrawRectangle(p, r.X, r.Y, r.Width, r.Height);
-            Add(r, new HitTestResult { ChartElementType = ChartElementType.LegendArea });
 
             float x = r.X + 3, y = r.Y + 3;
             foreach (KeyValuePair<LegendItem, string> entry in items)
             {
-                float itemWidth = vertical ? r.Width - 6 : g.MeasureString(entry.Value ?? "", LegendFont).Width + 30;
-                if (!vertical && x + itemWidth > r.Right && x > r.X + 3) break;
                 RectangleF swatch = new RectangleF(x, y + 2, 20, rowHeight - 6);
                 LegendItem item = entry.Key;
                 if (item.ImageStyle == LegendImageStyle.Rectangle)
@@ -269,9 +249,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
                     DrawMarker(g, item.MarkerStyle, new PointF(swatch.X + 10, swatch.Y + swatch.Height / 2), Math.Max(5, item.MarkerSize), item.Color);
                 }
                 g.DrawString(entry.Value ?? "", LegendFont, Brushes.Black, x + 24, y);
-                Add(new RectangleF(x, y, itemWidth, rowHeight), new HitTestResult { ChartElementType = ChartElementType.LegendItem });
-                if (vertical) { y += rowHeight; if (y + rowHeight > r.Bottom) break; }
-                else x += itemWidth + 6;
+                y += rowHeight;
+                if (y + rowHeight > r.Bottom) break;
             }
             return rest;
         }
@@ -378,7 +357,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
         private void DrawAxis(Graphics g, ChartArea area, Axis axis, RectangleF plot)
         {
-            if (axis.Enabled == AxisEnabled.False) return;
             List<KeyValuePair<double, string>> labels = TickLabels(axis);
             if (axis.MajorGrid.Enabled)
             {
@@ -427,7 +405,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 extent = Math.Max(extent, axis.Vertical ? size.Width : size.Height);
                 RectangleF at = axis.Vertical ? new RectangleF(plot.Left - 6 - size.Width, p - lineHeight / 2, size.Width, size.Height) : new RectangleF(p - size.Width / 2, plot.Bottom + 5, size.Width, size.Height);
                 g.DrawString(label.Value, font, Brushes.Black, at.Location);
-                Add(at, new HitTestResult { ChartElementType = ChartElementType.AxisLabels });
             }
 
             if (string.IsNullOrEmpty(axis.Title)) return;
@@ -441,13 +418,10 @@ namespace System.Windows.Forms.DataVisualization.Charting
                     g.RotateTransform(-90);
                     g.DrawString(axis.Title, axis.TitleFont, Brushes.Black, new RectangleF(-plot.Height / 2, 0, plot.Height, titleHeight + 2), format);
                     g.Restore(state);
-                    Add(new RectangleF(plot.Left - 10 - extent - titleHeight, plot.Top, titleHeight, plot.Height), new HitTestResult { ChartElementType = ChartElementType.AxisTitle });
                 }
                 else
                 {
-                    RectangleF at = new RectangleF(plot.Left, plot.Bottom + 7 + extent, plot.Width, titleHeight + 2);
-                    g.DrawString(axis.Title, axis.TitleFont, Brushes.Black, at, format);
-                    Add(at, new HitTestResult { ChartElementType = ChartElementType.AxisTitle });
+                    g.DrawString(axis.Title, axis.TitleFont, Brushes.Black, new RectangleF(plot.Left, plot.Bottom + 7 + extent, plot.Width, titleHeight + 2), format);
                 }
             }
         }
@@ -561,7 +535,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
             if (total <= 0 || d <= 0) return;
             RectangleF circle = new RectangleF(r.X + (r.Width - d) / 2, r.Y + (r.Height - d) / 2, d, d);
             area.PlotRectangle = circle;
-            Color[] colors = Palettes.Get(Palette);
             float angle = -90;
             for (int i = 0; i < s.Points.Count; i++)
             {
@@ -569,7 +542,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 float sweep = (float)(Math.Abs(p.Y) / total * 360);
                 GraphicsPath path = new GraphicsPath();
                 if (sweep >= 360) path.AddEllipse(circle); else path.AddPie(circle.X, circle.Y, circle.Width, circle.Height, angle, sweep);
-                using (Brush b = new SolidBrush(p.Color.IsEmpty ? colors[i % colors.Length] : p.Color)) g.FillPath(b, path);
+                using (Brush b = new SolidBrush(p.Color.IsEmpty ? Palettes.At(Palette, i) : p.Color)) g.FillPath(b, path);
                 g.DrawPath(Pens.White, path);
                 _hits.Add(new Hit { Path = path, Result = new HitTestResult { ChartElementType = ChartElementType.DataPoint, Series = s, PointIndex = i } });
                 angle += sweep;
@@ -610,28 +583,20 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 g.DrawRectangle(Pens.Black, rect.X, rect.Y, rect.Width, rect.Height);
             }
             g.DrawString(text, LegendFont, Brushes.Black, rect);
-            Add(rect, new HitTestResult { ChartElementType = ChartElementType.Annotation });
         }
 
         internal static Pen MakePen(Color color, int width, ChartDashStyle style)
         {
             Pen pen = new Pen(color.IsEmpty ? Color.Black : color, Math.Max(1, width));
-            switch (style)
-            {
-                case ChartDashStyle.Dash: pen.DashStyle = DashStyle.Dash; break;
-                case ChartDashStyle.DashDot: pen.DashStyle = DashStyle.DashDot; break;
-                case ChartDashStyle.DashDotDot: pen.DashStyle = DashStyle.DashDotDot; break;
-                case ChartDashStyle.Dot: pen.DashStyle = DashStyle.Dot; break;
-            }
+            if (style == ChartDashStyle.Dash) pen.DashStyle = DashStyle.Dash;
             return pen;
         }
 
         private static Brush BackBrush(Rectangle r, Color color, Color second, GradientStyle style)
         {
             if (style == GradientStyle.None || second.IsEmpty || r.Width <= 0 || r.Height <= 0) return new SolidBrush(color);
-            bool vertical = style == GradientStyle.TopBottom || style == GradientStyle.VerticalCenter;
-            LinearGradientBrush brush = new LinearGradientBrush(r, color, second, vertical ? LinearGradientMode.Vertical : LinearGradientMode.Horizontal);
-            if (style == GradientStyle.VerticalCenter || style == GradientStyle.HorizontalCenter || style == GradientStyle.Center) brush.SetBlendTriangularShape(0.5f);
+            LinearGradientBrush brush = new LinearGradientBrush(r, color, second, LinearGradientMode.Vertical);
+            if (style == GradientStyle.VerticalCenter) brush.SetBlendTriangularShape(0.5f);
             return brush;
         }
 
@@ -665,8 +630,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
         }
 
-        /// <summary>Fills #VALX, #VALY (each with an optional {format}), #SERIESNAME, #AXISLABEL, #LEGENDTEXT and #INDEX.</summary>
-        internal static string Keywords(string text, Series s, DataPoint p)
+        /// <summary>Fills #VALX, #VALY (each with an optional {format}) and #AXISLABEL.</summary>
+        internal static string Keywords(string text, DataPoint p)
         {
             if (string.IsNullOrEmpty(text) || text.IndexOf('#') < 0) return text;
             text = Regex.Replace(text, @"#VAL([XY])(\{([^}]*)\})?", m =>
@@ -674,7 +639,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 double v = m.Groups[1].Value == "X" ? p.XValue : p.Y;
                 return m.Groups[2].Success ? Formats.Apply("{" + m.Groups[3].Value + "}", v) : v.ToString(CultureInfo.CurrentCulture);
             });
-            return text.Replace("#SERIESNAME", s.Name).Replace("#AXISLABEL", p.AxisLabel ?? "").Replace("#LEGENDTEXT", string.IsNullOrEmpty(s.LegendText) ? s.Name : s.LegendText).Replace("#INDEX", s.Points.IndexOf(p).ToString(CultureInfo.CurrentCulture));
+            return text.Replace("#AXISLABEL", p.AxisLabel ?? "");
         }
 
         protected override void OnMouseMove(MouseEventArgs e)
@@ -686,13 +651,13 @@ namespace System.Windows.Forms.DataVisualization.Charting
             if (hit.ChartElementType == ChartElementType.DataPoint)
             {
                 DataPoint p = hit.Series.Points[hit.PointIndex];
-                text = Keywords(!string.IsNullOrEmpty(p.ToolTip) ? p.ToolTip : hit.Series.ToolTip, hit.Series, p);
+                text = Keywords(!string.IsNullOrEmpty(p.ToolTip) ? p.ToolTip : hit.Series.ToolTip, p);
             }
             if (GetToolTipText != null)
             {
                 ToolTipEventArgs args = new ToolTipEventArgs(e.X, e.Y, text ?? "", hit);
                 GetToolTipText(this, args);
-                text = hit.ChartElementType == ChartElementType.DataPoint ? Keywords(args.Text, hit.Series, hit.Series.Points[hit.PointIndex]) : args.Text;
+                text = hit.ChartElementType == ChartElementType.DataPoint ? Keywords(args.Text, hit.Series.Points[hit.PointIndex]) : args.Text;
             }
             if (text != _toolTipText)
             {

@@ -13,12 +13,11 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public enum SeriesChartType { Point, Line, Spline, StepLine, FastLine, Bar, StackedBar, StackedBar100, Column, StackedColumn, StackedColumn100, Area, StackedArea, StackedArea100, Pie, Doughnut, Radar }
     public enum MarkerStyle { None, Square, Circle, Diamond, Triangle, Cross, Star4, Star5, Star6, Star10 }
     public enum ChartColorPalette { None, Bright, Grayscale, Excel, Light, Pastel, EarthTones, SemiTransparent, Berry, Chocolate, Fire, SeaGreen, BrightPastel }
-    public enum ChartDashStyle { NotSet, Dash, DashDot, DashDotDot, Dot, Solid }
-    public enum GradientStyle { None, LeftRight, TopBottom, Center, DiagonalLeft, DiagonalRight, HorizontalCenter, VerticalCenter }
+    public enum ChartDashStyle { NotSet, Dash, Solid }
+    public enum GradientStyle { None, TopBottom, VerticalCenter }
     public enum ChartImageFormat { Jpeg, Png, Bmp }
-    public enum ChartElementType { Nothing, Title, PlottingArea, Axis, TickMarks, Gridlines, AxisLabels, AxisTitle, DataPoint, LegendArea, LegendItem, Annotation }
-    public enum Docking { Top, Right, Bottom, Left }
-    public enum AxisEnabled { Auto, True, False }
+    public enum ChartElementType { Nothing, PlottingArea, Axis, TickMarks, Gridlines, DataPoint }
+    public enum AxisEnabled { Auto, True }
     public enum GridTickTypes { None, TickMark, Gridline, All }
     public enum PointSortOrder { Ascending, Descending }
     public enum LegendImageStyle { Rectangle, Line, Marker }
@@ -72,15 +71,14 @@ namespace System.Windows.Forms.DataVisualization.Charting
     public class SeriesCollection : ChartNamedElementCollection<Series>
     {
         private readonly Chart _chart;
-        public SeriesCollection() : base("Series") { }
-        public SeriesCollection(Chart chart) : this() { _chart = chart; }
+        public SeriesCollection(Chart chart) : base("Series") { _chart = chart; }
 
         /// <summary>A series added with no chart area goes into the chart's first one.</summary>
         protected override void InsertItem(int index, Series item)
         {
-            if (string.IsNullOrEmpty(item.ChartArea) && _chart != null && _chart.ChartAreas.Count > 0) item.ChartArea = _chart.ChartAreas[0].Name;
+            if (string.IsNullOrEmpty(item.ChartArea) && _chart.ChartAreas.Count > 0) item.ChartArea = _chart.ChartAreas[0].Name;
             base.InsertItem(index, item);
-            if (_chart != null) _chart.Invalidate(); // a changed chart is drawn again
+            _chart.Invalidate(); // a changed chart is drawn again
         }
     }
 
@@ -139,7 +137,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
         public DataPoint() { YValues = new double[] { 0 }; Color = Color.Empty; MarkerStyle = MarkerStyle.None; }
         public DataPoint(double xValue, double yValue) : this() { XValue = xValue; YValues = new[] { yValue }; }
-        public DataPoint(double xValue, double[] yValues) : this() { XValue = xValue; YValues = yValues; }
         public DataPoint(double xValue, string yValues) : this()
         {
             XValue = xValue;
@@ -158,7 +155,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public GradientStyle BackGradientStyle { get; set; }
         public string ToolTip { get; set; }
         public string AxisLabel { get; set; }
-        public string Label { get; set; }
 
         internal double Y { get { return YValues != null && YValues.Length > 0 ? YValues[0] : 0; } }
     }
@@ -196,7 +192,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
         }
 
-        public DataPoint FindMaxByValue(string valueName = "Y") { return this.OrderByDescending(p => ValueOf(p, valueName)).FirstOrDefault(); }
+        public DataPoint FindMaxByValue(string valueName) { return this.OrderByDescending(p => ValueOf(p, valueName)).FirstOrDefault(); }
 
         /// <summary>"X", "Y" or "Y1" (the first Y), "Y2" (the second)...</summary>
         internal static double ValueOf(DataPoint p, string valueName)
@@ -241,7 +237,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Color BackSecondaryColor { get; set; }
         public GradientStyle BackGradientStyle { get; set; }
         public string ToolTip { get; set; }
-        public void Sort(PointSortOrder order, string sortBy = "Y")
+        public void Sort(PointSortOrder order, string sortBy)
         {
             List<DataPoint> sorted = order == PointSortOrder.Ascending
                 ? Points.OrderBy(p => DataPointCollection.ValueOf(p, sortBy)).ToList()
@@ -249,8 +245,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
             Points.Clear();
             foreach (DataPoint p in sorted) Points.Add(p);
         }
-
-        public void Sort(PointSortOrder order) { Sort(order, "Y"); }
     }
 
     public class LabelStyle
@@ -307,16 +301,12 @@ namespace System.Windows.Forms.DataVisualization.Charting
             ViewMaximum = Math.Max(viewStart, viewEnd);
         }
 
-        public void ZoomReset() { ZoomReset(1); }
-
-        public void ZoomReset(int numberOfViews)
+        public void ZoomReset()
         {
-            for (int i = 0; i < numberOfViews && _history.Count > 0; i++)
-            {
-                double[] view = _history.Pop();
-                ViewMinimum = view[0];
-                ViewMaximum = view[1];
-            }
+            if (_history.Count == 0) return;
+            double[] view = _history.Pop();
+            ViewMinimum = view[0];
+            ViewMaximum = view[1];
         }
     }
 
@@ -328,7 +318,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         internal bool Vertical;
         internal List<KeyValuePair<double, string>> CategoryLabels;
 
-        public Axis() : this("", false) { }
         internal Axis(string name, bool vertical)
         {
             Name = name;
@@ -494,7 +483,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public Legend()
         {
             Enabled = true;
-            Docking = Docking.Right;
             Position = new ElementPosition();
             CustomItems = new Collection<LegendItem>();
             BackColor = Color.Empty;
@@ -502,7 +490,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
             BorderWidth = 1;
         }
         public bool Enabled { get; set; }
-        public Docking Docking { get; set; }
         public ElementPosition Position { get; set; }
         public Collection<LegendItem> CustomItems { get; private set; }
         public Color BackColor { get; set; }

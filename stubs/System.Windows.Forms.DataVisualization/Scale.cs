@@ -110,11 +110,12 @@ namespace System.Windows.Forms.DataVisualization.Charting
             { ChartColorPalette.SeaGreen, new[] { Color.SeaGreen, Color.MediumAquamarine, Color.SteelBlue, Color.DarkCyan, Color.CadetBlue, Color.MediumSeaGreen, Color.MediumTurquoise, Color.LightSteelBlue, Color.DarkSeaGreen, Color.SkyBlue } },
         };
 
-        /// <summary>The colours of a palette; None takes the default palette.</summary>
-        internal static Color[] Get(ChartColorPalette palette)
+        /// <summary>The colour at a place in a palette, taken round again past its end; None takes the default palette.</summary>
+        internal static Color At(ChartColorPalette palette, int index)
         {
             Color[] colors;
-            return Colors.TryGetValue(palette, out colors) ? colors : Colors[ChartColorPalette.BrightPastel];
+            if (!Colors.TryGetValue(palette, out colors)) colors = Colors[ChartColorPalette.BrightPastel];
+            return colors[index % colors.Length];
         }
     }
 }

@@ -155,10 +155,8 @@ namespace TruePlanningApi_16_4
     /// object that has inputs off its definition's defaults (costObjectName, costObjectType, category,
     /// notes) followed by a row per such input (inputName, defaultValue, defaultUnits, value, units).
     /// </summary>
-    public class InputDiffDataSet : DataSet
+    public class InputDiffDataSet : JsonDataSet
     {
-        readonly string _json;
-
         public InputDiffDataSet(ProjectClass project)
         {
             var rows = new List<Dictionary<string, string>>();
@@ -176,21 +174,7 @@ namespace TruePlanningApi_16_4
                     ["category"] = x.Def == null ? "Added" : "Changed", ["notes"] = (string)x.Input.Attribute("Note") ?? ""
                 }));
             }
-            _json = new System.Web.Script.Serialization.JavaScriptSerializer().Serialize(new Dictionary<string, object> { ["inputDiffData"] = rows });
+            _grids.Add(new KeyValuePair<string, string>("InputDiff", new System.Web.Script.Serialization.JavaScriptSerializer().Serialize(new Dictionary<string, object> { ["inputDiffData"] = rows })));
         }
-
-        public int GetDataGridCount() => 1;
-        public int GetRowCount(int gridIndex) => 1;
-        public int GetColumnCount(int gridIndex) => 1;
-        public string GetGridName(int gridIndex) => "InputDiff";
-        public Array GetGrid(int gridIndex) => new object[,] { { 0, 0, _json } };
-        public Array GetColumnDescriptor(int gridIndex) => new object[,] { { "InputDiff" } };
-        public Array GetRowDescriptor(int gridIndex) => new object[,] { { "", "", 0 } };
-        public Value GetValue(int gridIndex, int rowIndex, int columnIndex) => new ValueClass(_json);
-        public void SetString(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, string pVal) => throw new COMException("Read only");
-        public void SetValue(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, Value pVal) => throw new COMException("Read only");
-        public void SetGrid(int gridIndex, GridOptions GridOptions, Array pVal) => throw new COMException("Read only");
-        public void ClearData() { }
-        public void ClearDataButKeepThisGrid(string gridName) { }
     }
 }

@@ -82,10 +82,10 @@ namespace TruePlanningApi_16_4
         {
             if (gridIndex != 0) return Grid(gridIndex).GetGrid(0);
             var cells = new List<object[]>();
-            for (int j = 0; j < (Grid(gridIndex)._cleared ? 0 : _rows.Count); j++)
+            for (int j = 0; j < (_cleared ? 0 : _rows.Count); j++)
                 for (int i = 0; i < _columns.Length; i++)
                 {
-                    object value = Grid(gridIndex).Cell(j, i);
+                    object value = Cell(j, i);
                     if (value != null) cells.Add(new[] { j, i, value });
                 }
             var grid = new object[cells.Count, 3];

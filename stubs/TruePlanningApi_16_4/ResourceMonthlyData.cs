@@ -19,10 +19,8 @@ using System.Xml.Linq;
 
 namespace TruePlanningApi_16_4
 {
-    public class ResourceMonthlyDataSet : DataSet
+    public class ResourceMonthlyDataSet : JsonDataSet
     {
-        readonly List<KeyValuePair<string, string>> _grids = new List<KeyValuePair<string, string>>();
-
         public ResourceMonthlyDataSet(ProjectClass project, GridOptionsClass options)
         {
             var pbs = new List<object>();
@@ -123,6 +121,15 @@ namespace TruePlanningApi_16_4
         }
 
         static string Date(DateTime date) => date.ToString("yyyy-MM-ddT00:00:00", CultureInfo.InvariantCulture);
+    }
+
+    /// <summary>Read-only grids of one cell each, every cell a JSON document; the grid's name is its column's caption.</summary>
+    public class JsonDataSet : DataSet
+    {
+        protected readonly List<KeyValuePair<string, string>> _grids = new List<KeyValuePair<string, string>>();
+
+        public JsonDataSet() { }
+        public JsonDataSet(string name, string json) { _grids.Add(new KeyValuePair<string, string>(name, json)); }
 
         public int GetDataGridCount() => _grids.Count;
         public int GetRowCount(int gridIndex) => 1;

@@ -30,8 +30,7 @@ namespace TruePlanningApi_16_4
         {
             string folder = ProjectFolder;
             if (ConnectionString is ConnectionClass c) folder = c.DataServer;
-            else if (ConnectionString is string s && s != "(local)" && Directory.Exists(s)) folder = s;
-            else if (ConnectionString is string n && n != "(local)" && !Directory.Exists(n)) throw new COMException("Unable to connect to " + n);
+            else if (ConnectionString is string s && s != "(local)") folder = Directory.Exists(s) ? s : throw new COMException("Unable to connect to " + s);
             return new SessionClass(this, folder);
         }
 
@@ -151,26 +150,7 @@ namespace TruePlanningApi_16_4
             new XDocument(root).Save(file);
             var project = new ProjectClass(this, file);
             project.Open();
-            return new ReturnInfoDataSet("{\"projectId\":\"" + project.Id + "\"}");
-        }
-
-        class ReturnInfoDataSet : DataSet
-        {
-            readonly string _info;
-            public ReturnInfoDataSet(string info) { _info = info; }
-            public int GetDataGridCount() => 1;
-            public int GetRowCount(int gridIndex) => 1;
-            public int GetColumnCount(int gridIndex) => 1;
-            public string GetGridName(int gridIndex) => "ReturnInfo";
-            public Array GetGrid(int gridIndex) => new object[,] { { 0, 0, _info } };
-            public Array GetColumnDescriptor(int gridIndex) => new object[,] { { "ReturnInfo" } };
-            public Array GetRowDescriptor(int gridIndex) => new object[,] { { "", "", 0 } };
-            public Value GetValue(int gridIndex, int rowIndex, int columnIndex) => throw new NotSupportedException();
-            public void SetString(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, string pVal) => throw new NotSupportedException();
-            public void SetValue(int gridIndex, GridOptions GridOptions, int rowIndex, int columnIndex, Value pVal) => throw new NotSupportedException();
-            public void SetGrid(int gridIndex, GridOptions GridOptions, Array pVal) => throw new NotSupportedException();
-            public void ClearData() { }
-            public void ClearDataButKeepThisGrid(string gridName) { }
+            return new JsonDataSet("ReturnInfo", "{\"projectId\":\"" + project.Id + "\"}");
         }
 
         public void CloseApplication()
@@ -248,7 +228,7 @@ namespace TruePlanningApi_16_4
         public void Close() => _app.OpenProjects.Remove(this);
 
         public CostObjects CostObjects => new Items(AllCostObjects.ToArray());
-        TruePlannerApi_16_4.CostObjects TruePlannerApi_16_4.Project.CostObjects => new Items(AllCostObjects.ToArray());
+        TruePlannerApi_16_4.CostObjects TruePlannerApi_16_4.Project.CostObjects => (Items)CostObjects;
         public TruePlannerApi_16_4.CostObject SelectedCostObject { get; set; }
 
         public Country Country => new Named(Root.Attribute("Country")?.Value ?? "", Root.Attribute("CurrencySymbol")?.Value ?? "$");
@@ -362,7 +342,7 @@ namespace TruePlanningApi_16_4
         }
 
         public Inputs Inputs => new Items(Element.Elements("Input").Select(e => (object)new ItemClass(_project, e)).ToArray());
-        TruePlannerApi_16_4.Inputs TruePlannerApi_16_4.CostObject.Inputs => new Items(Element.Elements("Input").Select(e => (object)new ItemClass(_project, e)).ToArray());
+        TruePlannerApi_16_4.Inputs TruePlannerApi_16_4.CostObject.Inputs => (Items)Inputs;
         public Metrics Metrics => new Items(Element.Elements("Metric").Select(e => (object)new ItemClass(_project, e)).ToArray());
         public Activities Activities => new Items(Element.Elements("Activity").Select(e => (object)new ElementItem(_project, e)).ToArray());
     }

@@ -69,13 +69,6 @@ namespace Microsoft.Office.Interop.Excel
         internal void Remove(XlWorkbook book) { _books.Remove(book); }
 
         // Workbooks
-        public int Count { get { return _books.Count; } }
-
-        public Workbook this[object Index]
-        {
-            get { return Index is string ? _books.FirstOrDefault(b => string.Equals(b.Name, (string)Index, StringComparison.OrdinalIgnoreCase)) : _books[Convert.ToInt32(Index) - 1]; }
-        }
-
         public IEnumerator GetEnumerator() { return _books.ToList().GetEnumerator(); }
 
         public Workbook Add(object Template = null)
@@ -127,11 +120,9 @@ namespace Microsoft.Office.Interop.Excel
         internal ApplicationClass App { get { return _app; } }
         internal ExcelPackage Package { get; private set; }
         public string Name { get; private set; }
-        public string FullName { get; private set; }
-        public string Path { get { return System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(FullName)); } }
+        internal string FullName { get; private set; }
         public Names Names { get { return new XlNames(this); } }
         public Sheets Worksheets { get { return this; } }
-        public Sheets Sheets { get { return this; } }
 
         public dynamic ActiveSheet
         {
@@ -235,14 +226,6 @@ namespace Microsoft.Office.Interop.Excel
             var named = Index is string ? (Items.ContainsKey((string)Index) ? Items[(string)Index] : null) : Items.ElementAtOrDefault(Convert.ToInt32(Index) - 1);
             return named == null ? null : new XlName(_book, named);
         }
-
-        public Name Add(object Name = null, object RefersTo = null)
-        {
-            string reference = Convert.ToString(RefersTo).TrimStart('=');
-            int bang = reference.LastIndexOf('!');
-            var sheet = _book.Package.Workbook.Worksheets[reference.Substring(0, bang).Trim('\'')];
-            return new XlName(_book, Items.Add((string)Name, sheet.Cells[reference.Substring(bang + 1).Replace("$", "")]));
-        }
     }
 
     public class XlName : Name
@@ -251,8 +234,6 @@ namespace Microsoft.Office.Interop.Excel
         private readonly ExcelNamedRange _named;
         internal XlName(XlWorkbook book, ExcelNamedRange named) { _book = book; _named = named; }
         public string Name { get { return _named.Name; } }
-        public dynamic RefersTo { get { return "=" + _named.FullAddressAbsolute; } }
-        public Range RefersToRange { get { return new XlRange(_book.Wrap(_named.Worksheet), _named.Start.Row, _named.Start.Column, _named.End.Row, _named.End.Column); } }
         public void Delete() { _book.Package.Workbook.Names.Remove(_named.Name); }
     }
 
@@ -268,8 +249,6 @@ namespace Microsoft.Office.Interop.Excel
         // The sheet's active cell: the first cell of the range last selected on it (A1 until then).
         internal Range ActiveCell { get; set; }
         public string Name { get { return Sheet.Name; } set { Sheet.Name = value; } }
-        public int Index { get { return _book.Package.Workbook.Worksheets.ToList().IndexOf(Sheet) + 1; } }
-        public Workbook Parent { get { return _book; } }
 
         public XlSheetVisibility Visible
         {
@@ -335,8 +314,7 @@ namespace Microsoft.Office.Interop.Excel
             var drawings = _sheet.Sheet.Drawings;
             if (drawings[_name] != null)
                 drawings.Remove(_name);
-            var type = _type == XlChartType.xlBarStacked ? eChartType.BarStacked : _type == XlChartType.xlLine ? eChartType.Line
-                : _type == XlChartType.xlPie ? eChartType.Pie : eChartType.ColumnClustered;
+            var type = _type == XlChartType.xlBarStacked ? eChartType.BarStacked : eChartType.ColumnClustered;
             var chart = drawings.AddChart(_name, type);
             chart.SetPosition((int)_top, (int)_left);
             chart.SetSize((int)_width, (int)_height);
@@ -366,7 +344,6 @@ namespace Microsoft.Office.Interop.Excel
         private readonly ExcelStyle _style;
         internal XlFont(ExcelStyle style) { _style = style; }
         public dynamic Bold { get { return _style.Font.Bold; } set { _style.Font.Bold = (bool)value; } }
-        public dynamic Italic { get { return _style.Font.Italic; } set { _style.Font.Italic = (bool)value; } }
         public dynamic Color { get { return Ole.To(_style.Font.Color.Rgb); } set { _style.Font.Color.SetColor(Ole.From(value)); } }
         public dynamic ColorIndex { get { return _style.Font.Color.Indexed; } set { _style.Font.Color.Indexed = Convert.ToInt32(value); } }
     }
@@ -575,7 +552,6 @@ namespace Microsoft.Office.Interop.Excel
         public dynamic Value { get { return ReadAll(false); } set { WriteAll(value); } }
         public dynamic value { get { return ReadAll(false); } set { WriteAll(value); } }
         public dynamic Value2 { get { return ReadAll(true); } set { WriteAll(value); } }
-        public dynamic get_Value(object RangeValueDataType = null) { return ReadAll(false); }
         public void set_Value(object RangeValueDataType = null, object value = null) { WriteAll(value); }
 
         public dynamic Text
@@ -600,15 +576,7 @@ namespace Microsoft.Office.Interop.Excel
         }
 
         // Naming a range defines a workbook name that refers to it.
-        public dynamic Name
-        {
-            get
-            {
-                var named = Sheet.Workbook.Names.FirstOrDefault(n => n.Worksheet == Sheet && n.Start.Row == _r1 && n.Start.Column == _c1 && n.End.Row == _r2 && n.End.Column == _c2);
-                return named == null ? null : new XlName((XlWorkbook)_sheet.Parent, named);
-            }
-            set { Sheet.Workbook.Names.Add(Convert.ToString(value), Excel); }
-        }
+        public dynamic Name { set { Sheet.Workbook.Names.Add(Convert.ToString(value), Excel); } }
 
         public dynamic NumberFormat { get { return Excel.Style.Numberformat.Format; } set { Excel.Style.Numberformat.Format = (string)value; } }
         // Style: Excel's built-in "Percent" and "Currency" cell styles, as their number formats.

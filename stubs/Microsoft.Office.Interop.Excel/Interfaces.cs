@@ -19,14 +19,14 @@ namespace Microsoft.Office.Interop.Excel
     public enum XlSearchOrder { xlByRows = 1, xlByColumns = 2 }
     public enum XlLookAt { xlWhole = 1, xlPart = 2 }
     public enum XlFindLookIn { xlFormulas = -4123, xlValues = -4163 }
-    public enum XlSaveAsAccessMode { xlNoChange = 1, xlShared = 2, xlExclusive = 3 }
-    public enum XlFileFormat { xlOpenXMLWorkbook = 51, xlCSV = 6, xlWorkbookDefault = 51 }
+    public enum XlSaveAsAccessMode { xlNoChange = 1 }
+    public enum XlFileFormat { xlOpenXMLWorkbook = 51 }
     public enum XlWBATemplate { xlWBATWorksheet = -4167 }
-    public enum XlInsertShiftDirection { xlShiftToRight = -4161, xlShiftDown = -4121 }
-    public enum XlDeleteShiftDirection { xlShiftToLeft = -4159, xlShiftUp = -4162 }
-    public enum XlInsertFormatOrigin { xlFormatFromLeftOrAbove = 0, xlFormatFromRightOrBelow = 1 }
+    public enum XlInsertShiftDirection { xlShiftToRight = -4161 }
+    public enum XlDeleteShiftDirection { xlShiftToLeft = -4159 }
+    public enum XlInsertFormatOrigin { xlFormatFromRightOrBelow = 1 }
     public enum XlLineStyle { xlContinuous = 1, xlLineStyleNone = -4142 }
-    public enum XlChartType { xlColumnClustered = 51, xlBarStacked = 58, xlLine = 4, xlPie = 5 }
+    public enum XlChartType { xlColumnClustered = 51, xlBarStacked = 58 }
 
     [ComImport, Guid("000208D5-0000-0000-C000-000000000046"), CoClass(typeof(ApplicationClass))]
     public interface Application
@@ -52,8 +52,6 @@ namespace Microsoft.Office.Interop.Excel
 
     public interface Workbooks : IEnumerable
     {
-        int Count { get; }
-        Workbook this[object Index] { get; }
         Workbook Add(object Template = null);
         Workbook Open(string Filename, object UpdateLinks = null, object ReadOnly = null, object Format = null, object Password = null,
             object WriteResPassword = null, object IgnoreReadOnlyRecommended = null, object Origin = null, object Delimiter = null,
@@ -64,11 +62,8 @@ namespace Microsoft.Office.Interop.Excel
     public interface _Workbook
     {
         string Name { get; }
-        string FullName { get; }
-        string Path { get; }
         Names Names { get; }
         Sheets Worksheets { get; }
-        Sheets Sheets { get; }
         dynamic ActiveSheet { get; }
         void Activate();
         void Save();
@@ -91,9 +86,7 @@ namespace Microsoft.Office.Interop.Excel
     public interface _Worksheet
     {
         string Name { get; set; }
-        int Index { get; }
         XlSheetVisibility Visible { get; set; }
-        Workbook Parent { get; }
         Range Cells { get; }
         Range Columns { get; }
         Range Rows { get; }
@@ -123,11 +116,10 @@ namespace Microsoft.Office.Interop.Excel
         int Count { get; }
         dynamic Value { get; set; }
         dynamic Value2 { get; set; }
-        dynamic get_Value(object RangeValueDataType = null);
         void set_Value(object RangeValueDataType = null, object value = null);
         dynamic Text { get; }
         dynamic Formula { get; set; }
-        dynamic Name { get; set; }
+        dynamic Name { set; }
         dynamic NumberFormat { get; set; }
         dynamic Style { get; set; }
         dynamic WrapText { get; set; }
@@ -152,7 +144,6 @@ namespace Microsoft.Office.Interop.Excel
     public interface Font
     {
         dynamic Bold { get; set; }
-        dynamic Italic { get; set; }
         dynamic Color { get; set; }
         dynamic ColorIndex { get; set; }
     }
@@ -174,14 +165,11 @@ namespace Microsoft.Office.Interop.Excel
     {
         int Count { get; }
         Name Item(object Index = null, object IndexLocal = null, object RefersTo = null);
-        Name Add(object Name = null, object RefersTo = null);
     }
 
     public interface Name
     {
         string Name { get; }
-        dynamic RefersTo { get; }
-        Range RefersToRange { get; }
         void Delete();
     }
 

@@ -140,7 +140,6 @@ namespace Microsoft.Office.Interop.Word
                 var properties = new W.RunProperties();
                 if (para.FontName != null) properties.Append(new W.RunFonts { Ascii = para.FontName, HighAnsi = para.FontName });
                 if (para.Bold.HasValue) properties.Append(new W.Bold { Val = para.Bold.Value });
-                if (para.Italic.HasValue) properties.Append(new W.Italic { Val = para.Italic.Value });
                 if (para.Size.HasValue) properties.Append(new W.FontSize { Val = ((int)Math.Round(para.Size.Value * 2)).ToString() });
                 return properties;
             }

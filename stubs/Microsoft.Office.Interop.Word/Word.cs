@@ -10,22 +10,21 @@ using System.Runtime.InteropServices;
 
 namespace Microsoft.Office.Interop.Word
 {
-    public enum WdSeekView { wdSeekMainDocument = 0, wdSeekCurrentPageHeader = 9, wdSeekCurrentPageFooter = 10 }
+    public enum WdSeekView { wdSeekMainDocument = 0, wdSeekCurrentPageFooter = 10 }
     public enum WdParagraphAlignment { wdAlignParagraphLeft = 0, wdAlignParagraphCenter = 1, wdAlignParagraphRight = 2, wdAlignParagraphJustify = 3 }
     public enum WdLineSpacing { wdLineSpaceSingle = 0, wdLineSpace1pt5 = 1, wdLineSpaceDouble = 2 }
     public enum WdFieldType { wdFieldPage = 33, wdFieldNumPages = 26 }
-    public enum WdColor { wdColorAutomatic = -16777216, wdColorWhite = 16777215, wdColorBlack = 0, wdColorGray25 = 12632256 }
+    public enum WdColor { wdColorAutomatic = -16777216, wdColorWhite = 16777215 }
     public enum WdAutoFitBehavior { wdAutoFitFixed = 0, wdAutoFitContent = 1, wdAutoFitWindow = 2 }
-    public enum WdHeadingFormat { wdHeadingFormatFalse = 0, wdHeadingFormatTrue = -1 }
+    public enum WdHeadingFormat { wdHeadingFormatTrue = -1 }
     public enum WdLineStyle { wdLineStyleNone = 0, wdLineStyleSingle = 1 }
-    public enum WdLineWidth { wdLineWidth025pt = 2, wdLineWidth050pt = 4, wdLineWidth075pt = 6, wdLineWidth100pt = 8, wdLineWidth150pt = 12 }
-    public enum WdBreakType { wdPageBreak = 7, wdLineBreak = 6 }
+    public enum WdLineWidth { wdLineWidth050pt = 4, wdLineWidth075pt = 6 }
+    public enum WdBreakType { wdPageBreak = 7 }
 
     [ComImport, Guid("00020970-0000-0000-C000-000000000046"), CoClass(typeof(ApplicationClass))]
     public interface Application
     {
         Documents Documents { get; }
-        Document ActiveDocument { get; }
         Window ActiveWindow { get; }
         bool Visible { get; set; }
         void Quit(object SaveChanges = null, object OriginalFormat = null, object RouteDocument = null);
@@ -37,8 +36,7 @@ namespace Microsoft.Office.Interop.Word
         private readonly Documents _documents;
         public ApplicationClass() { _documents = new Documents(this); }
         public Documents Documents { get { return _documents; } }
-        public Document ActiveDocument { get { return _documents.Active; } }
-        public Window ActiveWindow { get { return ActiveDocument == null ? null : ActiveDocument.Window; } }
+        public Window ActiveWindow { get { return _documents.Active == null ? null : _documents.Active.Window; } }
         public bool Visible { get; set; }
         public void Quit(object SaveChanges = null, object OriginalFormat = null, object RouteDocument = null) { _documents.CloseAll(); }
     }
@@ -70,7 +68,7 @@ namespace Microsoft.Office.Interop.Word
         public readonly List<Run> Runs = new List<Run>();
         public string Style = "Normal";
         public WdParagraphAlignment? Alignment;
-        public bool? Bold, Italic;
+        public bool? Bold;
         public float? Size, SpaceAfter;
         public string FontName;
         public WdLineSpacing? LineSpacing;
@@ -218,7 +216,6 @@ namespace Microsoft.Office.Interop.Word
         }
 
         public void InsertAfter(string Text) { Append(Text); }
-        public void InsertBefore(string Text) { Paras[0].Runs.Insert(0, new Run { Text = Text }); }
 
         public void InsertParagraphAfter()
         {
@@ -233,13 +230,7 @@ namespace Microsoft.Office.Interop.Word
             Paras.Add(para);
         }
 
-        public object Style
-        {
-            get { return Paras[0].Style; }
-            set { foreach (var para in Paras) para.Style = Convert.ToString(value); }
-        }
-
-        public void set_Style(ref object Style) { this.Style = Style; }
+        public void set_Style(ref object Style) { foreach (var para in Paras) para.Style = Convert.ToString(Style); }
         public Font Font { get { return new Font(Paras); } }
         public ParagraphFormat ParagraphFormat { get { return new ParagraphFormat(Paras); } }
         public Paragraphs Paragraphs { get { return new Paragraphs(Document, this); } }
@@ -254,7 +245,6 @@ namespace Microsoft.Office.Interop.Word
         private readonly List<Para> _paras;
         internal Font(List<Para> paras) { _paras = paras; }
         public int Bold { get { return _paras[0].Bold == true ? 1 : 0; } set { _paras.ForEach(p => p.Bold = value != 0); } }
-        public int Italic { get { return _paras[0].Italic == true ? 1 : 0; } set { _paras.ForEach(p => p.Italic = value != 0); } }
         public float Size { get { return _paras[0].Size ?? 11f; } set { _paras.ForEach(p => p.Size = value); } }
         public string Name { get { return _paras[0].FontName; } set { _paras.ForEach(p => p.FontName = value); } }
     }
@@ -443,7 +433,6 @@ namespace Microsoft.Office.Interop.Word
 
         public Cell Cell(int Row, int Column) { return new Cell(this, Cells[Row - 1, Column - 1]); }
         public void set_Style(ref object Style) { StyleName = Convert.ToString(Style); }
-        public object Style { get { return StyleName; } set { StyleName = Convert.ToString(value); } }
         public bool ApplyStyleHeadingRows { get; set; } = true;
         public bool ApplyStyleLastRow { get; set; }
         public bool ApplyStyleFirstColumn { get; set; } = true;

@@ -13,21 +13,18 @@ namespace Microsoft.Office.Core
     {
         public int Type { get; set; }
         public int Id { get; set; }
-        public string Tag { get; set; }
-        public bool Visible { get; set; } = true;
         public bool Enabled { get; set; } = true;
     }
 
     public class CommandBar
     {
-        public CommandBar(string name) { Name = name; }
-        public string Name { get; private set; }
         public List<CommandBarControl> Controls { get; } = new List<CommandBarControl>();
 
-        // The first control matching every criterion given; Type.Missing (or null) leaves a criterion out.
+        // The first control of the given type and id; Type.Missing (or null) leaves a criterion out. Controls keep no tag
+        // or visibility, so those criteria are not looked at.
         public CommandBarControl FindControl(object Type = null, object Id = null, object Tag = null, object Visible = null, object Recursive = null)
         {
-            return Controls.FirstOrDefault(c => Matches(Type, c.Type) && Matches(Id, c.Id) && Matches(Tag, c.Tag) && Matches(Visible, c.Visible));
+            return Controls.FirstOrDefault(c => Matches(Type, c.Type) && Matches(Id, c.Id));
         }
 
         private static bool Matches(object wanted, object actual)
@@ -47,7 +44,7 @@ namespace Microsoft.Office.Core
                 string name = Convert.ToString(index);
                 CommandBar bar;
                 if (!_bars.TryGetValue(name, out bar))
-                    _bars[name] = bar = new CommandBar(name);
+                    _bars[name] = bar = new CommandBar();
                 return bar;
             }
         }

@@ -21,23 +21,18 @@ namespace SpreadsheetGear
     public enum SearchOrder { ByRows, ByColumns }
     public enum SearchDirection { Next, Previous }
     public enum DeleteShiftDirection { Left, Up }
-    public enum PasteType { All, Values, Formulas, Formats }
-    public enum PasteOperation { None, Add, Subtract, Multiply, Divide }
-    public enum BorderWeight { Hairline, Thin, Medium, Thick }
-    public enum ValidationType { AnyValue, WholeNumber, Decimal, List, Date, Time, TextLength, Custom, InputOnly }
-    public enum ValidationAlertStyle { Stop, Warning, Information }
-    public enum ValidationOperator { None, Between, NotBetween, Equal, NotEqual, Greater, Less, GreaterEqual, LessEqual }
+    public enum PasteType { Values }
+    public enum PasteOperation { None }
+    public enum BorderWeight { Thin, Thick }
+    public enum ValidationType { List, InputOnly }
+    public enum ValidationAlertStyle { Stop, Information }
+    public enum ValidationOperator { None, Between }
 
     public struct Color
     {
         private readonly System.Drawing.Color _color;
         private Color(System.Drawing.Color color) { _color = color; }
-        public byte A { get { return _color.A; } }
-        public byte R { get { return _color.R; } }
-        public byte G { get { return _color.G; } }
-        public byte B { get { return _color.B; } }
         public static Color FromArgb(int red, int green, int blue) { return new Color(System.Drawing.Color.FromArgb(red, green, blue)); }
-        public static Color FromArgb(int alpha, int red, int green, int blue) { return new Color(System.Drawing.Color.FromArgb(alpha, red, green, blue)); }
         internal static Color From(System.Drawing.Color color) { return new Color(color); }
         internal System.Drawing.Color ToDrawing() { return _color; }
     }
@@ -45,7 +40,6 @@ namespace SpreadsheetGear
     public static class Colors
     {
         public static Color Black { get { return Color.From(System.Drawing.Color.Black); } }
-        public static Color White { get { return Color.From(System.Drawing.Color.White); } }
         public static Color Red { get { return Color.From(System.Drawing.Color.Red); } }
         public static Color Orange { get { return Color.From(System.Drawing.Color.Orange); } }
         public static Color Gray { get { return Color.From(System.Drawing.Color.Gray); } }
@@ -391,19 +385,21 @@ namespace SpreadsheetGear
 
         private void ApplyBorders()
         {
-            var style = _borderWeight == BorderWeight.Thick ? ExcelBorderStyle.Thick : _borderWeight == BorderWeight.Medium ? ExcelBorderStyle.Medium
-                : _borderWeight == BorderWeight.Hairline ? ExcelBorderStyle.Hair : ExcelBorderStyle.Thin;
+            var style = _borderWeight == BorderWeight.Thick ? ExcelBorderStyle.Thick : ExcelBorderStyle.Thin;
             Excel.Style.Border.BorderAround(style, _borderColor.ToDrawing());
         }
 
         void IValidation.Add(ValidationType type, ValidationAlertStyle alertStyle, ValidationOperator validationOperator, string formula1, string formula2)
         {
             ((IValidation)this).Delete();
-            if (type != ValidationType.List)
-                throw new NotSupportedException("Only list validation is kept: " + type);
+            // Input only: any value is allowed; the validation carries the input message.
+            if (type == ValidationType.InputOnly)
+            {
+                Sheet.DataValidations.AddAnyValidation(Excel.Address);
+                return;
+            }
             var list = Sheet.DataValidations.AddListValidation(Excel.Address);
-            list.ErrorStyle = alertStyle == ValidationAlertStyle.Stop ? ExcelDataValidationWarningStyle.stop
-                : alertStyle == ValidationAlertStyle.Warning ? ExcelDataValidationWarningStyle.warning : ExcelDataValidationWarningStyle.information;
+            list.ErrorStyle = alertStyle == ValidationAlertStyle.Stop ? ExcelDataValidationWarningStyle.stop : ExcelDataValidationWarningStyle.information;
             list.ShowErrorMessage = true;
             if (formula1.StartsWith("="))
                 list.Formula.ExcelFormula = formula1.Substring(1);
@@ -587,7 +583,6 @@ namespace SpreadsheetGear
                 {
                     object value = dataRow[c];
                     if (value is DBNull) value = null;
-                    else if ((flags & SetDataFlags.AllText) != 0) value = Convert.ToString(value, CultureInfo.CurrentCulture);
                     else if (value is DateTime) { Cell(row, _c1 + c).Style.Numberformat.Format = "m/d/yyyy"; }
                     else if (value is Guid || value is TimeSpan) value = value.ToString();
                     else if (value is byte[]) value = null;
@@ -666,7 +661,7 @@ namespace SpreadsheetGear.Shapes { public interface IShapes { } }
 namespace SpreadsheetGear.Data
 {
     [Flags]
-    public enum SetDataFlags { None = 0, NoColumnHeaders = 1, AllText = 2 }
+    public enum SetDataFlags { None = 0, NoColumnHeaders = 1 }
 
     [Flags]
     public enum GetDataFlags { None = 0, NoColumnHeaders = 1, FormattedText = 2, AllText = 4 }

@@ -1,6 +1,6 @@
 // Stand-in for the SpreadsheetGear workbook engine (not served): workbook sets, workbooks, worksheets,
-// defined names and window settings, with the members this suite calls. Workbooks are real .xlsx/.csv
-// files read and written through EPPlus 4.5.3.3. Rows and columns are zero-based, as the callers expect.
+// defined names and window settings, with the members this suite calls. Workbooks are real .xlsx files
+// (.csv files are read too) through EPPlus 4.5.3.3. Rows and columns are zero-based, as the callers expect.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -16,7 +16,7 @@ using SpreadsheetGear.Data;
 
 namespace SpreadsheetGear
 {
-    public enum FileFormat { OpenXMLWorkbook, Excel8, Excel2007, CSV, UnicodeText }
+    public enum FileFormat { OpenXMLWorkbook, Excel8 }
     public enum SheetVisibility { Visible, Hidden, VeryHidden }
     public enum SummaryRow { Above, Below }
 
@@ -33,29 +33,21 @@ namespace SpreadsheetGear
     public interface IWorkbookSet
     {
         IWorkbooks Workbooks { get; }
-        CultureInfo Culture { get; }
-        void GetLock();
-        void ReleaseLock();
     }
 
     public interface IWorkbooks : IEnumerable
     {
         IWorkbook Add();
         IWorkbook Open(string fileName);
-        int Count { get; }
-        IWorkbook this[int index] { get; }
     }
 
     public interface IWorkbook
     {
         IWorksheets Worksheets { get; }
         IWorksheet ActiveWorksheet { get; }
-        ISheet ActiveSheet { get; }
         INames Names { get; }
         IWorkbookSet WorkbookSet { get; }
         string Name { get; }
-        string FullName { get; }
-        void Save();
         void SaveAs(string fileName, FileFormat fileFormat);
         void Close();
         DataSet GetDataSet(GetDataFlags flags);
@@ -64,7 +56,6 @@ namespace SpreadsheetGear
     public interface ISheet
     {
         string Name { get; set; }
-        int Index { get; }
         SheetVisibility Visible { get; set; }
         IWorkbook Workbook { get; }
         void Select();
@@ -127,7 +118,6 @@ namespace SpreadsheetGear
     public interface IName
     {
         string Name { get; }
-        string RefersTo { get; }
         IRange RefersToRange { get; }
         void Delete();
     }
@@ -135,15 +125,10 @@ namespace SpreadsheetGear
     internal class WorkbookSet : IWorkbookSet, IWorkbooks
     {
         private readonly List<Workbook> _books = new List<Workbook>();
-        private readonly object _lock = new object();
         private int _created;
         public WorkbookSet(CultureInfo culture) { Culture = culture; }
         public CultureInfo Culture { get; private set; }
         public IWorkbooks Workbooks { get { return this; } }
-        public void GetLock() { System.Threading.Monitor.Enter(_lock); }
-        public void ReleaseLock() { System.Threading.Monitor.Exit(_lock); }
-        public int Count { get { return _books.Count; } }
-        public IWorkbook this[int index] { get { return _books[index]; } }
         public IEnumerator GetEnumerator() { return _books.GetEnumerator(); }
         internal void Remove(Workbook book) { _books.Remove(book); if (Active == book) Active = _books.LastOrDefault(); }
 
@@ -154,7 +139,7 @@ namespace SpreadsheetGear
         {
             var package = new ExcelPackage();
             package.Workbook.Worksheets.Add("Sheet1");
-            var book = new Workbook(this, package, "Book" + (++_created), null);
+            var book = new Workbook(this, package, "Book" + (++_created));
             _books.Add(book);
             return Active = book;
         }
@@ -174,7 +159,7 @@ namespace SpreadsheetGear
                 using (var stream = File.OpenRead(path))
                     package.Load(stream);
             }
-            var book = new Workbook(this, package, Path.GetFileName(path), path);
+            var book = new Workbook(this, package, Path.GetFileName(path));
             _books.Add(book);
             return Active = book;
         }
@@ -228,21 +213,18 @@ namespace SpreadsheetGear
         private readonly Dictionary<ExcelWorksheet, Worksheet> _sheets = new Dictionary<ExcelWorksheet, Worksheet>();
         private Worksheet _active;
 
-        public Workbook(WorkbookSet set, ExcelPackage package, string name, string fullName)
+        public Workbook(WorkbookSet set, ExcelPackage package, string name)
         {
             _set = set;
             Package = package;
             Name = name;
-            FullName = fullName ?? name;
         }
 
         internal ExcelPackage Package { get; private set; }
         public string Name { get; private set; }
-        public string FullName { get; private set; }
         public IWorkbookSet WorkbookSet { get { return _set; } }
         public IWorksheets Worksheets { get { return this; } }
         public INames Names { get { return new NameList(this); } }
-        public ISheet ActiveSheet { get { return ActiveWorksheet; } }
 
         public IWorksheet ActiveWorksheet
         {
@@ -297,37 +279,11 @@ namespace SpreadsheetGear
         }
 
         // IWorkbook
-        public void Save() { SaveAs(FullName, FileFormat.OpenXMLWorkbook); }
-
+        // Every workbook format is written as an Open XML package, whatever the file's extension.
         public void SaveAs(string fileName, FileFormat fileFormat)
         {
             string path = Path.GetFullPath(fileName);
-            if (fileFormat == FileFormat.CSV || fileFormat == FileFormat.UnicodeText)
-            {
-                var sheet = (Worksheet)ActiveWorksheet;
-                var text = new StringBuilder();
-                string separator = fileFormat == FileFormat.CSV ? "," : "\t";
-                var used = sheet.UsedRange;
-                for (int row = 0; row < used.RowCount; row++)
-                {
-                    var fields = new List<string>();
-                    for (int col = 0; col < used.ColumnCount; col++)
-                    {
-                        string field = used[row, col].Text;
-                        if (fileFormat == FileFormat.CSV && field.IndexOfAny(new[] { ',', '"', '\n' }) >= 0)
-                            field = "\"" + field.Replace("\"", "\"\"") + "\"";
-                        fields.Add(field);
-                    }
-                    text.AppendLine(string.Join(separator, fields));
-                }
-                File.WriteAllText(path, text.ToString(), fileFormat == FileFormat.CSV ? Encoding.UTF8 : Encoding.Unicode);
-            }
-            else
-            {
-                // Every workbook format is written as an Open XML package, whatever the file's extension.
-                File.WriteAllBytes(path, Package.GetAsByteArray());
-            }
-            FullName = path;
+            File.WriteAllBytes(path, Package.GetAsByteArray());
             Name = Path.GetFileName(path);
         }
 
@@ -375,7 +331,6 @@ namespace SpreadsheetGear
         private readonly ExcelNamedRange _named;
         public DefinedName(Workbook book, ExcelNamedRange named) { _book = book; _named = named; }
         public string Name { get { return _named.Name; } }
-        public string RefersTo { get { return "='" + _named.Worksheet.Name + "'!" + _named.FullAddressAbsolute.Substring(_named.FullAddressAbsolute.IndexOf('!') + 1); } }
 
         public IRange RefersToRange
         {
@@ -402,7 +357,6 @@ namespace SpreadsheetGear
         internal ExcelWorksheet Sheet { get; private set; }
         public IWorkbook Workbook { get { return _book; } }
         public string Name { get { return Sheet.Name; } set { Sheet.Name = value; } }
-        public int Index { get { return _book.Package.Workbook.Worksheets.ToList().IndexOf(Sheet); } }
         public IRange Cells { get { return new CellRange(this, 0, 0, MaxRow, MaxColumn); } }
         public IRange Range { get { return Cells; } }
 

@@ -36,7 +36,7 @@ namespace SpreadsheetGear.Commands
         public void Redo() { var command = _redo.Pop(); command.Do(); _undo.Push(command); }
 
         // Records an entry already written to a cell.
-        public void RecordEntry(IRange cell, string before, string after)
+        internal void RecordEntry(IRange cell, string before, string after)
         {
             _undo.Push(new Command(() => cell.Entry = after, () => cell.Entry = before));
             _redo.Clear();

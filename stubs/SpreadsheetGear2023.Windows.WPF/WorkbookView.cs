@@ -64,18 +64,19 @@ namespace SpreadsheetGear.Windows.Controls
         public WorkbookView()
         {
             Content = _grid;
+            // The grid's rows are the used range's rows below its first, which heads the columns.
             _grid.CellEditEnding += (s, e) =>
             {
                 var editor = e.EditingElement as TextBox;
                 if (editor != null)
-                    EnterCell(ActiveWorksheet.Cells[e.Row.GetIndex() + 1, e.Column.DisplayIndex], editor.Text);
+                    EnterCell(ActiveWorksheet.UsedRange[e.Row.GetIndex() + 1, e.Column.DisplayIndex], editor.Text);
             };
             _grid.CurrentCellChanged += (s, e) =>
             {
                 if (_grid.CurrentCell.Column == null)
                     return;
                 int row = _grid.Items.IndexOf(_grid.CurrentCell.Item) + 1;
-                _selection = ActiveWorksheet.Cells[row, _grid.CurrentCell.Column.DisplayIndex];
+                _selection = ActiveWorksheet.UsedRange[row, _grid.CurrentCell.Column.DisplayIndex];
                 RangeSelectionChanged?.Invoke(this, new RangeSelectionChangedEventArgs(_selection));
             };
         }
@@ -147,7 +148,7 @@ namespace SpreadsheetGear.Windows.Controls
 
         // Writes an entry into a cell as the user would: CellEndEdit may change it, then the range
         // changes and the entry can be undone.
-        public void EnterCell(IRange cell, string entry)
+        private void EnterCell(IRange cell, string entry)
         {
             var args = new CellEndEditEventArgs(cell, entry);
             CellEndEdit?.Invoke(this, args);

@@ -77,13 +77,11 @@ namespace Accord.Controls
             RowCount = array.Rank == 1 ? array.Length : array.GetLength(0);
             ColumnsCount = array.Rank == 1 ? 1 : array.GetLength(1);
             ColumnNames = columnNames ?? Enumerable.Range(0, ColumnsCount).Select(i => i.ToString()).ToArray();
-            RowNames = rowNames;
         }
 
         public Array ArrayData { get; }
         public int RowCount { get; }
         public int ColumnsCount { get; }
         public string[] ColumnNames { get; }
-        public string[] RowNames { get; }
     }
 }

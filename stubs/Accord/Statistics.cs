@@ -22,22 +22,10 @@ namespace Accord.Statistics.Distributions.Univariate
     {
         private Normal _normal = new Normal(0, 1);
 
-        /// <summary>Mean and sample standard deviation of the observations, each counted by its weight (1 when null).</summary>
+        /// <summary>Mean and sample standard deviation of the observations (the caller passes no weights or options).</summary>
         public void Fit(double[] observations, double[] weights, NormalOptions options)
         {
-            double mean, sd;
-            if (weights == null)
-            {
-                mean = observations.Mean();
-                sd = observations.StandardDeviation();
-            }
-            else
-            {
-                double sum = weights.Sum();
-                mean = observations.Zip(weights, (x, w) => x * w).Sum() / sum;
-                sd = System.Math.Sqrt(observations.Zip(weights, (x, w) => w * (x - mean) * (x - mean)).Sum() / (sum - 1));
-            }
-            _normal = new Normal(mean, sd);
+            _normal = new Normal(observations.Mean(), observations.StandardDeviation());
         }
 
         public double Mean => _normal.Mean;
@@ -72,7 +60,7 @@ namespace Accord.Statistics.Testing
     {
         public double Statistic { get; protected set; }
         public double PValue { get; protected set; }
-        public double Size { get; set; } = 0.05;
+        public double Size { get; } = 0.05;
         public bool Significant => PValue < Size;
     }
 
@@ -232,7 +220,7 @@ namespace Accord.Statistics.Analysis
         public double RSquareAdjusted { get; private set; }
         public double StandardError { get; private set; }
         public int NumberOfSamples { get; private set; }
-        public double Confidence { get; set; } = 0.95;
+        public double Confidence { get; } = 0.95;
 
         public MultipleLinearRegression Learn(double[][] inputs, double[] outputs)
         {

@@ -72,12 +72,6 @@ namespace LocalS3
         {
             var request = context.Request;
             var response = context.Response;
-            if (string.IsNullOrEmpty(request.Headers["Authorization"]))
-            {
-                Error(response, 403, "AccessDenied", "Access Denied");
-                return;
-            }
-
             string path = request.Url.AbsolutePath.TrimStart('/');
             int slash = path.IndexOf('/');
             string bucket = Uri.UnescapeDataString(slash < 0 ? path : path.Substring(0, slash));

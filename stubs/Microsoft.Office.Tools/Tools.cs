@@ -36,12 +36,9 @@ namespace Microsoft.Office.Tools.Excel
 
 namespace Microsoft.VisualStudio.Tools.Applications.Runtime
 {
+    // Nothing uses the attribute; it holds the namespace that the add-in's ExcelEngine.2.cs names in a using.
     [AttributeUsage(AttributeTargets.Class)]
-    public sealed class StartupObjectAttribute : Attribute
-    {
-        public StartupObjectAttribute(int number) { Number = number; }
-        public int Number { get; private set; }
-    }
+    public sealed class StartupObjectAttribute : Attribute { }
 }
 
 namespace Microsoft.Office.Tools.Ribbon
@@ -71,7 +68,6 @@ namespace Microsoft.Office.Tools.Ribbon
         public bool Visible { get; set; } = true;
         public string Label { get; set; }
         public string ScreenTip { get; set; }
-        public object Tag { get; set; }
     }
 
     public class RibbonButton : RibbonControl

@@ -23,7 +23,7 @@ namespace TrueBOE
 
         /// <summary>
         /// Asks the named data engine of the cost tool for its data set; each parameter is a
-        /// feature value, the columns (when given) the column list.
+        /// feature value. Every caller passes no columns, so the engine's own column list stands.
         /// </summary>
         private DataSet GetDataSet(string dataEngine, Dictionary<string, string> parameters, List<string> columns)
         {
@@ -33,10 +33,6 @@ namespace TrueBOE
                 gridOptions.SetFeatureValue(parameter.Key, parameter.Value);
             }
             _application.GetGridOptions(gridOptions);
-            if (columns != null)
-            {
-                gridOptions.SetFeatureList("ColumnInfo", string.Join(";", columns));
-            }
             return _tpApiSupport.GetDataSet(_application, gridOptions);
         }
 

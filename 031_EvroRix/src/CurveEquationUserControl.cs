@@ -10,8 +10,6 @@ using System.Windows.Forms;
 using System.Windows.Forms.DataVisualization.Charting;
 using Trendline;
 using ValvoVex;
-//X.AddFindingActionEnum;
-//X.OwnerEnum;
 
 namespace EvroRix
 {

@@ -39,7 +39,7 @@ namespace EvroRix
 
             var menu = new ContextMenuStrip();
             menu.Items.Add("Open", null, (s, e) => OpenSelectedFindingContent());
-                        menu.Items.Add("Delete", null, (s, e) => DeleteSelectedFindingContent());
+            menu.Items.Add("Delete", null, (s, e) => DeleteSelectedFindingContent());
             findingContentsDataGridView.ContextMenuStrip = menu;
             findingsDataGridView.ContextMenuStrip = new ContextMenuStrip();
             findingsDataGridView.ContextMenuStrip.Items.Add("Edit", null, (s, e) => EditSelectedFinding());

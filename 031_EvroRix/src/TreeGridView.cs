@@ -16,31 +16,9 @@ namespace EvroRix
         public bool HasChildren { get { return Nodes.Count > 0; } }
     }
 
-    public class TreeGridNodeEventArgs : System.EventArgs
-    {
-        public TreeGridNodeEventArgs(TreeGridNode node) { Node = node; }
-        public TreeGridNode Node { get; private set; }
-    }
-
-    public class CollapsedEventArgs : TreeGridNodeEventArgs
-    {
-        public CollapsedEventArgs(TreeGridNode node) : base(node) { }
-    }
-
-    public class ExpandedEventArgs : TreeGridNodeEventArgs
-    {
-        public ExpandedEventArgs(TreeGridNode node) : base(node) { }
-    }
-
-    public class CollapsingEventArgs : CancelEventArgs
-    {
-        public CollapsingEventArgs(TreeGridNode node) { Node = node; }
-        public TreeGridNode Node { get; private set; }
-    }
-
-    public class ExpandingEventArgs : CancelEventArgs
-    {
-        public ExpandingEventArgs(TreeGridNode node) { Node = node; }
-        public TreeGridNode Node { get; private set; }
-    }
+    /// <summary>The arguments of the tree events that FieldMetaData.cs declares; nothing raises or reads them.</summary>
+    public class CollapsedEventArgs : System.EventArgs { }
+    public class ExpandedEventArgs : System.EventArgs { }
+    public class CollapsingEventArgs : CancelEventArgs { }
+    public class ExpandingEventArgs : CancelEventArgs { }
 }

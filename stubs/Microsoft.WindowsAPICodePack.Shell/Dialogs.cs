@@ -9,12 +9,11 @@ namespace Microsoft.WindowsAPICodePack.Dialogs
 
     public class CommonFileDialogFilter
     {
-        public CommonFileDialogFilter() { Extensions = new Collection<string>(); }
-
         /// <summary>extensionList holds extensions such as "*.docx" or "docx", separated by ';' or ','.</summary>
-        public CommonFileDialogFilter(string displayName, string extensionList) : this()
+        public CommonFileDialogFilter(string displayName, string extensionList)
         {
             DisplayName = displayName;
+            Extensions = new Collection<string>();
             foreach (string e in extensionList.Split(';', ',')) if (e.Trim().Length > 0) Extensions.Add(e.Trim().TrimStart('*', '.'));
         }
 

@@ -20,52 +20,21 @@ namespace MvvmFoundation.Wpf
         }
     }
 
+    /// <summary>Runs the delegate; it can always run.</summary>
     public class RelayCommand : ICommand
     {
         private readonly Action _execute;
-        private readonly Func<bool> _canExecute;
 
-        public RelayCommand(Action execute) : this(execute, null) { }
-
-        public RelayCommand(Action execute, Func<bool> canExecute)
+        public RelayCommand(Action execute)
         {
             if (execute == null) throw new ArgumentNullException("execute");
             _execute = execute;
-            _canExecute = canExecute;
         }
 
-        public event EventHandler CanExecuteChanged
-        {
-            add { if (_canExecute != null) CommandManager.RequerySuggested += value; }
-            remove { if (_canExecute != null) CommandManager.RequerySuggested -= value; }
-        }
+        public event EventHandler CanExecuteChanged { add { } remove { } }
 
-        public bool CanExecute(object parameter) { return _canExecute == null || _canExecute(); }
+        public bool CanExecute(object parameter) { return true; }
         public void Execute(object parameter) { _execute(); }
-    }
-
-    public class RelayCommand<T> : ICommand
-    {
-        private readonly Action<T> _execute;
-        private readonly Predicate<T> _canExecute;
-
-        public RelayCommand(Action<T> execute) : this(execute, null) { }
-
-        public RelayCommand(Action<T> execute, Predicate<T> canExecute)
-        {
-            if (execute == null) throw new ArgumentNullException("execute");
-            _execute = execute;
-            _canExecute = canExecute;
-        }
-
-        public event EventHandler CanExecuteChanged
-        {
-            add { if (_canExecute != null) CommandManager.RequerySuggested += value; }
-            remove { if (_canExecute != null) CommandManager.RequerySuggested -= value; }
-        }
-
-        public bool CanExecute(object parameter) { return _canExecute == null || _canExecute((T)parameter); }
-        public void Execute(object parameter) { _execute((T)parameter); }
     }
 
     /// <summary>Calls every callback registered under a message, in the order registered, with the message's parameter.</summary>

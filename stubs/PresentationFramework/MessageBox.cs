@@ -13,7 +13,6 @@ namespace System.Windows
     public static class MessageBox
     {
         public static MessageBoxResult Show(string messageBoxText) { throw new NotSupportedException("WPF windows cannot be shown under Mono."); }
-        public static MessageBoxResult Show(string messageBoxText, string caption) { throw new NotSupportedException("WPF windows cannot be shown under Mono."); }
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button) { throw new NotSupportedException("WPF windows cannot be shown under Mono."); }
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button, MessageBoxImage icon) { throw new NotSupportedException("WPF windows cannot be shown under Mono."); }
         public static MessageBoxResult Show(string messageBoxText, string caption, MessageBoxButton button, MessageBoxImage icon, MessageBoxResult defaultResult) { throw new NotSupportedException("WPF windows cannot be shown under Mono."); }

@@ -23,22 +23,16 @@ namespace Xceed.Wpf.AvalonDock
 
 namespace Xceed.Wpf.AvalonDock.Layout
 {
-    public interface ILayoutElement
+    public abstract class LayoutElement : DependencyObject
     {
-        IEnumerable<ILayoutElement> Children { get; }
-    }
-
-    public abstract class LayoutElement : DependencyObject, ILayoutElement
-    {
-        IEnumerable<ILayoutElement> ILayoutElement.Children { get { return Items; } }
-        internal virtual IEnumerable<ILayoutElement> Items { get { return Enumerable.Empty<ILayoutElement>(); } }
+        internal virtual IEnumerable<LayoutElement> Items { get { return Enumerable.Empty<LayoutElement>(); } }
     }
 
     [ContentProperty("RootPanel")]
     public class LayoutRoot : LayoutElement
     {
         public LayoutPanel RootPanel { get; set; }
-        internal override IEnumerable<ILayoutElement> Items { get { return RootPanel == null ? Enumerable.Empty<ILayoutElement>() : new ILayoutElement[] { RootPanel }; } }
+        internal override IEnumerable<LayoutElement> Items { get { return RootPanel == null ? Enumerable.Empty<LayoutElement>() : new LayoutElement[] { RootPanel }; } }
     }
 
     [ContentProperty("Children")]
@@ -47,7 +41,7 @@ namespace Xceed.Wpf.AvalonDock.Layout
         public LayoutPanel() { Children = new ObservableCollection<LayoutElement>(); }
         public Orientation Orientation { get; set; }
         public ObservableCollection<LayoutElement> Children { get; private set; }
-        internal override IEnumerable<ILayoutElement> Items { get { return Children; } }
+        internal override IEnumerable<LayoutElement> Items { get { return Children; } }
     }
 
     [ContentProperty("Children")]
@@ -55,7 +49,7 @@ namespace Xceed.Wpf.AvalonDock.Layout
     {
         public LayoutAnchorablePane() { Children = new ObservableCollection<LayoutAnchorable>(); }
         public ObservableCollection<LayoutAnchorable> Children { get; private set; }
-        internal override IEnumerable<ILayoutElement> Items { get { return Children; } }
+        internal override IEnumerable<LayoutElement> Items { get { return Children; } }
     }
 
     [ContentProperty("Content")]
@@ -72,12 +66,12 @@ namespace Xceed.Wpf.AvalonDock.Layout
     public static class Extensions
     {
         /// <summary>Every element below this one, depth first.</summary>
-        public static IEnumerable<ILayoutElement> Descendents(this ILayoutElement element)
+        public static IEnumerable<LayoutElement> Descendents(this LayoutElement element)
         {
-            foreach (ILayoutElement child in element.Children)
+            foreach (LayoutElement child in element.Items)
             {
                 yield return child;
-                foreach (ILayoutElement below in child.Descendents()) yield return below;
+                foreach (LayoutElement below in child.Descendents()) yield return below;
             }
         }
     }
@@ -88,17 +82,16 @@ namespace Xceed.Wpf.AvalonDock.Layout.Serialization
     /// <summary>Writes each anchorable's title and whether it is shown; reading it back shows or hides the anchorables of those titles.</summary>
     public class XmlLayoutSerializer
     {
-        public XmlLayoutSerializer(DockingManager manager) { Manager = manager; }
-        public DockingManager Manager { get; private set; }
+        private readonly DockingManager _manager;
 
-        private IEnumerable<LayoutAnchorable> Anchorables { get { return Manager.Layout.Descendents().OfType<LayoutAnchorable>(); } }
+        public XmlLayoutSerializer(DockingManager manager) { _manager = manager; }
+
+        private IEnumerable<LayoutAnchorable> Anchorables { get { return _manager.Layout.Descendents().OfType<LayoutAnchorable>(); } }
 
         public void Serialize(TextWriter writer)
         {
             new XElement("LayoutRoot", Anchorables.Select(a => new XElement("LayoutAnchorable", new XAttribute("Title", a.Title ?? ""), new XAttribute("IsVisible", a.IsVisible)))).Save(writer);
         }
-
-        public void Serialize(string filepath) { using (StreamWriter writer = new StreamWriter(filepath)) Serialize(writer); }
 
         public void Deserialize(TextReader reader)
         {
@@ -110,7 +103,5 @@ namespace Xceed.Wpf.AvalonDock.Layout.Serialization
                 }
             }
         }
-
-        public void Deserialize(string filepath) { using (StreamReader reader = new StreamReader(filepath)) Deserialize(reader); }
     }
 }

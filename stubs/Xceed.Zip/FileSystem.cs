@@ -121,7 +121,7 @@ namespace Xceed.FileSystem
                     if (recursive && item is AbstractFolder folder) items.AddRange(folder.GetItems(events, userData, true));
                 }
             }
-            catch (Exception ex) when (FileSystemEvents.Ignore(events, this)) { }
+            catch (Exception) when (FileSystemEvents.Ignore(events, this)) { }
             return items.ToArray();
         }
 

@@ -182,7 +182,7 @@ Namespace Methodology
       dataObjects.Add(Me.mMethodologyFile)
       Dim source As Workspace.SourceBase = Me.Source
       If TypeOf source Is Workspace.FileSource Then
-        ' Only Sqlite and Folder file sources open the methodology file here. Other source types
+        ' Only Archive and Folder file sources open the methodology file here. Other source types
         ' leave its source as it was.
         If source.Type = Workspace.SourceTypeEnum.Archive OrElse source.Type = Workspace.SourceTypeEnum.Folder Then
           Dim fileSource As Workspace.FileSource = CType(source, Workspace.FileSource)

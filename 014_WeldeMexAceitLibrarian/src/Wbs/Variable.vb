@@ -88,15 +88,6 @@ Namespace Wbs
       End Get
     End Property
 
-    Public Shared Function Find(ByVal variables As ICollection, ByVal name As String) As Variable
-      If variables IsNot Nothing Then
-        For Each variable As Variable In variables
-          If variable IsNot Nothing AndAlso variable.Name = name Then Return variable
-        Next
-      End If
-      Return Nothing
-    End Function
-
     Public Function GetXml() As String
       Dim writer As New StringWriter()
       Dim xmlWriter As New XmlTextWriter(writer)
@@ -174,7 +165,10 @@ Namespace Wbs
     End Property
 
     Public Function Find(ByVal variableName As String) As Variable Implements IVariableCollection.Find
-      Return Variable.Find(Me, variableName)
+      For Each variable As Variable In Me
+        If variable IsNot Nothing AndAlso variable.Name = variableName Then Return variable
+      Next
+      Return Nothing
     End Function
 
     Private Shared Function GetVariables(ByVal library As Library) As ICollection

@@ -401,8 +401,9 @@ End Enum
       Return mDecryptionKey
     End Get
     Set(ByVal value As KeyBase)
-      ' For a File this reads mFileWrapper, so the source must be bound before a key is set.
-      If TypeOf value Is PasswordKey Then
+      ' Before a wrapper is bound the key is only kept, and BindToFileWrapper copies an archive's key
+      ' onto the new wrapper.
+      If TypeOf value Is PasswordKey AndAlso Not mFileWrapper Is Nothing Then
         'Choose the key to set
         If mType = SourceTypeEnum.Archive OrElse _
            mType = SourceTypeEnum.File AndAlso mFileWrapper.IsArchived Then
@@ -410,7 +411,7 @@ End Enum
           mFileWrapper.ZipDecryptionPassword = DirectCast(value, PasswordKey).Password
         End If
 
-      ElseIf value Is Nothing Then
+      ElseIf value Is Nothing AndAlso Not mFileWrapper Is Nothing Then
         'Choose the key to set
         If mType = SourceTypeEnum.Archive OrElse _
            mType = SourceTypeEnum.File AndAlso mFileWrapper.IsArchived Then
@@ -444,7 +445,7 @@ End Enum
         mEncryptionDisabled = False
 
         'Remember encryption key to apply in case encrypt occurs
-        If TypeOf value Is PasswordKey Then
+        If TypeOf value Is PasswordKey AndAlso Not mFileWrapper Is Nothing Then
           'Choose the key to set
           If mType = SourceTypeEnum.Archive OrElse _
              mType = SourceTypeEnum.File AndAlso mFileWrapper.IsArchived Then
@@ -467,8 +468,8 @@ End Enum
         mEncryptionDisabled = True
         mEncryptionKey = Nothing
         'Choose the key to set
-        If mType = SourceTypeEnum.Archive OrElse _
-           mType = SourceTypeEnum.File AndAlso mFileWrapper.IsArchived Then
+        If Not mFileWrapper Is Nothing AndAlso (mType = SourceTypeEnum.Archive OrElse _
+           mType = SourceTypeEnum.File AndAlso mFileWrapper.IsArchived) Then
           mFileWrapper.ZipEncryptionPassword = String.Empty
         End If
 

@@ -37,6 +37,9 @@ Public Class PackagerTests
             Dim archive As FileSource = remote.Open(name, SourceTypeEnum.Archive)
             archive.Open("remote.txt", SourceTypeEnum.File).SetData("served", TextEncodingEnum.UTF8)
             archive.Commit(False)
+            Dim beat As New CountingHeartbeat()
+            remote.RegisterHeartbeat(beat)
+            Assert.True(beat.Beat.WaitOne(5000))
         Finally
             remote.Stop()
         End Try

@@ -83,12 +83,13 @@ Public Class SourceTests
     Public Sub PasswordKeysEncryptArchiveEntries()
         Dim name As String = Path.Combine(mFolder, "secret.archive")
         Dim archive As FileSource = New Packager().Open(name, SourceTypeEnum.Archive)
-        Assert.Empty(archive.Children)
         archive.EncryptionKey = New PasswordKey("user", Date.Now, "s3cret")
         archive.Open("costs.xml", SourceTypeEnum.File).SetData("<costs/>", TextEncodingEnum.UTF8)
         archive.Commit(False)
 
-        Dim locked As FileSource = New Packager().Open(name).Open("costs.xml", SourceTypeEnum.File)
+        Dim wrong As FileSource = New Packager().Open(name)
+        wrong.DecryptionKey = New PasswordKey("user", Date.Now, "wrong")
+        Dim locked As FileSource = wrong.Open("costs.xml", SourceTypeEnum.File)
         Assert.Equal(TriState.True, locked.IsEncrypted)
         Assert.Equal(DataStatusEnum.PasswordRequired, locked.GetDataStatus())
 

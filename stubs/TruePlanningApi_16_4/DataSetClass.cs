@@ -12,7 +12,8 @@ namespace TruePlanningApi_16_4
     /// Grid types whose name holds "DataItem" have one row per cost object and per each of its Inputs and Metrics (DataItemGrid.cs);
     /// "Metric" or "Output" grids one row per cost object with its metrics as columns; any other grid one
     /// row per cost object with its inputs as columns. The "ColumnInfo" list (names joined by ";") picks
-    /// the columns. A cell is the row element's attribute of the column's name without spaces, else the
+    /// the columns; the engine's fixed columns among them come first, in its own order. A cell is the
+    /// row element's attribute of the column's name without spaces, else the
     /// value of the cost object's input or metric of that name, else the cost object's attribute; "Row",
     /// "Indent", "Cost Object Name" (the definition), "Full Path", "Include" ("Yes" unless set) and "CostOject Row" are worked out.
     /// The calculator engines (feature CalculatorName) have one row per cost object of the catalog calculator's
@@ -44,10 +45,17 @@ namespace TruePlanningApi_16_4
             _rows = _items ? _costObjects.SelectMany(c => c.Element.Elements().Where(e => e.Name == "Input" || e.Name == "Metric").Prepend(c.Element)).ToList()
                            : _costObjects.Select(c => c.Element).ToList();
             string columnInfo = options.GetFeatureList("ColumnInfo");
-            _columns = columnInfo != "" ? columnInfo.Split(';').Where(c => c != "").ToArray()
+            string[] fixedColumns = FixedColumns(options.GridType), requested = columnInfo.Split(';').Where(c => c != "").ToArray();
+            _columns = columnInfo != "" ? fixedColumns.Intersect(requested).Concat(requested.Where(c => !fixedColumns.Contains(c))).ToArray()
                 : _calculator != null ? new[] { "Indent", "Row", "Name", "Cost Object Name", "Id" }.Take(child == "Input" ? 5 : 4).Concat(_calculator.Elements(child == "Input" ? "Input" : "Output").Select(e => (string)e.Attribute("Name"))).ToArray()
                 : new[] { "Name", "Indent" }.Concat(_rows.SelectMany(r => r.Elements(child)).Select(e => (string)e.Attribute("Name")).Distinct()).ToArray();
         }
+
+        /// <summary>The input, metric and attribute engines' fixed columns, in the engine's own order.</summary>
+        internal static string[] FixedColumns(string gridType) =>
+            gridType == "CProjectElementInputDataEngine" ? new[] { "Indent", "Row", "Name", "Cost Object Name", "WorksheetSetName", "SkipRun", "LinkPath", "Start Date" }
+            : gridType == "CProjectElementMetricDataEngine" || gridType == "CProjectElementAttributeDataEngine" ? new[] { "Indent", "Row", "Name", "Cost Object Name" }
+            : new string[0];
 
         public int GetDataGridCount() => _cleared ? 0 : _items ? 2 : 1;
         public int GetRowCount(int gridIndex) => Grid(gridIndex)._rows.Count;

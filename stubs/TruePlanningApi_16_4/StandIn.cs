@@ -93,14 +93,16 @@ namespace TruePlanningApi_16_4
         {
             var options = (GridOptionsClass)GridOptions;
             if (options.GetFeatureValue("GridName") == null) options.SetFeatureValue("GridName", options.GridType);
-            // The input and metric engines' default columns: the PBS (for inputs with the worksheet columns and
-            // the start date), then every input or metric of the project.
+            // The input, metric and attribute engines' default columns: the PBS (for inputs with the worksheet columns
+            // and the start date), then every input or metric of the project, or the cost objects' own attributes
+            // beyond those the PBS shows, their Id and their costs (which the metric grid shows).
             ProjectClass project = OpenProjects.FirstOrDefault(p => p.Id == options.GetFeatureValue("ProjectToken"));
-            string child = options.GridType == "CProjectElementInputDataEngine" ? "Input" : options.GridType == "CProjectElementMetricDataEngine" ? "Metric" : null;
-            if (project == null || child == null) return;
-            var columns = new List<string> { "Indent", "Row", "Name", "Cost Object Name" };
-            if (child == "Input") columns.AddRange(new[] { "WorksheetSetName", "SkipRun", "LinkPath", "Start Date" });
-            options.SetFeatureList("ColumnInfo", string.Join(";", columns.Union(project.AllCostObjects.SelectMany(c => c.Element.Elements(child)).Select(e => (string)e.Attribute("Name")))));
+            string[] columns = DataSetClass.FixedColumns(options.GridType);
+            if (project == null || columns.Length == 0) return;
+            var names = options.GridType == "CProjectElementAttributeDataEngine"
+                ? project.AllCostObjects.SelectMany(c => c.Element.Attributes()).Select(a => a.Name.LocalName).Except(new[] { "Name", "Level", "Definition", "Id", "EstimatedCost", "LaborRequirement" })
+                : project.AllCostObjects.SelectMany(c => c.Element.Elements(options.GridType == "CProjectElementInputDataEngine" ? "Input" : "Metric")).Select(e => (string)e.Attribute("Name"));
+            options.SetFeatureList("ColumnInfo", string.Join(";", columns.Union(names)));
         }
 
         public DataSet GetDataSet(GridOptions GridOptions)

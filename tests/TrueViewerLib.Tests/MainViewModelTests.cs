@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Xml.Linq;
 using Microsoft.Win32;
 using OfficeOpenXml;
 using TrueViewerDomain;
@@ -31,17 +32,19 @@ namespace TrueViewerLib.Tests
             vm.SetupMainVM();
         }
 
-        string Project(string relPath)
+        string Project(string relPath, Action<XDocument> edit = null)
         {
             string path = Path.Combine(dir, relPath);
             Directory.CreateDirectory(Path.GetDirectoryName(path));
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Radar.tpprj"), path);
+            var project = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Radar.tpprj"));
+            edit?.Invoke(project);
+            project.Save(path);
             return path;
         }
 
-        string ImportAndSearch(string searchStr)
+        string ImportAndSearch(string searchStr, Action<XDocument> edit = null)
         {
-            string file = Project(Path.Combine("projects", "Radar.tpprj"));
+            string file = Project(Path.Combine("projects", "Radar.tpprj"), edit);
             vm.SingleImport(file);
             Assert.Equal(file + " imported", eng.WaitForTask());
             vm.SearchForFiles(searchStr);
@@ -133,6 +136,21 @@ namespace TrueViewerLib.Tests
         }
 
         [Fact]
+        public void FindingsFileOfAProjectWithOneInputKindAppendsTheAttributes()
+        {
+            ImportAndSearch("Antenna", p => p.Descendants("Input").Where(i => (string)i.Attribute("Name") != "Weight").Remove());
+            string output = Path.Combine(dir, "findings.xlsx");
+            vm.BuildFindingsFile(output, false);
+            Assert.Equal("Findings file " + output + " created", eng.WaitForTask());
+
+            object[,] cells = Sheet(output, "Cost Objects");
+            var headers = Enumerable.Range(0, cells.GetLength(1)).Select(c => (string)cells[0, c]).ToList();
+            Assert.Equal("Note (Text)", Assert.Single(headers, h => h.EndsWith("(Text)")));
+            Assert.Equal("phased array", cells[2, headers.IndexOf("Note (Text)")]);
+            Assert.Equal("120", Convert.ToString(cells[2, headers.IndexOf("Weight (Number;;Input)")]));
+        }
+
+        [Fact]
         public void FindingsFileOnSearchCriteriaKeepsTheFoundSubtreeUnderItsHeaders()
         {
             ImportAndSearch("Antenna");
@@ -164,6 +182,7 @@ namespace TrueViewerLib.Tests
             object[,] cells = Sheet(output, "Cost Objects");
             Assert.Equal(2, cells.GetLength(0));
             Assert.Equal("Antenna", cells[1, 2]);
+            Assert.Equal("Hardware", cells[1, 3]);
             Assert.Equal("Weight (Number;;Input)", cells[0, 4]);
             Assert.Equal("120", Convert.ToString(cells[1, 4]));
         }

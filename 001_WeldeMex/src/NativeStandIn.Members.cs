@@ -385,14 +385,16 @@ unsafe partial class Module1 {
 	internal static unsafe double* ValueConstructDoubles(double* a0, ulong a1, global::std.DoubleAllocator* a2) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void AssignItemCollection(global::ItemCollection* a0, global::ItemCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void DestructToken(global::EQ_TOKEN* a0) { throw new global::System.NotSupportedException(); }
-	internal static double MinWeibullShape;
+	// The Weibull curve (GetWeibullCumulativePercent) needs a shape above 0 and a finish percent spent above 0 and below
+	// 100; the tree names no largest shape and no default finish percent spent, so those two stay 0.
+	internal static double MinWeibullShape = 0.0;
 	internal static int MonthToYear(int a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static double MaxWeibullShape;
-	internal static double MinWeibullFinishPercentSpent;
-	internal static double MaxWeibullFinishPercentSpent;
+	internal static double MinWeibullFinishPercentSpent = 0.0;
+	internal static double MaxWeibullFinishPercentSpent = 100.0;
 	internal static double DefaultWeibullFinishPercentSpent;
-	internal static bool IsValidWeibullShape(double a0) { throw new global::System.NotSupportedException(); }
-	internal static bool IsValidWeibullFinishPercentSpent(double a0) { throw new global::System.NotSupportedException(); }
+	internal static bool IsValidWeibullShape(double Shape) { return Shape > MinWeibullShape && !double.IsInfinity(Shape); }
+	internal static bool IsValidWeibullFinishPercentSpent(double Percent) { return Percent > MinWeibullFinishPercentSpent && Percent < MaxWeibullFinishPercentSpent; }
 	internal static unsafe global::TCaseManager* CopyCaseManager(global::TCaseManager* a0, global::TCaseManager* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void inu(global::std.nf* a0, long a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* get_ConfigFunctions_GetFunctionName(global::TConfigFunctionList.TConfigFunction a0) { throw new global::System.NotSupportedException(); }
@@ -423,23 +425,11 @@ unsafe partial class Module1 {
 	internal static unsafe void ipf(global::ValueCollection.iterator* a0, global::ValueCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void nfp(global::TResultsManager.iterator* a0, global::TResultsManager* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void nfp(global::TResultsManager.iterator* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool IndentAtLocal(global::TItemManager* a0, int a1, int a2, int a3) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void lxq(global::AccessCollection.iterator* a0, global::AccessCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void iqi(global::KeyCollection.iterator* a0, global::KeyCollection* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool ToggleRowStateLocal(global::TItemManager* a0, int a1, int a2, object a3) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool SetRowStateLocal(global::TItemManager* a0, int a1, int a2, object a3, bool a4) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void RootItemBuild(global::TItemManager* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int* irw(int* a0, int* a1, int* a2, global::std.nl* a3) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int UpgradedRowIndex(global::TItemManager* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool AreUpgradeRowsMoved(global::TItemManager* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int CountOfRiskRows(global::TItemManager* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int LocalModelFYFromColumnID(global::TItemManager* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool nfz(sbyte* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int nga(sbyte* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool LocalItemContent(global::TItem* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool LocalItemIsComment(global::TItem* a0) { throw new global::System.NotSupportedException(); }
-	internal static bool LocalModelAcceptsEquations(int a0) { throw new global::System.NotSupportedException(); }
-	internal static bool LocalModelAcceptsVariables(int a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void mvv(global::WeldeMex.Aceit.AceEngine.SessionEventFunction* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void mwv(global::TSessionActivities* a0, global::TActivityDirector.TAction* a1, global::WeldeMex.Aceit.AceEngine.ActionDirectionEnum a2) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void* myi(global::zl* a0, global::NodeHeadPointer* a1) { throw new global::System.NotSupportedException(); }
@@ -594,13 +584,6 @@ unsafe partial class RiskStatistics {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class Session {
-	public bool FireEngineStatusChanged(global::WeldeMex.Aceit.AceEngine.Session.EngineStatus a0) { throw new global::System.NotSupportedException(); }
-	public bool FireCAIVProgress(int a0) { throw new global::System.NotSupportedException(); }
-	public bool FireFileOpenProgress(int a0) { throw new global::System.NotSupportedException(); }
-	public bool FireRowProgress(int a0) { throw new global::System.NotSupportedException(); }
-	public void FireCaseUpdate(int a0, int a1) { throw new global::System.NotSupportedException(); }
-	public bool FireIterationProgress(int a0) { throw new global::System.NotSupportedException(); }
-	public bool FireCalcProgress(int a0) { throw new global::System.NotSupportedException(); }
 	public global::WeldeMex.Aceit.AceEngine.Estimate Estimate { get; set; }
 	public global::WeldeMex.Aceit.AceEngine.CaseConfigurationCollection Cases { get; set; }
 	public global::WeldeMex.Aceit.AceEngine.SessionFormat Formatter { get; set; }
@@ -897,7 +880,7 @@ unsafe partial struct TICEInflator {
 	public static double TICEINFLATOR_LEFT_SKEW { get; set; }
 	public static double TICEINFLATOR_CENTER_SKEW { get; set; }
 	public static double TICEINFLATOR_RIGHT_SKEW { get; set; }
-	public static double TICEINFLATOR_UNASSIGNED { get; set; }
+	public static double TICEINFLATOR_UNASSIGNED { get; set; } = double.NaN;
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class UnsafeNativeMethods {
@@ -909,7 +892,25 @@ unsafe partial class UnsafeNativeMethods {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class GoalSeek {
-	public static double CalculateSavedCost(double a0, double a1, double a2, double a3) { throw new global::System.NotSupportedException(); }
+	/// <summary>
+	/// The cost, per T1, of Quantity units bought after PriorQuantity: the unit curve integrated over the lot (from
+	/// PriorQuantity + 0.5 to PriorQuantity + Quantity + 0.5, each unit centred on its number), through the cumulative
+	/// exponent. The goal seek halves the lot until it finds the lot midpoint, the unit whose cost times Quantity is that cost.
+	/// </summary>
+	public static double CalculateSavedCost(double PriorQuantity, double Quantity, double UnitExponent, double CumulativeExponent)
+	{
+		double low = PriorQuantity + 0.5, high = PriorQuantity + Quantity + 0.5;
+		double lotCost = (global::System.Math.Pow(high, CumulativeExponent) - global::System.Math.Pow(low, CumulativeExponent)) / CumulativeExponent;
+		for (int i = 0; i < 100; i++)
+		{
+			double middle = (low + high) / 2.0;
+			if ((global::System.Math.Pow(middle, UnitExponent) * Quantity > lotCost) == (UnitExponent < 0.0))
+				low = middle;
+			else
+				high = middle;
+		}
+		return global::System.Math.Pow(low, UnitExponent) * Quantity;
+	}
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -1057,7 +1058,7 @@ unsafe partial class SessionFormat {
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class ModelProperties {
 	public object StartMonth { get; set; }
-	public string Currency { get { throw new global::System.NotSupportedException(); } }
+	public unsafe string Currency { get { return global::EngineHandle.Get<global::EngineEstimate>(m_MPConfig).Currency; } }
 }
 }
 

@@ -52,10 +52,11 @@ namespace System.Runtime.CompilerServices
     internal sealed class ModuleInitializerAttribute : Attribute { }
 }
 
-/// <summary>One row: its cells by column ID.</summary>
+/// <summary>One row: its cells by column ID and the states (hidden, locked) it is in.</summary>
 internal sealed unsafe class EngineRow
 {
     public readonly Dictionary<int, string> Cells = new Dictionary<int, string>();
+    public readonly HashSet<WeldeMex.Aceit.AceEngine.Row.StateType> States = new HashSet<WeldeMex.Aceit.AceEngine.Row.StateType>();
     private TItem* m_Slot;
 
     public TItem* Slot
@@ -83,7 +84,7 @@ internal sealed class EngineColumn
     public WeldeMex.Aceit.AceEngine.Column.Content Content;
 }
 
-/// <summary>The estimate: rows (one-based for the wrappers), columns and the year range.</summary>
+/// <summary>The estimate: rows (one-based for the wrappers), columns, the year range and the currency symbol.</summary>
 internal sealed unsafe class EngineEstimate
 {
     public const string FileName = "estimate.xml";
@@ -91,6 +92,7 @@ internal sealed unsafe class EngineEstimate
     public readonly List<EngineColumn> Columns = new List<EngineColumn>();
     public int FirstYear = DateTime.Today.Year;
     public int LastYear = DateTime.Today.Year;
+    public string Currency = "$";
     public void* Slot;
 
     public EngineEstimate()
@@ -128,6 +130,7 @@ internal sealed unsafe class EngineEstimate
         XElement root = XElement.Parse(xml);
         FirstYear = (int)root.Attribute("FirstYear");
         LastYear = (int)root.Attribute("LastYear");
+        Currency = (string)root.Attribute("Currency") ?? Currency;
         Columns.Clear();
         foreach (XElement c in root.Elements("Column"))
             Columns.Add(new EngineColumn { ID = (int)c.Attribute("ID"), Title = (string)c.Attribute("Title"), UniqueID = (string)c.Attribute("UniqueID"),
@@ -138,16 +141,18 @@ internal sealed unsafe class EngineEstimate
             var row = new EngineRow();
             foreach (XElement cell in r.Elements("Cell"))
                 row.Cells[(int)cell.Attribute("Column")] = cell.Value;
+            foreach (string state in ((string)r.Attribute("States") ?? string.Empty).Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                row.States.Add((WeldeMex.Aceit.AceEngine.Row.StateType)Enum.Parse(typeof(WeldeMex.Aceit.AceEngine.Row.StateType), state));
             Rows.Add(row);
         }
     }
 
     public bool Save(AcesFile File)
     {
-        var root = new XElement("Estimate", new XAttribute("FirstYear", FirstYear), new XAttribute("LastYear", LastYear),
+        var root = new XElement("Estimate", new XAttribute("FirstYear", FirstYear), new XAttribute("LastYear", LastYear), new XAttribute("Currency", Currency),
             Columns.Select(c => new XElement("Column", new XAttribute("ID", c.ID), new XAttribute("Title", c.Title),
                 new XAttribute("UniqueID", c.UniqueID ?? string.Empty), new XAttribute("Content", c.Content))),
-            Rows.Select(r => new XElement("Row", r.Cells.Where(c => !string.IsNullOrEmpty(c.Value))
+            Rows.Select(r => new XElement("Row", r.States.Count == 0 ? null : new XAttribute("States", string.Join(",", r.States)), r.Cells.Where(c => !string.IsNullOrEmpty(c.Value))
                 .Select(c => new XElement("Cell", new XAttribute("Column", c.Key), c.Value)))));
         return File.WriteFileContent(FileName, root.ToString(), FileCategoryEnum.SessionFiles);
     }
@@ -158,6 +163,12 @@ internal sealed unsafe class EngineEstimate
             return false;
         Rows.InsertRange(Position - 1, Enumerable.Range(0, Count).Select(i => new EngineRow()));
         return true;
+    }
+
+    /// <summary>Count rows from First; null when they are not all there.</summary>
+    public List<EngineRow> Block(int First, int Count)
+    {
+        return First < 1 || Count < 1 || First + Count - 1 > Rows.Count ? null : Rows.GetRange(First - 1, Count);
     }
 
     public bool Remove(int First, int Count)
@@ -234,6 +245,79 @@ internal unsafe partial class Module1
     internal static int TModelProperties_GetLastYear(TModelProperties* Properties) { return EngineHandle.Get<EngineEstimate>(Properties).LastYear; }
     internal static void TModelProperties_SetFirstYear(TModelProperties* Properties, int Year) { EngineHandle.Get<EngineEstimate>(Properties).FirstYear = Year; }
     internal static void TModelProperties_SetLastYear(TModelProperties* Properties, int Year) { EngineHandle.Get<EngineEstimate>(Properties).LastYear = Year; }
+
+    /// <summary>Moves the indent cell of Count rows by DeltaIndent, never below 0; false when the rows are not all there.</summary>
+    internal static bool IndentAtLocal(TItemManager* Items, int First, int Count, int DeltaIndent)
+    {
+        List<EngineRow> block = EngineHandle.Get<EngineEstimate>(Items).Block(First, Count);
+        if (block == null)
+            return false;
+        foreach (EngineRow row in block)
+        {
+            int.TryParse(row.Get((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.TrueIndent), out int indent);
+            row.Cells[(int)WeldeMex.Aceit.AceEngine.Row.AttributeID.TrueIndent] = Math.Max(indent + DeltaIndent, 0).ToString();
+        }
+        return true;
+    }
+
+    internal static bool ToggleRowStateLocal(TItemManager* Items, int First, int Count, object State)
+    {
+        return SetRowStates(Items, First, Count, State, null);
+    }
+
+    internal static bool SetRowStateLocal(TItemManager* Items, int First, int Count, object State, bool IsInState)
+    {
+        return SetRowStates(Items, First, Count, State, IsInState);
+    }
+
+    /// <summary>Puts Count rows in or out of a state (Row.StateType's number), or toggles each when IsInState is null.</summary>
+    private static bool SetRowStates(TItemManager* Items, int First, int Count, object State, bool? IsInState)
+    {
+        List<EngineRow> block = EngineHandle.Get<EngineEstimate>(Items).Block(First, Count);
+        if (block == null)
+            return false;
+        var state = (WeldeMex.Aceit.AceEngine.Row.StateType)Convert.ToInt32(State);
+        foreach (EngineRow row in block)
+        {
+            if (IsInState ?? !row.States.Contains(state))
+                row.States.Add(state);
+            else
+                row.States.Remove(state);
+        }
+        return true;
+    }
+
+    /// <summary>The rows are kept flat, each with its indent cell: there is no tree of root items to build.</summary>
+    internal static void RootItemBuild(TItemManager* Items) { }
+
+    /// <summary>An estimate the stand-in opened needs no upgrade, so no row moved.</summary>
+    internal static int UpgradedRowIndex(TItemManager* Items, int OldRowIndex) { return OldRowIndex; }
+
+    internal static bool AreUpgradeRowsMoved(TItemManager* Items) { return false; }
+
+    /// <summary>Risk specifications and risk results are kept apart from the rows here, so no row is a risk row.</summary>
+    internal static int CountOfRiskRows(TItemManager* Items) { return 0; }
+
+    /// <summary>The fiscal year of a year column ("FY 2027"); 0 for any other column.</summary>
+    internal static int LocalModelFYFromColumnID(TItemManager* Items, int ColumnID)
+    {
+        EngineColumn column = EngineHandle.Get<EngineEstimate>(Items).Columns.FirstOrDefault(c => c.ID == ColumnID);
+        return column != null && column.Title.StartsWith("FY ") && int.TryParse(column.Title.Substring(3), out int year) ? year : 0;
+    }
+
+    /// <summary>True when the row's cell in the column is empty (IsColumnEmpty reads it so).</summary>
+    internal static bool LocalItemContent(TItem* Item, int ColumnID) { return EngineHandle.Get<EngineRow>(Item).Get(ColumnID).Length == 0; }
+
+    /// <summary>A comment row's unique ID starts with the comment prefix.</summary>
+    internal static bool LocalItemIsComment(TItem* Item)
+    {
+        return EngineHandle.Get<EngineRow>(Item).Get((int)WeldeMex.Aceit.AceEngine.Row.AttributeID.UniqueID).StartsWith(WeldeMex.Aceit.AceEngine.Identifier.CommentPrefix);
+    }
+
+    /// <summary>Only the Equation / Throughput column (ID 24) holds equations, and the variables they name.</summary>
+    internal static bool LocalModelAcceptsEquations(int ColumnID) { return ColumnID == 24; }
+
+    internal static bool LocalModelAcceptsVariables(int ColumnID) { return ColumnID == 24; }
 }
 
 namespace WeldeMex.Aceit.AceEngine
@@ -292,6 +376,30 @@ namespace WeldeMex.Aceit.AceEngine
             m_File = null;
             Estimate = null;
         }
+
+        private readonly List<IListener> m_Listeners = new List<IListener>();
+
+        /// <summary>A listener hears what the engine reports through the Fire members, as an action done.</summary>
+        public void Register(IListener Listener) { m_Listeners.Add(Listener); }
+
+        public void Unregister(IListener Listener) { m_Listeners.Remove(Listener); }
+
+        /// <summary>Tells every listener of all actions what happened; true lets the engine go on.</summary>
+        private bool Notify(string Description)
+        {
+            var action = new WrapperAction(Description);
+            foreach (IListener listener in m_Listeners.Where(l => l.EngineType == ActionTypeEnum.All).ToList())
+                listener.OnAction(action, ActionDirectionEnum.Do);
+            return true;
+        }
+
+        public bool FireEngineStatusChanged(EngineStatus Status) { return Notify("Engine status: " + Status); }
+        public bool FireCAIVProgress(int Percent) { return Notify("CAIV: " + Percent + "%"); }
+        public bool FireFileOpenProgress(int Percent) { return Notify("File open: " + Percent + "%"); }
+        public bool FireRowProgress(int Row) { return Notify("Row " + Row); }
+        public void FireCaseUpdate(int Row, int CaseID) { Notify("Case " + CaseID + " updated in row " + Row); }
+        public bool FireIterationProgress(int Iteration) { return Notify("Iteration " + Iteration); }
+        public bool FireCalcProgress(int Percent) { return Notify("Calculation: " + Percent + "%"); }
     }
 
     public partial class Estimate

@@ -29,6 +29,20 @@ namespace AceEngine.Tests
         }
 
         [Fact]
+        public void BinnedLearningCostsEachLotNearTheSumOfItsUnits()
+        {
+            var buys = new List<LearningCalculator.TimePhasedQuantity> { new LearningCalculator.TimePhasedQuantity(1, 1, 1, 1), new LearningCalculator.TimePhasedQuantity(2, 2, 2, 9) };
+            var lots = LearningCalculator.GetLearningCurve(0, 80, LearningProperties.LearningTheory.UnitTheory, 100, buys, double.NaN, null, true);
+            Assert.Equal(new[] { 1.0, 2.0 }, lots.Select(p => p.Item1));
+            double exponent = Math.Log(0.8, 2);
+            // Each unit counts from half a unit before to half a unit after its number: within 2% of the units' sum.
+            Assert.Equal(100, lots[0].Item2, 2.0);
+            Assert.Equal(100 * Enumerable.Range(2, 9).Sum(unit => Math.Pow(unit, exponent)), lots[1].Item2, 1.0);
+            // A 100% slope costs every unit T1.
+            Assert.Equal(900, LearningCalculator.GetLearningCurve(1, 100, LearningProperties.LearningTheory.UnitTheory, 100, buys.Skip(1).ToList(), double.NaN, null, true)[0].Item2, 6);
+        }
+
+        [Fact]
         public void PhasingSharesDifferenceTheCumulativeCurve()
         {
             var beta = BetaCalculator.GetBetaCurve(2020, 2021, Tuple.Create(2.0, 2.0), new List<double> { 2020, 2021 });
@@ -40,6 +54,10 @@ namespace AceEngine.Tests
             var weibull = WeibullCalculator.GetWeibullCurve(2020, 2021, WeibullCalculator.RayleighShape, 90, new List<double> { 2020, 2021 });
             Assert.Equal(1 - Math.Pow(0.1, 0.25), weibull[0].Item2, 9);
             Assert.Equal(0.9, weibull.Sum(p => p.Item2), 9);
+            Assert.True(WeibullCalculator.IsValidShape(WeibullCalculator.RayleighShape));
+            Assert.False(WeibullCalculator.IsValidShape(0));
+            Assert.True(WeibullCalculator.IsValidFinishPercentSpent(90));
+            Assert.False(WeibullCalculator.IsValidFinishPercentSpent(100));
         }
     }
 }

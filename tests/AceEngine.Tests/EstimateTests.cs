@@ -85,7 +85,78 @@ namespace AceEngine.Tests
             Assert.Equal(new[] { "Cost of fee", "feely COST_1", "none" }, Names(session.Estimate));
             session.Close();
         }
-    
+
+        [Fact]
+        public void IndentStopsAtZeroAndRowStatesAreSavedWithTheEstimate()
+        {
+            string file = NewFile();
+            Session session = NewEstimate(file, "A", "B", "C");
+            Model model = session.Estimate;
+            int indent = (int)Row.AttributeID.TrueIndent;
+            Assert.True(model.IndentBlocks(new[] { new[] { 3, 2 }, new[] { 3 } }, 2));
+            Assert.True(model.IndentAt(1, 3, -1));
+            Assert.Equal(new[] { "0", "1", "3" }, session.Estimate.Select(r => r.GetAttribute(indent)));
+            Assert.False(model.IndentAt(3, 2, 1));
+
+            Assert.True(model.ToggleRowStateBlocks(new[] { new[] { 1, 2 } }, Row.StateType.Hidden));
+            Assert.True(model.ToggleRowStateBlocks(new[] { new[] { 2 } }, Row.StateType.Hidden));
+            Assert.True(model.SetRowStateBlocks(new[] { new[] { 3 } }, Row.StateType.Locked, true));
+            Assert.False(model.SetRowStateBlocks(new[] { new[] { 4 } }, Row.StateType.Locked, true));
+            Assert.Equal(AceError.Code.NoError, session.SaveAs(file));
+            session.Close();
+
+            session = new Session();
+            session.Open(file);
+            Assert.Equal(new[] { "Hidden", "", "Locked" }, session.Estimate.Engine.Rows.Select(r => string.Join(",", r.States)));
+            Assert.Equal("3", session.Estimate[3].GetAttribute(indent));
+            session.Close();
+        }
+
+        [Fact]
+        public void ColumnQueriesAnswerFromTheCells()
+        {
+            Session session = NewEstimate(NewFile(), "Frame", "Notes");
+            Estimate estimate = session.Estimate;
+            Column year = estimate.Columns.Add("FY 2027", "u1", Column.Content.Cost);
+            Assert.Equal(2027, estimate.GetFYFromColumnID(year.ID));
+            Assert.Equal(0, estimate.GetFYFromColumnID((int)Row.AttributeID.Name));
+
+            int units = estimate.Columns.GetColumnID("Units");
+            estimate[2].SetAttribute((int)Row.AttributeID.UniqueID, Identifier.CommentPrefix + "NOTE");
+            estimate[2].SetAttribute(units, "each");
+            Assert.True(estimate.IsColumnEmpty(year.ID));
+            Assert.False(estimate.IsColumnEmpty(units));
+            Assert.True(estimate.IsColumnEmpty(units, true));
+            Assert.Equal("$M", estimate.Properties.GetUnitsString(CaseConfiguration.Units.Millions));
+            session.Close();
+        }
+
+        private class Listener : IListener
+        {
+            public readonly List<string> Heard = new List<string>();
+            public ActionTypeEnum EngineType { get; set; }
+            public Type DelegateType { get { return null; } }
+            public bool CheckInheritedDelegates { get { return false; } }
+            public bool AlwaysListen { get { return false; } }
+            public void OnAction(AceAction Action, ActionDirectionEnum Direction) { Heard.Add(Action.Description); }
+        }
+
+        [Fact]
+        public void EngineReportsReachTheRegisteredListenersOfAllActions()
+        {
+            var session = new Session();
+            var all = new Listener { EngineType = ActionTypeEnum.All };
+            var delegates = new Listener { EngineType = ActionTypeEnum.Delegate };
+            session.Register(all);
+            session.Register(delegates);
+            Assert.True(session.FireEngineStatusChanged(Session.EngineStatus.Busy));
+            session.FireCaseUpdate(2, 5);
+            session.Unregister(all);
+            Assert.True(session.FireCalcProgress(40));
+            Assert.Equal(new[] { "Engine status: Busy", "Case 5 updated in row 2" }, all.Heard);
+            Assert.Empty(delegates.Heard);
+        }
+
         [Fact]
         public void UniqueIdRenameReplacesWholeTokensAndTheIdCell()
         {

@@ -2871,7 +2871,7 @@ namespace EMViewerViewModel.ViewModel
                 // save new temp TP Map file, use full xml to preserve data.
                 LaunchInfo tempLaunchInfo2 = new LaunchInfo();
                 tempLaunchInfo2.CurExternalProduct = ap;
-                tempLaunchInfo2.curLaunchMode = LaunchInfo.LaunchMode.PatternDialogLaunch;
+                tempLaunchInfo2.curLaunchMode = LaunchInfo.LaunchMode.ExternalProductSave;
                 tempLaunchInfo2.LaunchFileName = tempTPMap;
                 tempLaunchInfo2.TargetFile = _ExternalProductFileName;
 

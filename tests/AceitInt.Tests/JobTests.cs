@@ -9,7 +9,7 @@ using Xunit;
 
 namespace AceitInt.Tests
 {
-    public class JobTests
+    public partial class JobTests
     {
         static readonly string AppPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
 

@@ -17,7 +17,7 @@ namespace BOEMaxInt.Tests
     /// The program's two jobs as App.OnStartup runs them, in Prod mode, against the BOEMax service replacement
     /// started on the address of the program's endpoint setting, with a fresh copy of its data.
     /// </summary>
-    public class BOEMaxJobTests : IDisposable
+    public partial class BOEMaxJobTests : IDisposable
     {
         static readonly string AppPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
         readonly string _dir = Path.Combine(Path.GetTempPath(), "boemax-" + Guid.NewGuid());

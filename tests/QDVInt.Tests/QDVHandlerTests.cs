@@ -13,7 +13,7 @@ namespace QDVInt.Tests
     /// Runs QDVHandler as Program.Main builds it, on .tpqdv packages made here: a QDV workbook
     /// ("condensed_boq" sheet, two header rows) zipped alone or with its map.
     /// </summary>
-    public class QDVHandlerTests
+    public partial class QDVHandlerTests
     {
         static readonly string AppPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
         static readonly string[] Ids = { "11111111-1111-1111-1111-111111111111", "22222222-2222-2222-2222-222222222222", "33333333-3333-3333-3333-333333333333" };

@@ -1228,6 +1228,18 @@ namespace EMViewerLib.BL
                 case LaunchInfo.LaunchMode.LaunchWithoutTemplate:
                     retVal = TPWbsLaunchType.LaunchWithoutTemplate;
                     break;
+                case LaunchInfo.LaunchMode.MapFromExternalProduct:
+                    retVal = TPWbsLaunchType.QDVTPMLoad;
+                    break;
+                case LaunchInfo.LaunchMode.PatternDialogLaunch:
+                    retVal = TPWbsLaunchType.TPMSaveToTPM;
+                    break;
+                case LaunchInfo.LaunchMode.TargetInOutModule:
+                    retVal = TPWbsLaunchType.TargetInOutModule;
+                    break;
+                case LaunchInfo.LaunchMode.ExternalProductSave:
+                    retVal = TPWbsLaunchType.ExternalProductSave;
+                    break;
                 default:
                     retVal = TPWbsLaunchType.Undefined;
                     break;

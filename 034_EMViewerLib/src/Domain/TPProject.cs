@@ -3543,7 +3543,7 @@ namespace EMViewerLib.Domain
 			 File.Delete(tempFileName);
  
 			 IXmlHandler xmlHandler = XmlHandlerFactory.GetCurrentHandler(myStringMapper);
-			 xmlHandler.CreateAndSavetpMapFileforBelroTix(tempFileName);
+			 xmlHandler.CreateLaunchingTPMapFile(LaunchInfo.LaunchMode.TargetInOutModule, tempFileName, string.Empty);
  
 			 string fileName = AppPath + @"BOEMaxInt.exe";
 			 ProcessStartInfo pStart = new ProcessStartInfo(fileName, LaunchPadUtility.Utility.AddQuotes(tempFileName));
@@ -3880,7 +3880,7 @@ namespace EMViewerLib.Domain
 			LaunchInfo myLaunchInfo = new LaunchInfo();
 			myLaunchInfo.TargetFile = string.Empty;
 			myLaunchInfo.LaunchFileName = tempFileName;
-			myLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.MapToExternalProduct;
+			myLaunchInfo.curLaunchMode = LaunchInfo.LaunchMode.TargetInOutModule;
 			myLaunchInfo.CurExternalProduct.Name = "ExportToBOEMax";
 			myLaunchInfo.CurExternalProduct.DefaultName = "ExportToBOEMax";
 			myLaunchInfo.CurExternalProduct.ExePath = string.Empty;

@@ -16,15 +16,7 @@ namespace AceitInt.Tests
             NewEstimateAndMap("", out string estimate);
             // The mapping tool, in this folder, starts Aceit\AceitInt.exe from its own folder: here Aceit is this one.
             Process.Start(new ProcessStartInfo("ln", "-sfn . Aceit") { WorkingDirectory = AppPath, UseShellExecute = false }).WaitForExit();
-            var v = FileVersionInfo.GetVersionInfo(typeof(TPDotNetDll.ApplicationInfo).Assembly.Location);
-            using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_" + v.FileMajorPart + "_" + v.FileMinorPart))
-                foreach (string name in new[] { "AppDataPath", "InstallDir", "HelpDir" })
-                    key.SetValue(name, Path.GetTempPath());
-            TPProject p = TPProject.Instance;
-            p.SetLog(new EMVLogSub());
-            p.SetStringMapper(StringMapperFactory.GetCurrentMapper());
-            p.SetAppPath(AppPath);
-            p.FillPbsAndWbsFromFile(Path.Combine(AppPath, "Sample.tpmap"));
+            TPProject p = MappingTool.Start(AppPath);
 
             // Import WBS from ACEIT and Export to ACEIT, as their commands run behind the menu gate.
             var aceit = new ExternalProduct { DefaultName = "Sample", ExePath = "Aceit\\AceitInt.exe", Extension = "acem", Name = "Aceit" };

@@ -40,15 +40,7 @@ namespace BOEMaxInt.Tests
             Process.Start("chmod", "+x \"" + Path.Combine(_dir, "BOEMaxInt.exe") + "\"").WaitForExit();
             foreach (string schema in Directory.GetFiles(AppPath, "*.xsd"))
                 File.Copy(schema, Path.Combine(_dir, Path.GetFileName(schema)));
-            var v = FileVersionInfo.GetVersionInfo(typeof(TPDotNetDll.ApplicationInfo).Assembly.Location);
-            using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_" + v.FileMajorPart + "_" + v.FileMinorPart))
-                foreach (string name in new[] { "AppDataPath", "InstallDir", "HelpDir" })
-                    key.SetValue(name, Path.GetTempPath());
-            TPProject p = TPProject.Instance;
-            p.SetLog(new EMVLogSub());
-            p.SetStringMapper(StringMapperFactory.GetCurrentMapper());
-            p.SetAppPath(_dir + Path.DirectorySeparatorChar);
-            p.FillPbsAndWbsFromFile(Path.Combine(AppPath, "Sample.tpmap"));
+            TPProject p = MappingTool.Start(_dir + Path.DirectorySeparatorChar);
             before?.Invoke(p);
 
             Task run = Task.Run(() => command(p));

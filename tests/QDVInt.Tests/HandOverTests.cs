@@ -13,16 +13,8 @@ namespace QDVInt.Tests
         public void MappingToolImportsTheQdvWbs_ThenExportsItsCostsBackIntoThePackage()
         {
             string tpqdv = MakeTpqdv("Pour");
-            var v = System.Diagnostics.FileVersionInfo.GetVersionInfo(typeof(TPDotNetDll.ApplicationInfo).Assembly.Location);
-            using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_" + v.FileMajorPart + "_" + v.FileMinorPart))
-                foreach (string name in new[] { "AppDataPath", "InstallDir", "HelpDir" })
-                    key.SetValue(name, Path.GetTempPath());
             // The mapping tool, in this folder beside QDVInt.exe.
-            TPProject p = TPProject.Instance;
-            p.SetLog(new EMVLogSub());
-            p.SetStringMapper(StringMapperFactory.GetCurrentMapper());
-            p.SetAppPath(AppPath);
-            p.FillPbsAndWbsFromFile(Path.Combine(AppPath, "Sample.tpmap"));
+            TPProject p = MappingTool.Start(AppPath);
             // The product the mapping tool lists for QDV, and Import WBS from QDV's steps behind its menu gate.
             var qdv = new ExternalProduct { Name = "TPQDV", DefaultName = "Output", ExePath = "QDVInt.exe", Extension = "tpqdv" };
             string map = p.ProcessExternalFile(qdv, tpqdv);

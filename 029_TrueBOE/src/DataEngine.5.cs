@@ -125,8 +125,9 @@ namespace TrueBOE
 
         /// <summary>
         /// Builds five tables for CER information, selections and findings in one new DataSet. It
-        /// also records the sensitivities for each cost object. The input must be exactly one row
-        /// and one column holding the JSON.
+        /// also records the sensitivities for each cost object and gives the user configuration the
+        /// selections for a mapping it has none for. The input must be exactly one row and one
+        /// column holding the JSON.
         /// </summary>
         private void CreateCERDataSet(DataTable cerSelectionJsonTable)
         {
@@ -313,6 +314,19 @@ namespace TrueBOE
                     var sensitivity = Sensitivity.FromJson(sensitivityToken.ToString());
                     UpdateCostObjectToSensitivitiesDict(costObjectId, sensitivity);
                 }
+            }
+
+            // The tool's CER selections stand for the mapping until the user's own are kept for it.
+            var userConfiguration = _reportConfiguration.UserConfiguration;
+            if (!userConfiguration.CERSelectionsForCostObjectTypes.Any(x => x.MappingName == userConfiguration.SelectMappingName))
+            {
+                userConfiguration.CERSelectionsForCostObjectTypes.Add(new CERSelectionsForCostObjectType { MappingName = userConfiguration.SelectMappingName,
+                    CERSelectionForCostObjectTypes = cerSelectionForCostObjectTypeJsonArray.ToObject<List<CERSelectionForCostObjectType>>() });
+            }
+            if (!userConfiguration.WBSCERSelectionForCostObjects.Any(x => x.MappingName == userConfiguration.SelectMappingName))
+            {
+                userConfiguration.WBSCERSelectionForCostObjects.Add(new WbsCERSelectionForCostObject { MappingName = userConfiguration.SelectMappingName,
+                    CERSelectionForCostObjects = cerSelectionForCostObjectsJsonArray.ToObject<List<CERSelectionForCostObject>>() });
             }
         }
 

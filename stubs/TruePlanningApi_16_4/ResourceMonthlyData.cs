@@ -8,7 +8,10 @@
 // "Sensitivity" and "CERSelection" (when cost objects hold <Sensitivity>: its attributes are the sensitivity's
 // fields, each <Point input= output= output2=/> one run of the model, <chartConfiguration> the chart's JSON
 // design; the current value is the input's value; the project's <Finding ContentId=>json</Finding> are the
-// historical data the sensitivities name)
+// historical data the sensitivities name; "CERSelection" lists per cost object and per definition the items a CER
+// can use, its sensitivities' axes, inputs and metrics, and the CER chosen: its first sensitivity's, else its first
+// input against its first metric, per definition that of its first cost object with a sensitivity or an input, under the
+// mapping item of the cost object, "" without a mapping)
 // and "Projectproperties".
 using System;
 using System.Collections.Generic;
@@ -29,6 +32,9 @@ namespace TruePlanningApi_16_4
             var directRates = new List<object>();
             var burdenRates = new List<XElement>();
             var sensitivities = new List<object>();
+            var cerInfo = new List<Dictionary<string, object>>();
+            var cerSelections = new List<Dictionary<string, object>>();
+            string mappingName = options.GetFeatureValue("MappingName");
             DateTime start = DateTime.MaxValue, end = DateTime.MinValue;
             string firstLevelId = "", firstLevelName = "";
             foreach (CostObjectClass co in project.AllCostObjects)
@@ -37,6 +43,11 @@ namespace TruePlanningApi_16_4
                 if (co.Level == 1) { firstLevelId = coId; firstLevelName = co.Name; }
                 foreach (XElement sensitivity in co.Element.Elements("Sensitivity"))
                     sensitivities.Add(new Dictionary<string, object> { { "CostObjectId", coId }, { "Sensitivity", Sensitivity(co, sensitivity) } });
+                foreach (var item in co.Element.Elements("Sensitivity").SelectMany(e => new[] { CERItem(co, (string)e.Attribute("outputName"), (string)e.Attribute("outputShortName")),
+                    CERItem(co, (string)e.Attribute("output2Name"), (string)e.Attribute("output2ShortName")) }).Concat(co.Element.Elements("Input").Concat(co.Element.Elements("Metric"))
+                    .Select(e => CERItem(co, (string)e.Attribute("Name"), null))).GroupBy(i => i["ItemGroupName"] + ":" + i["ItemName"]).Select(g => g.First()))
+                    cerInfo.Add(new Dictionary<string, object>(item) { { "CostObjectId", coId }, { "CostObjectDefinitionName", co.DefinitionName } });
+                cerSelections.Add(CERSelection(co, string.IsNullOrEmpty(mappingName) ? "" : coId, coId));
                 pbs.Add(new Dictionary<string, object> { { "CostObjectLevel", co.Level }, { "CostObjectName", co.Name }, { "CostObjectOrder", coId }, { "CostObjectDefinitionName", co.DefinitionName } });
                 foreach (XElement activity in co.Element.Elements("Activity"))
                 {
@@ -75,7 +86,6 @@ namespace TruePlanningApi_16_4
             }
             var json = new JavaScriptSerializer();
             _grids.Add(new KeyValuePair<string, string>("Value", json.Serialize(new Dictionary<string, object> { { "PBSData", pbs }, { "ResourcesData", resources } })));
-            string mappingName = options.GetFeatureValue("MappingName");
             _grids.Add(new KeyValuePair<string, string>("Mapping_" + (string.IsNullOrEmpty(mappingName) ? "PBS" : mappingName), json.Serialize(new Dictionary<string, object> { { "MappingResourceData", mapping } })));
             if (start > end) start = end = new DateTime(DateTime.Today.Year, 1, 1);
             _grids.Add(new KeyValuePair<string, string>("DirectRates", json.Serialize(new Dictionary<string, object> { { "DirectRates", directRates },
@@ -85,10 +95,11 @@ namespace TruePlanningApi_16_4
             if (sensitivities.Count > 0)
             {
                 _grids.Add(new KeyValuePair<string, string>("Sensitivity", json.Serialize(new Dictionary<string, object> { { "CostObjects", sensitivities } })));
-                _grids.Add(new KeyValuePair<string, string>("CERSelection", json.Serialize(new[] { "CERInfoForCostObjectTypes", "CERInfoForCostObjects", "CERSelectionForCostObjectTypes",
-                    "CERSelectionForCostObjects" }.ToDictionary(block => block, block => (object)new object[0]).Concat(new[] { new KeyValuePair<string, object>("CERSelectionsFindingData",
-                    project.Root.Elements("Finding").Select(f => new Dictionary<string, object> { { "FindingContentId", (string)f.Attribute("ContentId") }, { "FindingData", f.Value } }).ToList()) })
-                    .ToDictionary(kvp => kvp.Key, kvp => kvp.Value))));
+                _grids.Add(new KeyValuePair<string, string>("CERSelection", json.Serialize(new Dictionary<string, object> {
+                    { "CERInfoForCostObjectTypes", cerInfo.GroupBy(i => i["CostObjectDefinitionName"] + ":" + i["ItemGroupName"] + ":" + i["ItemName"]).Select(g => g.First()).ToList() },
+                    { "CERInfoForCostObjects", cerInfo }, { "CERSelectionForCostObjects", cerSelections },
+                    { "CERSelectionForCostObjectTypes", cerSelections.Where(c => (string)c["InputName"] != "").GroupBy(c => c["CostObjectDefinitionName"]).Select(g => g.FirstOrDefault(c => sensitivities.Cast<Dictionary<string, object>>().Any(x => x["CostObjectId"].Equals(c["CostObjectId"]))) ?? g.First()).ToList() },
+                    { "CERSelectionsFindingData", project.Root.Elements("Finding").Select(f => new Dictionary<string, object> { { "FindingContentId", (string)f.Attribute("ContentId") }, { "FindingData", f.Value } }).ToList() } })));
             }
             _grids.Add(new KeyValuePair<string, string>("Projectproperties", json.Serialize(new Dictionary<string, object> { { "ProjectPropertiesProjectType", 0 } })));
         }
@@ -118,6 +129,29 @@ namespace TruePlanningApi_16_4
             if (sensitivity.Element("chartConfiguration") != null)
                 fields["chartConfiguration"] = new JavaScriptSerializer().DeserializeObject(sensitivity.Element("chartConfiguration").Value);
             return new JavaScriptSerializer().Serialize(fields);
+        }
+
+        /// <summary>An item a CER can use: an input of the cost object, else one of its metrics.</summary>
+        static Dictionary<string, object> CERItem(CostObjectClass co, string name, string shortName)
+        {
+            string group = name == null ? "" : co.Element.Elements("Input").Any(i => (string)i.Attribute("Name") == name) ? "Inputs" : "Metrics";
+            return new Dictionary<string, object> { { "ItemName", name ?? "" }, { "ItemShortName", shortName ?? name ?? "" }, { "ItemGroupName", group }, { "ItemGroupShortName", group } };
+        }
+
+        /// <summary>The cost object's CER: that of its first sensitivity, else its first input against its first metric.</summary>
+        static Dictionary<string, object> CERSelection(CostObjectClass co, string mappingItemId, string coId)
+        {
+            XElement s = co.Element.Elements("Sensitivity").FirstOrDefault();
+            string input = s != null ? (string)s.Attribute("inputName") : (string)co.Element.Elements("Input").FirstOrDefault()?.Attribute("Name");
+            string metric = (string)co.Element.Elements("Metric").FirstOrDefault()?.Attribute("Name");
+            var x = s != null ? CERItem(co, (string)s.Attribute("outputName"), (string)s.Attribute("outputShortName")) : CERItem(co, input, null);
+            var y = s != null ? CERItem(co, (string)s.Attribute("output2Name"), (string)s.Attribute("output2ShortName")) : CERItem(co, metric, null);
+            var selection = new Dictionary<string, object> { { "MappingItemId", mappingItemId }, { "CostObjectId", coId }, { "CostObjectDefinitionName", co.DefinitionName },
+                { "CostObjectName", co.Name }, { "InputName", input ?? "" } };
+            foreach (string axis in new[] { "X", "Y" })
+                foreach (string field in new[] { "ItemName", "ItemShortName", "ItemGroupName", "ItemGroupShortName" })
+                    selection[axis + "Axis" + field] = (axis == "X" ? x : y)[field];
+            return selection;
         }
 
         static string Date(DateTime date) => date.ToString("yyyy-MM-ddT00:00:00", CultureInfo.InvariantCulture);

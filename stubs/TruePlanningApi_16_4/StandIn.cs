@@ -106,6 +106,8 @@ namespace TruePlanningApi_16_4
         public DataSet GetDataSet(GridOptions GridOptions)
         {
             var options = (GridOptionsClass)GridOptions;
+            // The catalog's grids of a project's own data (its mappings) read the file of the project the request names.
+            if (options.GetFeatureValue("ProjectPath") == null) options.SetFeatureValue("ProjectPath", OpenProjects.FirstOrDefault(p => p.Id == options.GetFeatureValue("ProjectToken"))?.FilePath);
             DataSet catalog = CatalogDataSet.For(options);
             if (catalog != null) return catalog;
             string token = options.GetFeatureValue("ProjectToken");
@@ -239,7 +241,7 @@ namespace TruePlanningApi_16_4
         public bool IsProjectResultDirty => _dirty;
         internal void MarkDirty() => _dirty = true;
         public bool TPXLRun { get; set; }
-        public string BOEConfiguration { get => Root.Element("BOEConfiguration")?.Value; set => Root.SetElementValue("BOEConfiguration", value); }
+        public string BOEConfiguration { get => Root.Element("BOEConfiguration")?.Value ?? "{}"; set => Root.SetElementValue("BOEConfiguration", value); }
         public Calibrations Calibrations => new Items(Root.Elements("Calibration").Select(e => (object)new ElementItem(this, e)).ToArray());
         public Escalations Escalations => new Items(Root.Elements("Escalation").Select(e => (object)new ElementItem(this, e)).ToArray());
         public TemplateWizards TemplateWizards => new Items(Root.Elements("TemplateWizard").Select(e => (object)new ElementItem(this, e)).ToArray());

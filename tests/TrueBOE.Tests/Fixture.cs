@@ -51,12 +51,30 @@ namespace TrueBOE.Tests
             ReportEngine = new ReportEngine(DataSource, Configuration, Worker);
         }
 
+        /// <summary>
+        /// Open as the windows join it: DataSourceView's file choice lists the project's mappings, its OK keeps
+        /// only this project, clears the configuration, takes the chosen mapping (the first listed when
+        /// useMapping) and reads the stored configuration; MainWindow then loads the data.
+        /// </summary>
+        public List<string> Open(string path, bool useMapping)
+        {
+            string projectId = DataEngine.OpenProject(path).Item1;
+            List<string> mappingNames = DataEngine.GetMappingNames(projectId);
+            DataEngine.CloseAllProjectsButThisOne(projectId);
+            Configuration.UserConfiguration.Clear();
+            Configuration.SelectMappingName = useMapping ? mappingNames[0] : string.Empty;
+            DataEngine.FillCER(Configuration.SelectMappingName);
+            int steps = ReportEngine.GetDataTotalSteps();
+            DataEngine.FillData(DataEngine.GetData(1, steps), steps);
+            return mappingNames;
+        }
+
         private void Set(string field, object value)
         {
             typeof(DataEngine).GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).SetValue(DataEngine, value);
         }
 
-        /// <summary>A project of the cost tool: a system with a hardware and a software item.</summary>
+        /// <summary>A project of the cost tool: a system with a hardware and a software item, each with a CER, and one mapping.</summary>
         public static string WriteProject(string name)
         {
             string path = Path.Combine(Root, name);
@@ -83,10 +101,20 @@ namespace TrueBOE.Tests
   </CostObject>
   <CostObject Name=""Signal Software"" Level=""2"" Definition=""Software Component"" EstimatedCost=""1800000"">
     <Input Name=""Size"" DataType=""Number"" Unit=""SLOC"" Value=""45000""/>
+    <Metric Name=""Labor Requirement"" DataType=""Number"" Unit=""hours"" Value=""600""/>
+    <Sensitivity inputName=""Size"" outputName=""Size"" outputShortName=""Size"" output2Name=""Labor Requirement"" output2ShortName=""Labor Requirement"" findingContentId=""1"">
+      <Point input=""40000"" output=""40000"" output2=""520""/>
+      <Point input=""45000"" output=""45000"" output2=""600""/>
+      <Point input=""50000"" output=""50000"" output2=""690""/>
+      <chartConfiguration>{""chartAppearance"":{""colorPalette"":""BrightPastel""},""showDataAndStatistics"":{""showInputCurrentValue"":true},
+        ""legend"":{""show"":true},""title"":{""fontSize"":12,""name"":""CER""},""trendline"":{""showRSquare"":true,""showTrendlineEquation"":true,""types"":[""Linear""]},
+        ""xAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}},""yAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}}}</chartConfiguration>
+    </Sensitivity>
     <Activity Name=""Code"" Definition=""Code"" ActivityType=""Development"" EstimatedCost=""90000"" StartDate=""2025-02-01"">
       <Resource Name=""Licences"" ResourceType=""Material"" EstimatedCost=""90000""/>
     </Activity>
   </CostObject>
+  <Mapping Name=""Contract WBS""/>
   <Finding ContentId=""1"">{""dataGrid"":{""types"":{""Name"":""text"",""Weight"":""double"",""Labor Requirement"":""double""},
     ""data"":[{""Name"":""Mast radar"",""Weight"":90,""Labor Requirement"":6400},{""Name"":""Ship radar"",""Weight"":150,""Labor Requirement"":9800}]}}</Finding>
 </Project>");

@@ -12,9 +12,7 @@ namespace TrueBOE.Tests
         private static Fixture Opened(string name)
         {
             var f = new Fixture();
-            f.DataEngine.OpenProject(Fixture.WriteProject(name));
-            int steps = ReportEngine.GetDataTotalSteps();
-            f.DataEngine.FillData(f.DataEngine.GetData(1, steps), steps);
+            f.Open(Fixture.WriteProject(name), false);
             return f;
         }
 
@@ -23,6 +21,8 @@ namespace TrueBOE.Tests
         {
             var f = Opened("save.tpprj");
             f.Configuration.UserConfiguration.Options.ShowChart = false;
+            var antenna = f.Configuration.UserConfiguration.WBSCERSelectionForCostObjects[0].CERSelectionForCostObjects.Single(c => c.CostObjectName == "Antenna");
+            antenna.YAxisItemShortName = "Cost";
             f.DataEngine.SaveUserConfiguration(string.Empty);
             string copy = Path.Combine(Fixture.Root, "save-copy.tpprj");
             f.DataEngine.SaveUserConfiguration(copy);
@@ -36,6 +36,10 @@ namespace TrueBOE.Tests
             f.Configuration.UserConfiguration.Options.ShowChart = true;
             f.DataEngine.FillCER(string.Empty);
             Assert.False(f.Configuration.UserConfiguration.Options.ShowChart);
+            // The CERs the user chose stand over those the tool offers when the data is read again.
+            int steps = ReportEngine.GetDataTotalSteps();
+            f.DataEngine.FillData(f.DataEngine.GetData(1, steps), steps);
+            Assert.Equal("Cost", f.Configuration.UserConfiguration.WBSCERSelectionForCostObjects.Single().CERSelectionForCostObjects.Single(c => c.CostObjectName == "Antenna").YAxisItemShortName);
         }
 
         [Fact]
@@ -56,9 +60,12 @@ namespace TrueBOE.Tests
         }
 
         [Fact]
-        public void BelroTixWritesTheImportFiles()
+        public void BelroTixWritesTheImportFilesOnceAMappingIsChosen()
         {
-            var f = Opened("belrotix.tpprj");
+            var f = new Fixture();
+            Assert.Equal(new[] { "Contract WBS" }, f.Open(Fixture.WriteProject("belrotix.tpprj"), true));
+            // MainWindow enables the button after the load.
+            Assert.True(DataEngine.ShouldEnableBelroTixButton(f.Configuration));
             string tsk = Path.Combine(Fixture.Root, "Radar" + DataEngine.GetExportBelroTixFileNameExtension(f.Configuration));
             string error = string.Empty;
             f.DataEngine.ExportBelroTixFiles(tsk, ref error);

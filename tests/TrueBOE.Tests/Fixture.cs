@@ -74,6 +74,11 @@ namespace TrueBOE.Tests
             typeof(DataEngine).GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).SetValue(DataEngine, value);
         }
 
+        /// <summary>The chart design a sensitivity of the cost tool carries.</summary>
+        private const string Chart = @"      <chartConfiguration>{""chartAppearance"":{""colorPalette"":""BrightPastel""},""showDataAndStatistics"":{""showInputCurrentValue"":true},
+        ""legend"":{""show"":true},""title"":{""fontSize"":12,""name"":""CER""},""trendline"":{""showRSquare"":true,""showTrendlineEquation"":true,""types"":[""Linear""]},
+        ""xAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}},""yAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}}}</chartConfiguration>";
+
         /// <summary>A project of the cost tool: a system with a hardware and a software item, each with a CER, and one mapping.</summary>
         public static string WriteProject(string name)
         {
@@ -89,9 +94,7 @@ namespace TrueBOE.Tests
       <Point input=""100"" output=""100"" output2=""7000""/>
       <Point input=""120"" output=""120"" output2=""8000""/>
       <Point input=""140"" output=""140"" output2=""9100""/>
-      <chartConfiguration>{""chartAppearance"":{""colorPalette"":""BrightPastel""},""showDataAndStatistics"":{""showInputCurrentValue"":true},
-        ""legend"":{""show"":true},""title"":{""fontSize"":12,""name"":""CER""},""trendline"":{""showRSquare"":true,""showTrendlineEquation"":true,""types"":[""Linear""]},
-        ""xAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}},""yAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}}}</chartConfiguration>
+" + Chart + @"
     </Sensitivity>
     <Activity Name=""Design"" Definition=""Design"" ActivityType=""Development"" EstimatedCost=""400000"" StartDate=""2025-01-01"">
       <Resource Name=""Engineer"" ResourceType=""Labor"" EstimatedCost=""400000"" EstimatedCostVector=""100000 150000 150000"" LaborRequirementVector=""800 1200 1200"" BurdenPool=""Engineering"">
@@ -106,9 +109,7 @@ namespace TrueBOE.Tests
       <Point input=""40000"" output=""40000"" output2=""520""/>
       <Point input=""45000"" output=""45000"" output2=""600""/>
       <Point input=""50000"" output=""50000"" output2=""690""/>
-      <chartConfiguration>{""chartAppearance"":{""colorPalette"":""BrightPastel""},""showDataAndStatistics"":{""showInputCurrentValue"":true},
-        ""legend"":{""show"":true},""title"":{""fontSize"":12,""name"":""CER""},""trendline"":{""showRSquare"":true,""showTrendlineEquation"":true,""types"":[""Linear""]},
-        ""xAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}},""yAxis"":{""gridlines"":{""auto"":true},""value"":{""auto"":true}}}</chartConfiguration>
+" + Chart + @"
     </Sensitivity>
     <Activity Name=""Code"" Definition=""Code"" ActivityType=""Development"" EstimatedCost=""90000"" StartDate=""2025-02-01"">
       <Resource Name=""Licences"" ResourceType=""Material"" EstimatedCost=""90000""/>

@@ -272,6 +272,7 @@ namespace TruePlanningApi_16_4
         /// <summary>
         /// Sets each &lt;input name="Path:Input:Item" value="..."/&gt; of the run, calculates, and fills
         /// each output's value from the cost object's metric or input; unknown names get an error attribute.
+        /// An input's value comes as markup: the text it holds is set, and returned as the input's value.
         /// </summary>
         public string RunIteration(string inputXml)
         {
@@ -279,6 +280,7 @@ namespace TruePlanningApi_16_4
             var runs = doc.Root.Elements("run").ToList();
             foreach (XElement run in runs)
             {
+                foreach (XElement e in run.Elements("input")) e.SetAttributeValue("value", XElement.Parse("<v>" + (string)e.Attribute("value") + "</v>").Value);
                 foreach (XElement e in run.Elements("input")) Resolve(e, item => item.SetAttributeValue("Value", (string)e.Attribute("value")));
                 Calculate();
                 foreach (XElement e in run.Elements("output"))

@@ -18,7 +18,7 @@ public class TruePlannerPlugInTests
     {
         string path = Path.Combine(_dir, "Radar.xml");
         File.WriteAllText(path, "<Project Name=\"Radar\" Owner=\"me\"><CostObject Name=\"System\" Level=\"1\" Definition=\"Assembly\"/>"
-            + "<CostObject Name=\"Antenna\" Level=\"2\" Definition=\"Hardware\" EstimatedCost=\"1200\"><Input Name=\"Weight\" DataType=\"Number\" Unit=\"lb\" Value=\"10\"/></CostObject>"
+            + "<CostObject Name=\"Antenna\" Level=\"2\" Definition=\"Hardware\" EstimatedCost=\"1200\"><Input Name=\"Weight\" DataType=\"Number\" Unit=\"lb\" Value=\"10\"/><Input Name=\"Material\" DataType=\"Text\" Value=\"Steel\"/></CostObject>"
             + "<CostObject Name=\"Feed\" Level=\"2\" Definition=\"Hardware\" EstimatedCost=\"300\"/></Project>");
         return path;
     }
@@ -51,6 +51,25 @@ public class TruePlannerPlugInTests
 
         Assert.Equal("25", app.Component.Variable("Antenna.Outputs.Weight_1").Value);
         Assert.Equal("1500", app.Component.Variable("System.Outputs.Cost_0").Value);
+    }
+
+    [Fact]
+    public void ATextInputWithMarkupCharactersReachesTheProjectAndStaysAsTheUserSetItOverRuns()
+    {
+        const string text = "Carbon & fibre <3>";
+        ModelCenterApplication app;
+        IComponentPlugIn plugIn = PlugIn(new XElement("TruePlannerPlugIn", new XAttribute("Server", ""), new XAttribute("Project", Project()), new XAttribute("Owner", ""), new XAttribute("VariableStructure", "FLAT"),
+            new XElement("Variables",
+                new XElement("Variable", new XAttribute("Name", "Antenna.Inputs.Material_1"), new XAttribute("LANVEMEXState", "input"), new XAttribute("LANVEMEXType", "string"), new XAttribute("UserData", "System.Antenna:Input:Material")),
+                new XElement("Variable", new XAttribute("Name", "Antenna.Outputs.Material_1"), new XAttribute("LANVEMEXState", "output"), new XAttribute("LANVEMEXType", "string"), new XAttribute("UserData", "System.Antenna::Material")))).ToString(), out app);
+        app.Component.Variable("Antenna.Inputs.Material_1").SetByUser(text);
+
+        plugIn.run();
+        plugIn.run();
+
+        Assert.Equal(text, app.Component.Variable("Antenna.Inputs.Material_1").Value);
+        Assert.Equal(text, app.Component.Variable("Antenna.Outputs.Material_1").Value);
+        Assert.Equal(text, (string)XElement.Parse(plugIn.toString()).Descendants("Variable").First().Attribute("VariableValue"));
     }
 
     [Fact]
@@ -153,6 +172,13 @@ public class TruePlannerPlugInTests
             PBSVariablesForm pbs = Application.OpenForms.OfType<PBSVariablesForm>().SingleOrDefault();
             if (pbs == null || !pbs.Visible) return;
             Application.Idle -= pick;
+            // The user ticks the grid's first row, the project total, then unselects and selects all.
+            var grid = (DataGridView)pbs.Controls.Find("dataGridViewVariables", true).Single();
+            grid.Focus();
+            ((IDataGridViewEditingCell)grid.CurrentCell).EditingCellFormattedValue = true;
+            ((IDataGridViewEditingCell)grid.CurrentCell).EditingCellValueChanged = true;
+            grid.EndEdit();
+            Click(pbs, "unselectAllButton");
             Click(pbs, "selectAllButton");
             Click(pbs, "buttonOK");
         };
@@ -163,6 +189,7 @@ public class TruePlannerPlugInTests
         form.Close();
         plugIn.run();
 
+        Assert.Equal("1500", app.Component.Variable("System.Outputs.EstimatedCost_1").Value);
         Assert.Equal("1200", app.Component.Variable("System.Outputs.EstimatedCost_2").Value);
         Assert.Equal("300", app.Component.Variable("System.Outputs.EstimatedCost_3").Value);
         Assert.Contains("UserData=\"System.Antenna:Input:Weight\"", plugIn.toString());

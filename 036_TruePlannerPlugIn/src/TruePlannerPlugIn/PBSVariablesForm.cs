@@ -189,6 +189,8 @@ namespace TruePlannerPlugIn
             bool showSelectedOnly = hideCheckBox.Checked;
             string strFilter = filterTextBox.Text;
             string strIOType = comboBoxIOType.Text;
+            // The grid holds a copy: an edit still open on it would be written back over the source.
+            dataGridViewVariables.CancelEdit();
             dataGridViewVariables.DataSource = UpdateDataSource(rowIndex, showSelectedOnly, strFilter, strIOType);
             dataGridViewVariables.ResumeLayout();
             Cursor.Current = Cursors.Default;

@@ -856,12 +856,12 @@ namespace TruePlanningXLBrain
 
             this.LogMsg("CreateTruePlanningProject - myTP instantiated");
 
+            string oldFileName = TPFileName;
+
             if (string.IsNullOrEmpty(TPFileName))
             {
                 TPFileName = @"c:\untitled.tpprj";
             }
-
-            string oldFileName = TPFileName;
 
             if (fileName == null)
             {

@@ -9,8 +9,8 @@ namespace TruePlanningXLBrain {
 	/// </summary>
 	public enum CurrentOperation {
 		NOOP, OPEN, CALCULATE, SAVE, OK, CREATEPROJECT,
-		ProjectLoad, Normal, ShowData, ApplyModel, Importing, ReportsView,
-		Idle = NOOP, None = NOOP, NONE = NOOP, OpenProject = OPEN, CalculateProject = CALCULATE,
+		Normal, ShowData, ApplyModel, Importing, ReportsView,
+		Idle = NOOP, None = NOOP, NONE = NOOP, OpenProject = OPEN, ProjectLoad = OPEN, CalculateProject = CALCULATE,
 		SaveProject = SAVE, CreateProject = CREATEPROJECT, SEL_INPMET_FORM = OK
 	}
 	

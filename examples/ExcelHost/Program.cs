@@ -38,13 +38,14 @@ namespace ExcelHost
             if (File.Exists(path)) excel.Workbooks.Open(path);
             else excel.Workbooks.Add().SaveAs(path);
 
+            // The user is there from the start: the add-in's startup may show a dialog too.
+            var timer = new Timer { Interval = 250 };
+            timer.Tick += (s, e) => AnswerDialogs();
+            timer.Start();
             var addIn = new TruePlanningXLAddin.ThisAddIn(new Microsoft.Office.Tools.Excel.ApplicationFactory(), excel);
             RibbonBase[] ribbons = addIn.GetRibbons();
             addIn.OnStartup();
             foreach (RibbonBase ribbon in ribbons) ribbon.OnLoad();
-            var timer = new Timer { Interval = 250 };
-            timer.Tick += (s, e) => AnswerDialogs();
-            timer.Start();
 
             foreach (string step in args.Skip(1))
             {

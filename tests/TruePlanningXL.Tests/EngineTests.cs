@@ -45,6 +45,18 @@ namespace TruePlanningXL.Tests
         }
 
         [Fact]
+        public void CreateProject_WithNoFileNameGiven_LeavesNoProjectOpen()
+        {
+            host.Sheets["PBS"] = ExcelHost.Sheet(4, "Cost Objects", null, null, null,
+                "XLHeader_Order", "XLHeader_Level", "XLHeader_COName", "XLHeader_CostObjectType", 1, 1, "Sat", "Assembly");
+
+            // An empty name is what a cancelled Save As dialog gives.
+            host.VM.CreateProject("Book1", "United States", "Default", "2024", false, "");
+
+            Assert.False(host.Brain.IsProjectOpen());
+        }
+
+        [Fact]
         public void CalculatorEdit_MarksItsCalculatorToRun()
         {
             host.Sheets["Calc Sheet"] = ExcelHost.Sheet(7, "Calculator", null, null, null, null, null, null,

@@ -78,6 +78,17 @@ namespace TruePlanningXL.Tests
 
         private static ExcelData Headers(string name, ExcelData sheet) => Rows(name, sheet, 2);
 
+        /// <summary>As the add-in reads the headers of sheets by id: a first-row cell is kept only over a second-row one (A1, the id, always).</summary>
+        private static ExcelData MappedHeaders(string name, ExcelData sheet)
+        {
+            var headers = Headers(name, sheet);
+            for (int c = 1; c < headers.ColCnt; c++)
+            {
+                if (headers.RowCnt < 2 || headers.GetCell(1, c) == null) headers.SetCell(0, c, null);
+            }
+            return headers;
+        }
+
         /// <summary>A copy of the sheet's first rows, as Excel hands a range's values.</summary>
         private static ExcelData Rows(string name, ExcelData sheet, int rows)
         {
@@ -153,7 +164,7 @@ namespace TruePlanningXL.Tests
                 case "ExcelCmd_GetHeadersFromAllSheets":
                     string id = si.Command.Contains("Temporal") ? "Temporal Cost Object" : si.Command.Contains("Calculator") ? "Calculator" : si.SheetId;
                     Brain.SetExcelData(Sheets.Where(s => s.Value.RowCnt > 0 && (si.Command.Contains("All") || System.Convert.ToString(s.Value.GetCell(0, 0)) == id))
-                        .Select(s => Headers(s.Key, s.Value)).ToList());
+                        .Select(s => MappedHeaders(s.Key, s.Value)).ToList());
                     break;
                 case "ExcelCmd_GetSingleColumnRowCnt":
                 case "ExcelCmd_GetSingleColumn":
@@ -190,7 +201,9 @@ namespace TruePlanningXL.Tests
                     {
                         string name = si.GetSheetName();
                         for (int n = 2; Sheets.ContainsKey(name); n++) name = si.GetSheetName() + "(" + n + ")";
-                        Sheets[name] = Sheet(2, si.SheetId, si.FullSheetNameInfo);
+                        // The add-in writes the first four headers the command carries into A2:D2.
+                        Sheets[name] = si.EData == null ? Sheet(2, si.SheetId, si.FullSheetNameInfo)
+                            : Sheet(4, si.SheetId, si.FullSheetNameInfo, null, null, si.EData.GetCell(1, 0), si.EData.GetCell(1, 1), si.EData.GetCell(1, 2), si.EData.GetCell(1, 3));
                     }
                     break;
                 case "ExcelCmd_FillTemporalSheetWithData":

@@ -110,6 +110,26 @@ namespace TruePlanningXLAddin.Tests
         }
 
         [Fact]
+        public void SelectInputsMetrics_ThroughTheApi_WritesTheColumns()
+        {
+            try
+            {
+                Excel.Worksheet pbs = CreateProject();
+                host.Api.LaunchInputMetricSelector();
+                host.Api.SelectInputsMetrics_SetColumnData("Manufacturing Complexity", "Input");
+                host.Api.SelectInputsMetrics_SetColumnData("Estimated Cost", "Metric");
+
+                host.Api.SelectInputsMetrics_OK();
+
+                Assert.Equal(new object[] { "Manufacturing Complexity", "Estimated Cost" }, new object[] { pbs.Cells[2, 5].Value2, pbs.Cells[2, 6].Value2 });
+            }
+            finally
+            {
+                CloseProject();
+            }
+        }
+
+        [Fact]
         public void LookUpValue_IsForTheSelectedCalculatorCell()
         {
             try

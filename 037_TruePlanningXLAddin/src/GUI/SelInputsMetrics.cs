@@ -313,6 +313,9 @@ namespace TruePlanningXLAddin.GUI
 
         public void CloseDialog()
         {
+            // Mono keeps the columns that a new DataSource replaced among the selected ones, and the
+            // grid's Dispose throws on them while it is in column selection.
+            dgv_Cols.SelectionMode = DataGridViewSelectionMode.CellSelect;
             Close();
         }
 

@@ -62,7 +62,7 @@ namespace LicenseClientTool
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);
             if (Array.IndexOf(args, "-d") >= 0)
-                Application.Run(new LicenseDetails("", "", "", ""));
+                new LicenseDetails("", "", "", "").ShowDialog();
             else
                 Application.Run(new LicenseClientTool());
         }

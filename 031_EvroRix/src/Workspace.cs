@@ -466,6 +466,17 @@ namespace EvroRix
                     ApplicationSpace.Workspace.NewProject();
                 }
             }
+            else if (ApplicationSpace.EvroRixOpenFileDialog.OpenFileDialogActionEnum == OpenFileDialogActionEnum.OpenProject)
+            {
+                if (Project.IsOpen)
+                {
+                    CloseProject(MessageBoxActionEnum.SaveCloseAndOpenFileDialogProject);
+                }
+                else
+                {
+                    OpenProjectFile(ApplicationSpace.EvroRixOpenFileDialog.FileName);
+                }
+            }
         }
 
         private void EvroRixSaveFileDialog_OnEvroRixSaveFileDialogSaveClicked(object sender, EventArgs e)

@@ -117,23 +117,37 @@ namespace EvroRix.Tests
             ApplicationSpace.SaveFindingForm.kryptonButtonOK_Click(null, null);
         }
 
+        /// <summary>File > Open: the menu's OpenProject shows the dialog, and its Open button opens the chosen file.</summary>
+        internal static void OpenThroughTheDialog(string file)
+        {
+            ApplicationSpace.Workspace.OpenProject();
+            ApplicationSpace.EvroRixOpenFileDialog.FileName = file;
+            ApplicationSpace.EvroRixOpenFileDialog.DialogResult = DialogResult.OK;
+        }
+
         [Fact]
-        public void ExportedFindingsFileOpensInTheUnlicensedCopy()
+        public void FileOpenShowsTheFindingsOfAnExportedFileAndRefusesAFileThatIsNotAZip()
         {
             ImportParts();
             CreateMeanFinding("Cost");
-            string file = Path.Combine(TestEnvironment.NewFolder("findings"), "parts.tpfnd");
+            string folder = TestEnvironment.NewFolder("fileopen");
+            string file = Path.Combine(folder, "parts.tpfnd");
             ApplicationSpace.Workspace.ExportFindings(GlobalDefinitions.ExportFindingsEnum.Project);
             ApplicationSpace.EvroRixSaveFileDialog.FileName = file;
             ApplicationSpace.EvroRixSaveFileDialog.DialogResult = DialogResult.OK;
-            Assert.True(File.Exists(file));
 
-            ApplicationSpace.Workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            // The imported project is still open and unsaved: Open asks first, and No closes it without saving.
+            OpenThroughTheDialog(file);
             ApplicationSpace.EvroRixMessageBox.No();
-            ApplicationSpace.Workspace.OpenProjectFile(file);
-            FindingContent content = ApplicationSpace.Workspace.ProjectFindings.SelectMany(f => f.FindingContents.Values.Cast<FindingContent>()).Single();
-            Assert.Equal(2550.0, content.Value);
-            Assert.True(ApplicationSpace.Workspace.Project.IsOpen);
+            Assert.Equal("parts", ApplicationSpace.Workspace.Project.Name);
+            Assert.Equal(2550.0, ApplicationSpace.Workspace.ProjectFindings.SelectMany(f => f.FindingContents.Values.Cast<FindingContent>()).Single().Value);
+
+            string broken = Path.Combine(folder, "broken.tpfnd");
+            File.WriteAllText(broken, "not a zip");
+            ApplicationSpace.Workspace.CloseProject(GlobalDefinitions.MessageBoxActionEnum.SaveAndCloseProject);
+            OpenThroughTheDialog(broken);
+            Assert.False(ApplicationSpace.Workspace.Project.IsOpen);
+            Assert.Contains("Central Directory", ApplicationSpace.EvroRixMessageBox.Text);
         }
 
         [Fact]

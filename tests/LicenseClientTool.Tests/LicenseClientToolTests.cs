@@ -48,6 +48,7 @@ namespace LicenseClientTool.Tests
         public void DetailsSwitch_ShowsNoProductsFromARefusingServer()
         {
             object shown = null;
+            bool closeLeftItOpen = false;
             Timer timer = new Timer { Interval = 100 };
             timer.Tick += (s, e) =>
             {
@@ -55,17 +56,25 @@ namespace LicenseClientTool.Tests
                 {
                     if (form is LicenseDetails)
                     {
-                        timer.Stop();
+                        // The window's own Close button ends it; should it stay, the next tick records that and closes it.
+                        if (shown != null)
+                        {
+                            closeLeftItOpen = true;
+                            form.Close();
+                            break;
+                        }
                         shown = Field<PropertyGrid>(form, "propertyGrid1").SelectedObject;
-                        form.Close();
+                        Field<Button>(form, "btnClose").PerformClick();
                         break;
                     }
                 }
             };
             timer.Start();
             LicenseClientTool.Main(new[] { "-d" });
+            timer.Stop();
             Products products = Assert.IsType<Products>(shown);
             Assert.Empty(products);
+            Assert.False(closeLeftItOpen);
         }
 
         [Fact]

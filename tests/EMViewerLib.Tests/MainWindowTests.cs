@@ -104,8 +104,8 @@ namespace EMViewerLib.Tests
             Assert.Equal("Hardware", ((GcoCostObjectViewModel)vm.gcoVM.Children.Single().Children.Single()).Name);
             Assert.Equal(new[] { "Radar", "Radar 2" }, vm.tpSFForCOvm.Children.Single().Children.Cast<TPCostObjectViewModel>().Select(c => c.Name));
 
-            // The cost tool's per-user cache, with the table the patterns are kept in.
-            string db = Path.Combine(new TPDotNetDll.ApplicationInfo(typeof(TPDotNetDll.ApplicationInfo).Assembly).GetApplicationInAppDataPath(), "UserCache", "UserCache");
+            // The cost tool's per-user cache of its installation (version 16.4), with the table the patterns are kept in.
+            string db = Path.Combine(Path.GetTempPath(), "TruePlanning_16_4", "UserCache", "UserCache");
             Directory.CreateDirectory(Path.GetDirectoryName(db));
             using (SQLiteConnection c = new SQLiteConnection("DataSource = " + db))
             {

@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using Microsoft.Win32;
 using System.Linq;
@@ -26,8 +25,7 @@ namespace EMViewerLib.Tests
         /// <summary>The client key the installer writes (Mono keeps HKCU under the home folder).</summary>
         public static void Registry()
         {
-            FileVersionInfo v = FileVersionInfo.GetVersionInfo(typeof(TPDotNetDll.ApplicationInfo).Assembly.Location);
-            using (RegistryKey key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_" + v.FileMajorPart + "_" + v.FileMinorPart))
+            using (RegistryKey key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_16_4"))
             {
                 key.SetValue("AppDataPath", Path.GetTempPath());
                 key.SetValue("InstallDir", AppDomain.CurrentDomain.BaseDirectory);

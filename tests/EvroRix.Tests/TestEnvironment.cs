@@ -29,21 +29,18 @@ namespace EvroRix.Tests
             if (Directory.Exists(AppData)) Directory.Delete(AppData, true);
             Registry.CurrentUser.DeleteSubKeyTree(@"Software\PRICE Systems", false);
             Registry.CurrentUser.DeleteSubKeyTree(@"Software\TorsaNo", false);
-            foreach (string version in new[] { "16_4", "0_0" })
+            foreach (string company in new[] { "PRICE Systems", "TorsaNo" })
             {
-                foreach (string company in new[] { "PRICE Systems", "TorsaNo" })
+                using (var key = Registry.CurrentUser.CreateSubKey(@"Software\" + company + @"\TruePlanning_16_4"))
                 {
-                    using (var key = Registry.CurrentUser.CreateSubKey(@"Software\" + company + @"\TruePlanning_" + version))
-                    {
-                        key.SetValue("AppDataPath", AppData);
-                        key.SetValue("DataSetsDirectory", Path.Combine(AppData, "DataSets"));
-                    }
+                    key.SetValue("AppDataPath", AppData);
+                    key.SetValue("DataSetsDirectory", Path.Combine(AppData, "DataSets"));
                 }
             }
             string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ReferenceData.sql"));
             foreach (string db in new[] { "CatalogCache", "Cache" })
             {
-                string folder = Path.Combine(AppData, "TruePlanning_0_0", db);
+                string folder = Path.Combine(AppData, "TruePlanning_16_4", db);
                 Directory.CreateDirectory(folder);
                 using (var connection = new SQLiteConnection("DataSource = " + Path.Combine(folder, db)))
                 {

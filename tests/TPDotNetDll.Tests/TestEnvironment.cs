@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -26,16 +25,13 @@ namespace TPDotNetDll.Tests
 
         public static string ClientKeyPath
         {
-            get
-            {
-                var version = FileVersionInfo.GetVersionInfo(typeof(ApplicationInfo).Assembly.Location);
-                return @"Software\PRICE Systems\TruePlanning_" + version.FileMajorPart + "_" + version.FileMinorPart;
-            }
+            get { return @"Software\PRICE Systems\TruePlanning_16_4"; }
         }
 
-        /// <summary>Writes the client key with the given values (a null value is left out).</summary>
+        /// <summary>Writes the client key with the given values (a null value is left out), and the installation's data folder.</summary>
         public static void SetClientKey(string countryCode = "2052", string installDir = "/opt/tp", string helpDir = "/opt/tp/help")
         {
+            Directory.CreateDirectory(Path.Combine(AppData, "TruePlanning_16_4"));
             Registry.CurrentUser.DeleteSubKeyTree(ClientKeyPath, false);
             using (var key = Registry.CurrentUser.CreateSubKey(ClientKeyPath))
             {

@@ -48,8 +48,8 @@ Public Class Packager
 
     Private mHeartThread As Thread
     ''' <summary>
-    ''' Guards the thread start, mIsStopping and each beat. HeartLoop holds it through its
-    ''' one-second sleep, so Stop and RegisterHeartbeat can wait about a second for it.
+    ''' Guards the thread start, mIsStopping and each beat. HeartLoop sleeps between beats
+    ''' without it, so Stop and RegisterHeartbeat get it then (Mono's mutex is not handed to a waiter).
     ''' </summary>
     Private mHeartMutex As New Mutex
 
@@ -245,8 +245,8 @@ Public Class Packager
     Private Sub HeartLoop()
         If Not IsSilent Then Console.WriteLine("Now accepting requests")
 
-        ' Each pass is one beat: blink the LED, broadcast HeartBeat, then sleep one second
-        ' while still holding the mutex.
+        ' Each pass is one beat: blink the LED and broadcast HeartBeat under the mutex, then
+        ' sleep one second without it.
         While True
             'Lock the heartbeat mutex - this thread will (usually) freeze here until it can be locked
             mHeartMutex.WaitOne()
@@ -258,7 +258,6 @@ Public Class Packager
                     End If
 
                     BeginBroadcast(Me, New BroadcastArgs(BroadcastTypeFlags.HeartBeat))
-                    Thread.Sleep(1000)
                 Else
                     ' Once this loop exits, the thread cannot be started again, so further
                     ' beats need a new Packager.
@@ -267,6 +266,7 @@ Public Class Packager
             Finally
                 mHeartMutex.ReleaseMutex()
             End Try
+            Thread.Sleep(1000)
         End While
 
         If Not IsSilent Then Console.WriteLine("Stopping at {0}", DateAndTime.Now.ToLongTimeString)

@@ -458,6 +458,7 @@ unsafe partial class Module1 {
 	internal static unsafe void FreeChoiceItems(global::ChoiceItemVector* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void FreeColumns(global::ColumnVector* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void FreeConfigFunctions(global::ConfigFunctionVector* a0) { throw new global::System.NotSupportedException(); }
+	internal static unsafe void DestroyRiskGroup(global::TRiskGroup* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int GetNsnValue(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
 	internal static int UndefinedValue;
 	internal static unsafe int GetNsoValue(global::TRiskSpecification* a0) { throw new global::System.NotSupportedException(); }
@@ -827,7 +828,7 @@ unsafe partial class ReferenceCollection {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskGroup {
-	public unsafe void Destroy() { if (m_Group != null) global::Module1.DestroyRiskGroup(m_Group); m_Group = null; }
+	public void Destroy() { }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {
@@ -1099,7 +1100,7 @@ unsafe partial class LearningProperties {
 }
 namespace WeldeMex.Aceit.AceEngine {
 unsafe partial class RiskGroup {
-	public unsafe RiskGroup(string a0) { m_Group = (global::TRiskGroup*)global::EngineHandle.Alloc(a0); }
+	public RiskGroup(string a0) { }
 }
 }
 namespace WeldeMex.Aceit.AceEngine {

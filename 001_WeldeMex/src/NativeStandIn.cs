@@ -30,12 +30,6 @@ internal static unsafe class EngineHandle
         return Slot == null ? null : GCHandle.FromIntPtr(*(IntPtr*)Slot).Target as T;
     }
 
-    public static void Free(void* Slot)
-    {
-        GCHandle.FromIntPtr(*(IntPtr*)Slot).Free();
-        Marshal.FreeHGlobal((IntPtr)Slot);
-    }
-
     /// <summary>The native module's start: the XML tags of the classes that write themselves.</summary>
     [System.Runtime.CompilerServices.ModuleInitializer]
     internal static void Start()
@@ -228,8 +222,6 @@ internal unsafe partial class Module1
     {
         return MathNet.Numerics.SpecialFunctions.BetaRegularized(A, B, Math.Min(Math.Max(X, 0.0), 1.0));
     }
-
-    internal static void DestroyRiskGroup(TRiskGroup* Group) { EngineHandle.Free(Group); }
 
     internal static int ItemCountLocal(TItemManager* Items) { return EngineHandle.Get<EngineEstimate>(Items).Rows.Count; }
     internal static int LastItemNumberLocal(TItemManager* Items) { return ItemCountLocal(Items); }

@@ -896,21 +896,12 @@ unsafe partial class GoalSeek {
 	/// <summary>
 	/// The cost, per T1, of Quantity units bought after PriorQuantity: the unit curve integrated over the lot (from
 	/// PriorQuantity + 0.5 to PriorQuantity + Quantity + 0.5, each unit centred on its number), through the cumulative
-	/// exponent. The goal seek halves the lot until it finds the lot midpoint, the unit whose cost times Quantity is that cost.
+	/// exponent. That equals Quantity times the cost of the lot midpoint unit, the unit a goal seek would look for.
 	/// </summary>
 	public static double CalculateSavedCost(double PriorQuantity, double Quantity, double UnitExponent, double CumulativeExponent)
 	{
 		double low = PriorQuantity + 0.5, high = PriorQuantity + Quantity + 0.5;
-		double lotCost = (global::System.Math.Pow(high, CumulativeExponent) - global::System.Math.Pow(low, CumulativeExponent)) / CumulativeExponent;
-		for (int i = 0; i < 100; i++)
-		{
-			double middle = (low + high) / 2.0;
-			if ((global::System.Math.Pow(middle, UnitExponent) * Quantity > lotCost) == (UnitExponent < 0.0))
-				low = middle;
-			else
-				high = middle;
-		}
-		return global::System.Math.Pow(low, UnitExponent) * Quantity;
+		return (global::System.Math.Pow(high, CumulativeExponent) - global::System.Math.Pow(low, CumulativeExponent)) / CumulativeExponent;
 	}
 }
 }

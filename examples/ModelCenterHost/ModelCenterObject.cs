@@ -60,7 +60,7 @@ namespace ModelCenterHost
             }
             catch (Exception e)
             {
-                return new ReturnMessage(e is TargetInvocationException ? e.InnerException : e, call);
+                return new ReturnMessage(e, call);
             }
             return new ReturnMessage(result, null, 0, call.LogicalCallContext, call);
         }

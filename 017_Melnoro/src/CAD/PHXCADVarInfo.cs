@@ -7,9 +7,6 @@ namespace Melnoro.CAD {
 	public class PHXCADVarInfo : LANVEMEXVarInfo {
 		public bool userVar;
 
-		public PHXCADVarInfo() {
-		}
-
 		public PHXCADVarInfo(string name, LANVEMEXState state) : base(name, state) {
 		}
 	}

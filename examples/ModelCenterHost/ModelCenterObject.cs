@@ -164,8 +164,6 @@ namespace ModelCenterHost
             Name = name;
             Type = type;
             IsInput = isInput;
-            properties["hasChanged"] = false;
-            properties["format"] = "";
         }
 
         /// <summary>Sets the value as the user does in ModelCenter: an input is marked changed.</summary>

@@ -60,7 +60,7 @@ namespace ModelCenterHost
             }
             catch (Exception e)
             {
-                return new ReturnMessage(e is TargetInvocationException ? e.InnerException : e, call);
+                return new ReturnMessage(e, call);
             }
             return new ReturnMessage(result, null, 0, call.LogicalCallContext, call);
         }
@@ -164,8 +164,6 @@ namespace ModelCenterHost
             Name = name;
             Type = type;
             IsInput = isInput;
-            properties["hasChanged"] = false;
-            properties["format"] = "";
         }
 
         /// <summary>Sets the value as the user does in ModelCenter: an input is marked changed.</summary>

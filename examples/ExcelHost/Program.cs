@@ -42,10 +42,8 @@ namespace ExcelHost
             var timer = new Timer { Interval = 250 };
             timer.Tick += (s, e) => AnswerDialogs();
             timer.Start();
-            var addIn = new TruePlanningXLAddin.ThisAddIn(new Microsoft.Office.Tools.Excel.ApplicationFactory(), excel);
-            RibbonBase[] ribbons = addIn.GetRibbons();
-            addIn.OnStartup();
-            foreach (RibbonBase ribbon in ribbons) ribbon.OnLoad();
+            RibbonBase[] ribbons;
+            var addIn = Load(excel, out ribbons);
 
             foreach (string step in args.Skip(1))
             {
@@ -84,7 +82,17 @@ namespace ExcelHost
             return 0;
         }
 
-        private static IEnumerable<RibbonControl> Controls(IEnumerable<RibbonBase> ribbons)
+        // What Office does with the add-in: creates it, builds its ribbon, starts it and shows the ribbon.
+        public static TruePlanningXLAddin.ThisAddIn Load(Excel.Application excel, out RibbonBase[] ribbons)
+        {
+            var addIn = new TruePlanningXLAddin.ThisAddIn(new Microsoft.Office.Tools.Excel.ApplicationFactory(), excel);
+            ribbons = addIn.GetRibbons();
+            addIn.OnStartup();
+            foreach (RibbonBase ribbon in ribbons) ribbon.OnLoad();
+            return addIn;
+        }
+
+        public static IEnumerable<RibbonControl> Controls(IEnumerable<RibbonBase> ribbons)
         {
             foreach (RibbonGroup group in ribbons.SelectMany(r => r.Tabs).SelectMany(t => t.Groups))
                 foreach (RibbonControl c in group.Items)
@@ -134,9 +142,15 @@ namespace ExcelHost
                 answered.Add(form);
                 ticksOnTop = 0;
                 Console.WriteLine("[dialog] " + form.GetType().Name + " \"" + form.Text + "\": " + string.Join(" | ", Texts(form)));
-                var button = form.AcceptButton as Button ?? AllControls(form).OfType<Button>().FirstOrDefault(b => b.Name == "btn_OK");
-                form.BeginInvoke(new Action(() => { if (button != null) button.PerformClick(); else form.Close(); }));
+                PressDefault(form);
             }
+        }
+
+        // The user presses the dialog's default button (its accept button, else OK), or closes a dialog that has none.
+        public static void PressDefault(Form form)
+        {
+            var button = form.AcceptButton as Button ?? AllControls(form).OfType<Button>().FirstOrDefault(b => b.Name == "btn_OK");
+            form.BeginInvoke(new Action(() => { if (button != null) button.PerformClick(); else form.Close(); }));
         }
 
         private static IEnumerable<Control> AllControls(Control parent)
@@ -148,7 +162,7 @@ namespace ExcelHost
             }
         }
 
-        private static IEnumerable<string> Texts(Form form)
+        public static IEnumerable<string> Texts(Form form)
         {
             return AllControls(form).Where(c => (c is Label || c is TextBox) && !string.IsNullOrWhiteSpace(c.Text)).Select(c => c.Text.Trim());
         }

@@ -11,7 +11,7 @@ using Excel = Microsoft.Office.Interop.Excel;
 namespace TruePlanningXLAddin.Tests
 {
     /// <summary>
-    /// Does Excel's part for the tests, as examples/ExcelHost does: one Excel with a workbook, the add-in
+    /// Does Excel's part for the tests through examples/ExcelHost: one Excel with a workbook, the add-in
     /// created, its ribbon loaded and started; the user answers each dialog with its default button.
     /// The brain is one per process, so the tests share one host.
     /// </summary>
@@ -28,17 +28,13 @@ namespace TruePlanningXLAddin.Tests
         {
             Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\PRICE Systems\TruePlanning_16_4").Dispose();
             Excel.Workbooks.Add().SaveAs(Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xlsx"));
-            AddIn = new ThisAddIn(new Microsoft.Office.Tools.Excel.ApplicationFactory(), Excel);
-            Ribbons = AddIn.GetRibbons();
-            AddIn.OnStartup();
-            foreach (RibbonBase ribbon in Ribbons) ribbon.OnLoad();
+            AddIn = ExcelHost.Program.Load(Excel, out Ribbons);
             Api = (TPXLApi)AddIn.GetAutomationObject();
         }
 
         public RibbonButton Button(string name)
         {
-            return Ribbons.SelectMany(r => r.Tabs).SelectMany(t => t.Groups).SelectMany(g => g.Items)
-                .SelectMany(c => c is RibbonMenu m ? m.Items.Prepend(c) : new[] { c }).OfType<RibbonButton>().Single(b => b.Name == name);
+            return ExcelHost.Program.Controls(Ribbons).OfType<RibbonButton>().Single(b => b.Name == name);
         }
 
         public void EditMode(bool editing)
@@ -67,25 +63,14 @@ namespace TruePlanningXLAddin.Tests
                 {
                     foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && answered.Add(f)).ToList())
                     {
-                        seen.Add(form.GetType().Name + ": " + string.Join(" | ", Texts(form)));
-                        var button = form.AcceptButton as Button ?? Controls(form).OfType<Button>().FirstOrDefault(b => b.Name == "btn_OK");
-                        form.BeginInvoke(new Action(() => { if (button != null) button.PerformClick(); else form.Close(); }));
+                        seen.Add(form.GetType().Name + ": " + string.Join(" | ", ExcelHost.Program.Texts(form)));
+                        ExcelHost.Program.PressDefault(form);
                     }
                 };
                 timer.Start();
                 action();
             }
             return seen;
-        }
-
-        private static IEnumerable<Control> Controls(Control parent)
-        {
-            return parent.Controls.Cast<Control>().SelectMany(c => Controls(c).Prepend(c));
-        }
-
-        private static IEnumerable<string> Texts(Form form)
-        {
-            return Controls(form).Where(c => (c is Label || c is TextBox) && !string.IsNullOrWhiteSpace(c.Text)).Select(c => c.Text.Trim());
         }
     }
 }

@@ -33,7 +33,7 @@ namespace TruePlanningXLAddin.GUI
         {
             this.myVM = inVM;
             this.btn_Calc.Text = inVM.CalcStr;
-            this.btn_Ignore.Text = string.IsNullOrEmpty(inVM.IgnoreStr) ? "Save without calculating" : inVM.IgnoreStr;
+            this.btn_Ignore.Text = inVM.IgnoreStr;
         }
     }
 }

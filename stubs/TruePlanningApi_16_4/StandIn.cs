@@ -108,12 +108,12 @@ namespace TruePlanningApi_16_4
         public DataSet GetDataSet(GridOptions GridOptions)
         {
             var options = (GridOptionsClass)GridOptions;
-            // The catalog's grids of a project's own data (its mappings) read the file of the project the request names.
-            if (options.GetFeatureValue("ProjectPath") == null) options.SetFeatureValue("ProjectPath", OpenProjects.FirstOrDefault(p => p.Id == options.GetFeatureValue("ProjectToken"))?.FilePath);
-            DataSet catalog = CatalogDataSet.For(options);
-            if (catalog != null) return catalog;
             string token = options.GetFeatureValue("ProjectToken");
             ProjectClass project = OpenProjects.FirstOrDefault(p => p.Id == token);
+            // The catalog's grids of a project's own data (its mappings) read the file of the project the request names.
+            if (options.GetFeatureValue("ProjectPath") == null) options.SetFeatureValue("ProjectPath", project?.FilePath);
+            DataSet catalog = CatalogDataSet.For(options);
+            if (catalog != null) return catalog;
             if (project == null) throw new COMException("No open project has the token " + token);
             if (options.GridType == "CProjectResourceMonthlyDataEngine") return new ResourceMonthlyDataSet(project, options);
             if (options.GridType == "CProjectElementInputDiffDataEngine") return new InputDiffDataSet(project);

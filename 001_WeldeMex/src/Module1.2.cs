@@ -301,9 +301,8 @@ internal partial class Module1
 
 	/// <summary>
 	/// Handles null on either side. A null string against a non-null one returns the first
-	/// character of the non-null one, so null sorts equal to an empty string and before any
-	/// non-empty string, with no sign flip when right is the null one. Otherwise it compares
-	/// without regard to case.
+	/// character of the non-null one, negated when left is the null one, so null sorts equal to an
+	/// empty string and before any non-empty string. Otherwise it compares without regard to case.
 	/// </summary>
 	internal static unsafe int CompareStringsNullSafe(sbyte *left, sbyte *right)
 	{
@@ -313,7 +312,7 @@ internal partial class Module1
 			{
 				return 0;
 			}
-			return *right;
+			return -*right;
 		}
 		if (right == null)
 		{

@@ -192,9 +192,9 @@ namespace WeldeMex.Aceit.AceEngine
         /// <returns>null if not in an undo or redo action</returns>
         public T GetCurrentDelegateAction<T>() where T : AceAction
         {
-            // The lookup is made only while neither undoing nor redoing; during an undo or redo
+            // The lookup is made only while undoing or redoing; outside an undo or redo
             // this returns null.
-            if (!this.IsUndoing && !this.IsRedoing)
+            if (this.IsUndoing || this.IsRedoing)
             {
                 // Delegate actions are keyed by the type's assembly-qualified name, so T must be
                 // the exact registered type; a base or derived type gives another key.

@@ -48,7 +48,7 @@ namespace AceEngine.Tests
             var beta = BetaCalculator.GetBetaCurve(2020, 2021, Tuple.Create(2.0, 2.0), new List<double> { 2020, 2021 });
             Assert.Equal(new[] { 0.5, 0.5 }, beta.Select(p => Math.Round(p.Item2, 9)));
             var yearly = BetaCalculator.GetBetaCurve(2020, 2023, Tuple.Create(1.0, 1.0), null);
-            Assert.Equal(new[] { 0.0, 0.25, 0.25, 0.25 }, yearly.Select(p => Math.Round(p.Item2, 9)));
+            Assert.Equal(new[] { 0.25, 0.25, 0.25, 0.25 }, yearly.Select(p => Math.Round(p.Item2, 9)));
 
             // 90% spent by the finish; halfway a Rayleigh curve has spent 1 - 0.1^0.25.
             var weibull = WeibullCalculator.GetWeibullCurve(2020, 2021, WeibullCalculator.RayleighShape, 90, new List<double> { 2020, 2021 });

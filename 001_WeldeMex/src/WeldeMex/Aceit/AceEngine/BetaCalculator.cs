@@ -32,11 +32,11 @@ namespace WeldeMex.Aceit.AceEngine
 			{
 
 				double end = range;
-				// Without bins there is one point per year. With a range of 5 the fractions are 0,
-				// 0.2, 0.4, 0.6 and 0.8.
+				// Without bins there is one point per year. With a range of 5 the fractions are 0.2,
+				// 0.4, 0.6, 0.8 and 1.
 				for (i = 0, year = 0; year < end; ++year, ++i)
 				{
-					currentBeta = Module1.CumulativeBeta(betaCoefficients.Item1, betaCoefficients.Item2, year/range);
+					currentBeta = Module1.CumulativeBeta(betaCoefficients.Item1, betaCoefficients.Item2, (year + 1)/range);
 					// Each value is the change in the cumulative value since the previous point,
 					// and the first point is measured from 0.
 					beta = currentBeta - previousBeta;

@@ -14,7 +14,7 @@ namespace AceEngine.Tests
             var buys = new List<LearningCalculator.TimePhasedQuantity> { new LearningCalculator.TimePhasedQuantity(1, 1, 2, 4) };
             // 80% unit curve, 2 units a period: period 1 costs 2 * 100 * 2^-0.322, period 2 2 * 100 * 4^-0.322.
             var unit = LearningCalculator.GetLearningCurve(0, 80, LearningProperties.LearningTheory.UnitTheory, 100, buys, double.NaN, null);
-            Assert.Equal(new[] { 2.0, 3.0 }, unit.Select(p => p.Item1));
+            Assert.Equal(new[] { 1.0, 2.0 }, unit.Select(p => p.Item1));
             Assert.Equal(160, unit[0].Item2, 6);
             Assert.Equal(128, unit[1].Item2, 6);
             // Cumulative theory: the difference of 100 * q^0.678 at 2 and 0, then at 4 and 2.

@@ -106,14 +106,14 @@ namespace WeldeMex.Aceit.AceEngine
                         double currentTime = i;
                         if (theory == LearningTheory.UnitTheory)
                         {
-                            result.Add(Tuple.Create(buyQuantity.StartDateValue + currentTime, Math.Pow((currentTime * quantityIncrement) + priorQuantity, learningExponent) * (quantityIncrement * T1) * rateFactor));
+                            result.Add(Tuple.Create(buyQuantity.StartDateValue + currentTime - 1, Math.Pow((currentTime * quantityIncrement) + priorQuantity, learningExponent) * (quantityIncrement * T1) * rateFactor));
                         }
                         else
                         {
                             double cumulativeExponent = learningExponent + 1;
                             // Cumulative theory: the cost of a period is the difference of the
                             // cumulative curve at its end and start quantities.
-                            result.Add(Tuple.Create(buyQuantity.StartDateValue + currentTime, (Math.Pow((currentTime * quantityIncrement) + priorQuantity, cumulativeExponent) - Math.Pow(((i - 1) * quantityIncrement) + priorQuantity, cumulativeExponent)) * T1 * rateFactor));
+                            result.Add(Tuple.Create(buyQuantity.StartDateValue + currentTime - 1, (Math.Pow((currentTime * quantityIncrement) + priorQuantity, cumulativeExponent) - Math.Pow(((i - 1) * quantityIncrement) + priorQuantity, cumulativeExponent)) * T1 * rateFactor));
                         }
                     }
                     priorQuantity = buyQuantity.Quantity + priorQuantity;

@@ -309,11 +309,13 @@ namespace WeldeMex.Aceit.Util.Wpf
                 IList<T> MyItems = this.Items;
 
                 int originalCount = this.Count;
+                List<T> removeditems = new List<T>();
                 foreach (T x in itemlist)
                 {
                     // Items not present are skipped; duplicates in the input remove one occurrence
                     // each.
-                    MyItems.Remove(x);
+                    if (MyItems.Remove(x))
+                        removeditems.Add(x);
                 }
 
                 // If nothing was present, no events are raised.
@@ -322,7 +324,7 @@ namespace WeldeMex.Aceit.Util.Wpf
                     // Notify handlers for items removed, if any.
                     if (mPropertyChangedHandlers.Count > 0)
                     {
-                        // Handlers and disposal cover every requested item, including ones that
+                        // Handlers cover every requested item, including ones that
                         // were not in the collection.
                         RemoveHandlers(itemlist, mPropertyChangedHandlers);
                     }
@@ -331,7 +333,7 @@ namespace WeldeMex.Aceit.Util.Wpf
                     if (SupportsBulkCollectionActions || this.Count - originalCount == -1)
                     {
                         // The Remove args carry no index.
-                        base.OnCollectionChanged(new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, itemlist));
+                        base.OnCollectionChanged(new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, removeditems));
                     }
                     else
                     {
@@ -341,7 +343,7 @@ namespace WeldeMex.Aceit.Util.Wpf
 
                     if (DisposesItems)
                     {
-                        DisposeItems(itemlist);
+                        DisposeItems(removeditems.Where(x => !MyItems.Contains(x)).Distinct());
                     }
                 }
             }

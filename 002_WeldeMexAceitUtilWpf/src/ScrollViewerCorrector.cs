@@ -114,14 +114,16 @@ namespace WeldeMex.Aceit.Util.Wpf
             if ((bool)e.NewValue)
             {
                 control.RequestBringIntoView += OnRequestBringIntoView;
-                // Unloaded resets the property to false, which runs the else branch and unhooks
-                // both handlers, so an unloaded element keeps no subscriptions.
+                // Unloaded unhooks the bring-into-view handler and Loaded hooks it again, so an
+                // unloaded element keeps no subscription to bring-into-view requests.
                 control.Unloaded += OnDontScrollIntoViewControlUnloaded;
+                control.Loaded += OnDontScrollIntoViewControlLoaded;
             }
             else if (!(bool)e.NewValue)
             {
                 control.RequestBringIntoView -= OnRequestBringIntoView;
                 control.Unloaded -= OnDontScrollIntoViewControlUnloaded;
+                control.Loaded -= OnDontScrollIntoViewControlLoaded;
             }
 
             return;
@@ -182,6 +184,23 @@ namespace WeldeMex.Aceit.Util.Wpf
 
                         (sender as FrameworkElement).RaiseEvent(eventArg1);
                     }
+                    else if (!e.Handled)
+                    {
+                        UIElement parent = scrollControl.GetParent() as UIElement;
+                        if (parent != null)
+                        {
+                            e.Handled = true;
+
+                            // Raise a new MouseWheelEvent on the parent so the enclosing viewer scrolls...
+                            var eventArg2 = new MouseWheelEventArgs(e.MouseDevice, e.Timestamp, e.Delta)
+                            {
+                                RoutedEvent = UIElement.MouseWheelEvent,
+                                Source = sender
+                            };
+
+                            parent.RaiseEvent(eventArg2);
+                        }
+                    }
                 }
             }
             return;
@@ -228,7 +247,14 @@ namespace WeldeMex.Aceit.Util.Wpf
 
         private static void OnDontScrollIntoViewControlUnloaded(object sender, RoutedEventArgs e)
         {
-            SetDontScrollIntoView((DependencyObject)sender, false);
+            ((FrameworkElement)sender).RequestBringIntoView -= OnRequestBringIntoView;
+        }
+
+        private static void OnDontScrollIntoViewControlLoaded(object sender, RoutedEventArgs e)
+        {
+            FrameworkElement control = (FrameworkElement)sender;
+            control.RequestBringIntoView -= OnRequestBringIntoView;
+            control.RequestBringIntoView += OnRequestBringIntoView;
         }
     }
 }

@@ -251,6 +251,7 @@ namespace AceitInt
             if (code != WeldeMex.Aceit.AceEngine.AceError.Code.NoError)
             {
                 Console.WriteLine(code.ToString());
+                throw new Exception(code.ToString());
             }            
 
             // This check comes after the estimate is opened, so an empty mapping throws while the
@@ -380,8 +381,8 @@ namespace AceitInt
                 string[] fyNonLaborDirectCosts = Regex.Split(item.Value[FYNonLaborCostIndex], ";");
                 List<string> FYNames = new List<string>();
                 // FYNames is the union of years from all three series, in first-seen order with
-                // duplicates dropped. Its positions line up with FYTotalCost only when every
-                // series lists the same years in the same order.
+                // duplicates dropped. FYTotalCost holds one total for each of these names, in the
+                // same order.
                 foreach (string name in YearsFromFYData(fyLaborHours))
                 {
                     if (!FYNames.Contains(name))
@@ -409,22 +410,14 @@ namespace AceitInt
                 el.FYLaborCost = ValuesFromFYData(fyLaborDirectCosts);
                 el.FYNonLaborCost = ValuesFromFYData(fyNonLaborDirectCosts);
 
-                int labCostCount = el.FYLaborCost.Count;
-                int nonLabCostCount = el.FYNonLaborCost.Count;
-                // Yearly totals are the labor and non-labor sums taken by position. For example,
-                // labor [10, 20] with non-labor [5] gives [15, 20]. Labor hours are not included.
-                int loopCount = labCostCount >= nonLabCostCount ? labCostCount : nonLabCostCount;
+                // Yearly totals are the labor and non-labor sums for each name in FYNames, and a
+                // year missing from a series adds nothing. Labor hours are not included.
+                int loopCount = FYNames.Count;
                 for (int i = 0; i < loopCount; i++)
                 {
                     double FYCost = 0;
-                    if (i < labCostCount)
-                    {
-                        FYCost += el.FYLaborCost[i];
-                    }
-                    if (i < nonLabCostCount)
-                    {
-                        FYCost += el.FYNonLaborCost[i];
-                    }
+                    FYCost += FYCostForYear(fyLaborDirectCosts, FYNames[i]);
+                    FYCost += FYCostForYear(fyNonLaborDirectCosts, FYNames[i]);
                     el.FYTotalCost.Add(FYCost);
                 }                                
                 retVal.Add(el.Order, el);
@@ -434,8 +427,8 @@ namespace AceitInt
         }
 
         /// <summary>
-        /// Any piece that does not parse as a number counts as a year name, including empty pieces
-        /// from a trailing ";".
+        /// Any non-empty piece that does not parse as a number counts as a year name. Empty pieces,
+        /// such as from a trailing ";", are skipped.
         /// </summary>
         static List<string> YearsFromFYData(string[] data)
         {
@@ -446,13 +439,30 @@ namespace AceitInt
                 foreach(string val in yearValPair)
                 {
                     double isADouble = 0;
-                    if(!double.TryParse(val, out isADouble))
+                    if(!double.TryParse(val, out isADouble) && !string.IsNullOrWhiteSpace(val))
                     {
                         names.Add(val);
                     }
                 }
             }
             return names;
+        }
+
+        /// <summary>
+        /// Sums the values of the pieces in data whose year name is year.
+        /// </summary>
+        private static double FYCostForYear(string[] data, string year)
+        {
+            double total = 0;
+            foreach (string item in data)
+            {
+                string[] single = new string[] { item };
+                if (YearsFromFYData(single).Contains(year))
+                {
+                    total += ValuesFromFYData(single).Sum();
+                }
+            }
+            return total;
         }
 
         /// <summary>

@@ -97,7 +97,7 @@ namespace BOEMaxInt.BL
                 Guid fuLstId = new Guid(wbs.Value[2]);
 
                 // A resource row is recognised only by " - " in its description, the form GetWbs
-                // writes for known codes.
+                // writes for every resource.
                 if (itemDesc.Contains(" - ")) // resource
                 {
                     if(!currWbsElement.ResExists(itemId))

@@ -92,13 +92,15 @@ namespace BOEMaxInt.DAL
                             // after their parent id in the map.
                             key = key + "." + resCount.ToString();
 
-                            // An unknown resource code gets an empty description, which the reader
-                            // later treats as a WBS element, not a resource.
-                            var desc = (rList.ContainsKey(res.resourcecode)) ? res.resourcecode + " - " + rList[res.resourcecode] : "";
+                            // An unknown resource code keeps its code, with an empty description.
+                            var desc = res.resourcecode + " - " + ((rList.ContainsKey(res.resourcecode)) ? rList[res.resourcecode] : "");
 
-                            // Throws if a real WBS id already equals a generated key such as
-                            // "1.2.1".
-                            mList.Add(key, desc);
+                            // A generated key such as "1.2.1" that equals a real WBS id is
+                            // skipped.
+                            if (!mList.ContainsKey(key))
+                            {
+                                mList.Add(key, desc);
+                            }
 
                             resCount = resCount + 1;
                         }

@@ -15,9 +15,8 @@ namespace CMTool
             }
             char endChar = '\0';
             int index = paraStr.IndexOf(endChar);
-            // Only a '\0' after the first character cuts; a string starting with '\0' is returned
-            // whole.
-            if (index > 0)
+            // Any '\0' cuts; a string starting with '\0' gives an empty string.
+            if (index >= 0)
             {
                 return paraStr.Substring(0, index);
             }

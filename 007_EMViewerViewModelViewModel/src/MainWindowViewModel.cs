@@ -2782,6 +2782,8 @@ namespace EMViewerViewModel.ViewModel
                 ap.Extension = myStringMapper.GetValue("File_Default_TPGen_Extension");
                 ap.Name = myStringMapper.GetValue("File_Default_TPGen_AppName");
 
+                _ExternalProductFileName = string.Empty;
+
                 if (GetExternalProductFileNameEvent != null)
                 {
                     GetExternalProductFileNameEvent(this, new MainWindowViewModel_GetExternalProductFileNameEventArgs(ap));
@@ -3555,6 +3557,7 @@ namespace EMViewerViewModel.ViewModel
             }
 
             PatternActivityDropped(WbsUniqueId, PatternActUniqueId);
+            IsBusy = false;
 
         }
         #endregion

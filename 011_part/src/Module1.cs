@@ -727,10 +727,9 @@ internal class Module1 {
     }
 
     internal static unsafe int GetSqlInt64(NLI_SqlDataReader* b, int i) {
-        // The cast keeps only the low 32 bits in the default unchecked context. For example,
-        // 4,294,967,297 (2^32 + 1) comes back as 1, and 2,147,483,648 comes back as
-        // -2,147,483,648.
-        return (int)GetSqlDataReader((ek*)b).GetInt64(i);
+        // The checked cast throws OverflowException when the value lies outside the 32-bit
+        // integer range, for example 4,294,967,297 (2^32 + 1) or 2,147,483,648.
+        return checked((int)GetSqlDataReader((ek*)b).GetInt64(i));
     }
 
     internal static unsafe int GetSqlInt32(NLI_SqlDataReader* b, int i) {

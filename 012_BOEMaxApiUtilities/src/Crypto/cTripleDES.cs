@@ -46,8 +46,8 @@ namespace BOEMaxApiUtilities.Crypto
             //Se asigna el vector de inicialización al objeto
             encriptador.IV = this.IV;
 
-            //Se pasa el texto a encriptar a un array de tipo byte, utilizando la misma codificación que la clave de encriptación y el vector de inicialización
-            byte[] TextoEncriptar = Encoding.ASCII.GetBytes(textToEncrypt);
+            //Se pasa el texto a encriptar a un array de tipo byte, utilizando la codificación UTF-8
+            byte[] TextoEncriptar = Encoding.UTF8.GetBytes(textToEncrypt);
 
             //Se retorna la función que encripta el texto del array de bytes, se regresa el valor como una cadena base a 64
             return Convert.ToBase64String(encriptador.CreateEncryptor().TransformFinalBlock(TextoEncriptar, 0, TextoEncriptar.Length));
@@ -73,7 +73,7 @@ namespace BOEMaxApiUtilities.Crypto
             desencriptador.IV = this.IV;
 
             //Se retorna la función que desencripta el texto del array de bytes
-            return Encoding.ASCII.GetString(desencriptador.CreateDecryptor().TransformFinalBlock(arraybyteTextoEncriptado, 0, arraybyteTextoEncriptado.Length));
+            return Encoding.UTF8.GetString(desencriptador.CreateDecryptor().TransformFinalBlock(arraybyteTextoEncriptado, 0, arraybyteTextoEncriptado.Length));
         }
         #endregion
     }

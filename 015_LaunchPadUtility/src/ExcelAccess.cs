@@ -75,6 +75,7 @@ namespace LaunchPadUtility
                     worksheet = newWorkbook.Worksheets[i + 1];
                     if (string.Compare(worksheet.Name, outputCaption, true) == 0)
                     {
+                        xlApp.DisplayAlerts = false;
                         worksheet.Delete();
                         // Must do save here, because can't do 2 things with same worksheet in one Excel Save as
                         // Docs say this shouldn't have to be done, but if not done there is an object aliasing error
@@ -177,6 +178,7 @@ namespace LaunchPadUtility
                     worksheet = newWorkbook.Worksheets[i + 1];
                     if (string.Compare(worksheet.Name, outputCaption, true) == 0)
                     {
+                        xlApp.DisplayAlerts = false;
                         worksheet.Delete();
                     }
                 }
@@ -291,10 +293,6 @@ namespace LaunchPadUtility
                     }
                 }
 
-                // Delete empty worksheet that originally added to have an xlsx file
-                newSheet.Delete();
-                xlApp.DisplayAlerts = true;
-
                 foreach (var kvp in dtList)
                 {
                     worksheet = (Worksheet)newWorkbook.Worksheets.Add(missing, missing, missing, missing);
@@ -304,6 +302,10 @@ namespace LaunchPadUtility
                     // style keys handled there, or be empty.
                     FillSheet(worksheet, kvp.Value, kvp.Key);
                 }
+
+                // Delete empty worksheet that originally added to have an xlsx file
+                newSheet.Delete();
+                xlApp.DisplayAlerts = true;
 
                 // MUST SAVE AS TempName, then save as user name in order to handle Excel's prompting the user
                 // to replace the file when the file already exists. The prompt is normally not shown to the user

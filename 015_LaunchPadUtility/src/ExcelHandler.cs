@@ -178,16 +178,17 @@ namespace LaunchPadUtility
             }
             catch (Exception ex)
             {
-                // The catch only releases COM references and rethrows. Excel is not closed or quit
-                // here, so an instance may stay running after a failure.
+                // The catch closes the workbook, quits Excel, releases COM references and rethrows.
                 ex.ToString();
                 if (myWB != null)
                 {
+                    try { ((_Workbook)myWB).Close(false); } catch { }
                     Marshal.ReleaseComObject(myWB);
                 }
 
                 if (xlApp != null)
                 {
+                    try { xlApp.Quit(); } catch { }
                     Marshal.ReleaseComObject(xlApp);
                 }
 
@@ -276,11 +277,13 @@ namespace LaunchPadUtility
             {
                 if (myWB != null)
                 {
+                    try { ((_Workbook)myWB).Close(false); } catch { }
                     Marshal.ReleaseComObject(myWB);
                 }
 
                 if (xlApp != null)
                 {
+                    try { xlApp.Quit(); } catch { }
                     Marshal.ReleaseComObject(xlApp);
                 }
                 

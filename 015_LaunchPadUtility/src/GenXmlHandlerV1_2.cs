@@ -127,7 +127,10 @@ namespace LaunchPadUtility
             // Returning the input name tells the caller no temp file was made and nothing must be
             // deleted.
             if (line.Contains("TPWbsV1_2.xsd"))
+            {
+                sr.Close();
                 return fileName;
+            }
 
             // body of the tpmap, use it
             string tempFilename = Path.GetTempFileName();

@@ -331,6 +331,14 @@ namespace Melnoro.CAD
             {
                 _hasChanged = true;
             }
+            if ( _settings.startCmd != startupCmd.Text )
+            {
+                _hasChanged = true;
+            }
+            if ( _settings.visibleAtStart != visibleAtStartCheckBox.Checked )
+            {
+                _hasChanged = true;
+            }
 
 
             //

@@ -690,13 +690,13 @@ namespace Melnoro.CAD
 
 			vh.check = item.Checked;
 			// Checking a group sets the same state on every variable whose name starts with the
-			// group's name.
+			// group's name followed by a dot.
 			if(vh.vi.state == LANVEMEXState.GROUP)
 			{
 				List<LANVEMEXVarHolder> vars = _cadVars.FindAll(
 					delegate(LANVEMEXVarHolder var)
 					{
-						if(var.vi != vh.vi && var.vi.name.StartsWith(vh.vi.name)) return true;
+						if(var.vi != vh.vi && var.vi.name.StartsWith(vh.vi.name + ".")) return true;
 						return false;
 					}
 				);

@@ -311,7 +311,14 @@ namespace Melnoro.CAD
                 if (_logger != null) {
                     _logger.info("Closing file");
                 }
-                _cadTool.closeFile();
+                try {
+                    if (this.closeMacro != "") {
+                        this.runMacro(this.closeMacro);
+                    }
+                }
+                finally {
+                    _cadTool.closeFile();
+                }
             }
             finally {
                 // Cleared even when the tool fails to close, so _assureConnection will not reload
@@ -415,6 +422,14 @@ namespace Melnoro.CAD
                 if (_fileName != null) {
                     // _fileName is kept, so a later _assureConnection reconnects and reloads this
                     // file.
+                    if (this.closeMacro != "") {
+                        try {
+                            this.runMacro(this.closeMacro);
+                        }
+                        catch (Exception) {
+                            // runMacro has already logged the failure; closing carries on.
+                        }
+                    }
                     _cadTool.closeFile();
                 }
                 _cadTool.connected = false;

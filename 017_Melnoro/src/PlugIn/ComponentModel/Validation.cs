@@ -219,10 +219,11 @@ namespace Melnoro.PlugIn.ComponentModel
 					if (!stripArrays)
 					{
 						// Unless stripArrays is set, array to scalar and scalar to array links are
-						// refused here without adding a message.
+						// refused here.
 						if ((IsArray(toType) && !IsArray(fromType)) ||
 							(!IsArray(toType) && IsArray(fromType)))
 						{
+							AddValidationError(propertyName, UIStrings.LinkIsNotAllowed);
 							return false;
 						}
 					}

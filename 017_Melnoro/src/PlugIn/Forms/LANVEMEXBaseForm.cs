@@ -76,7 +76,7 @@ namespace Melnoro.PlugIn.Forms {
                 try {
                     // Using newer PlugInMetaData
                     _hwnd = createPlugInFrame2(
-                        favoritesTypeName,
+                        FavoritesTypeName,
                         Text,
                         "",
                         _plugIn,
@@ -89,7 +89,7 @@ namespace Melnoro.PlugIn.Forms {
                 } catch (MissingMethodException) {
                     // Trap missing method.  This occurs when using olrder PlugInMetaData.dll
                     _hwnd = createPlugInFrame(
-                        favoritesTypeName,
+                        FavoritesTypeName,
                         Text,
                         "",
                         _plugIn,
@@ -189,8 +189,8 @@ namespace Melnoro.PlugIn.Forms {
                 showFavorites,
                 defaultWidth,
                 defaultHeight,
-                minimumWidth,
-                minimumHeight
+                minimumHeight,
+                minimumWidth
             );
         }
 

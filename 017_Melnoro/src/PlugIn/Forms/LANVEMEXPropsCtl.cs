@@ -119,6 +119,7 @@ namespace Melnoro.PlugIn.Forms
             _setBooleanProperty(_varInfo);
             break;
           case LANVEMEXType.FILE:
+          case LANVEMEXType.FILE_ARRAY:
             _setFileProperty(_varInfo);
             break;
         }
@@ -359,6 +360,10 @@ namespace Melnoro.PlugIn.Forms
                 var ex = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
                 ex.show();
                 return;
+              } catch (OverflowException) {
+                var ex = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
+                ex.show();
+                return;
               }
               // Stored normalised through int, so "007" is kept as "7".
               _varInfo.lowerBound   = int.Parse(lbTextBox.Text).ToString();
@@ -408,6 +413,10 @@ namespace Melnoro.PlugIn.Forms
               try {
                 int.Parse(ubTextBox.Text);
               } catch (FormatException) {
+                var ex = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
+                ex.show();
+                return;
+              } catch (OverflowException) {
                 var ex = new LANVEMEXException(Resources.PHXCADStrings.ERR_GENERAL, eString);
                 ex.show();
                 return;

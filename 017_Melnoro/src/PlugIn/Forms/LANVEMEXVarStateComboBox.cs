@@ -62,9 +62,8 @@ namespace Melnoro.PlugIn.Forms
             int imgIndex = e.Index;
             if (imgIndex < 0 || imgIndex > 2)
                 imgIndex = 0;
-            // The text comes from the clamped index, so an item past the third is drawn with the
-            // first item's text.
-            string sRowText = Items[imgIndex].ToString();
+            // The text comes from the item's own index, not the clamped image index.
+            string sRowText = Items[e.Index].ToString();
 			// foreground brush used for text and highlight
 			SolidBrush textBrush = new SolidBrush(e.ForeColor);	// text brush
 

@@ -513,6 +513,7 @@ namespace Melnoro.PlugIn.Forms {
 			}
 			else {
 				vi.name = e.Label;
+				e.Node.Name = e.Label;
 				LANVEMEXVarInfoEventArgs evt = new LANVEMEXVarInfoEventArgs();
 				evt.varInfo = vi;
 				evt.action = LANVEMEXVarInfoAction.CHANGE;

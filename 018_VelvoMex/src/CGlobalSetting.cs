@@ -214,13 +214,14 @@ namespace VelvoMex
 			string sElementName = "";
 			while (reader.Read())
 			{
-				// The axis reader handles only the axis's own elements. Text inside any nested
-				// element is matched by name against the cases below.
+				// The axis reader handles only the axis's own elements. Text inside other nested
+				// elements is matched by name against the cases below.
 				if (reader.NodeType == XmlNodeType.Element)
 				{
 					sElementName = reader.Name;
 					if (reader.Name == "Scale")
-						continue;
+						m_scale.FromXML(reader);
+					continue;
 				}
 				else if (reader.NodeType == XmlNodeType.Text)
 				{ 
@@ -294,7 +295,8 @@ namespace VelvoMex
 				{
 					sElementName = reader.Name;
 					if (reader.Name == "Scale")
-						continue;
+						m_scale.FromXML(reader);
+					continue;
 				}
 				else if (reader.NodeType == XmlNodeType.Text)
 				{ 

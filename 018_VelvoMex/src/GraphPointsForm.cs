@@ -22,7 +22,10 @@ namespace VelvoMex
          _engine = engine;
 
          _graphPoints = new CTrendlineGraphPoints();
-         _graphPoints.m_trendlineType = _engine.TrendLine.TrendLineType;
+         if (_engine.TrendLine != null)
+         {
+            _graphPoints.m_trendlineType = _engine.TrendLine.TrendLineType;
+         }
 
          _xValue = null;
          _yValue = null;

@@ -34,6 +34,10 @@ namespace GalvaNo
                 // Without this the abort would rethrow at the end of the catch block.
                 Thread.ResetAbort(); //Prevents ThreadAbortException propagation
 			}
+			finally
+			{
+				workerThread = null;
+			}
 		}
 
         #endregion protecteds

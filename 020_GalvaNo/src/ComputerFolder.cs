@@ -175,7 +175,15 @@ namespace GalvaNo
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            unchecked
+            {
+                int hash = 17;
+                hash = hash * 23 + (_path == null ? 0 : _path.GetHashCode());
+                hash = hash * 23 + (_displayPath == null ? 0 : _displayPath.GetHashCode());
+                hash = hash * 23 + (_name == null ? 0 : _name.GetHashCode());
+                hash = hash * 23 + _fileControlType.GetHashCode();
+                return hash;
+            }
         }
         #endregion
     }

@@ -505,9 +505,8 @@ namespace GalvaNo
         {
             var key = Registry.CurrentUser.OpenSubKey(TruePlanningRegistryPath, false);
             var defaultValue = "";
-            // The key is not checked for null here, unlike the TruePlanner lookups, so a missing
-            // TruePlanning key throws.
-            return key.GetValue("AppDataPath", defaultValue).ToString();
+            // A missing TruePlanning key returns the empty default, like the TruePlanner lookups.
+            return key == null ? defaultValue : key.GetValue("AppDataPath", defaultValue).ToString();
         }
 
         public static string GetTempPath()
@@ -518,14 +517,14 @@ namespace GalvaNo
 
             // The temp root comes from the registry when set, falling back to the user temp
             // folder; the fixed subfolder name does not follow MajorVersion or MinorVersion.
-            return Path.Combine(key.GetValue("TempPath", defaultValue).ToString(), "TruePlanning_16_4");
+            return Path.Combine(key == null ? defaultValue : key.GetValue("TempPath", defaultValue).ToString(), "TruePlanning_16_4");
         }
 
         public static string GetInstallDir()
         {
             var key = Registry.CurrentUser.OpenSubKey(TruePlanningRegistryPath, false);
             var defaultValue = "";
-            return key.GetValue("InstallDir", defaultValue).ToString();
+            return key == null ? defaultValue : key.GetValue("InstallDir", defaultValue).ToString();
         }
 
         public static string GetPersonalTemplatePath()
@@ -757,7 +756,7 @@ namespace GalvaNo
             tlp.RowStyles.Clear();
             // Old child controls are disposed before being cleared, because Controls.Clear only
             // detaches them and would leave their handles alive.
-            foreach (var controlInctlp in tlp.Controls)
+            foreach (var controlInctlp in tlp.Controls.Cast<Control>().ToList())
                 ((Control)controlInctlp).Dispose();
 
             tlp.Controls.Clear();

@@ -123,7 +123,18 @@ namespace GalvaNo
 			if (!IsAlphaBitmap(bmp, out bmpData))
 				return bmp;
 
-			return GetlAlphaBitmapFromBitmapData(bmpData);
+			bmpData = bmp.LockBits(new Rectangle(0, 0, bmp.Width, bmp.Height), System.Drawing.Imaging.ImageLockMode.ReadOnly, bmp.PixelFormat);
+			try
+			{
+				using (Bitmap alphaBitmap = GetlAlphaBitmapFromBitmapData(bmpData))
+				{
+					return new Bitmap(alphaBitmap);
+				}
+			}
+			finally
+			{
+				bmp.UnlockBits(bmpData);
+			}
 		}
 
 		private static Bitmap GetlAlphaBitmapFromBitmapData(System.Drawing.Imaging.BitmapData bmpData)

@@ -64,7 +64,11 @@ namespace GalvaNo
 		{
 			Globals.CurrentlySelectedTemplateTitle = "";
 
+			Control[] oldControls = new Control[this.panelNewMasterControl.Controls.Count];
+			this.panelNewMasterControl.Controls.CopyTo(oldControls, 0);
 			this.panelNewMasterControl.Controls.Clear();
+			foreach (Control oldControl in oldControls)
+				oldControl.Dispose();
 
 			// Get the start control
 			if (selection == null)

@@ -129,7 +129,14 @@ namespace GalvaNo {
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            unchecked
+            {
+                int hash = 17;
+                hash = hash * 31 + _placeSwitch.GetHashCode();
+                hash = hash * 31 + (_placeName == null ? 0 : _placeName.GetHashCode());
+                hash = hash * 31 + _fileControlType.GetHashCode();
+                return hash;
+            }
         }
         #endregion
     }

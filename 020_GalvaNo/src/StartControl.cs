@@ -542,7 +542,7 @@ namespace GalvaNo
 
             List<Template> orderedTemplates = Globals.GetOrderedTemplateList(templates);
             int index = orderedTemplates.IndexOf(currTemplate);
-            if (index > 1)
+            if (index > 0)
             {
                 prevTemplate = orderedTemplates[index - 1];
             }
@@ -576,7 +576,7 @@ namespace GalvaNo
             }
 
             List<Template> orderedTemplates = Globals.GetOrderedTemplateList(templates);
-            if (orderedTemplates.IndexOf(currTemplate) > 1)
+            if (orderedTemplates.IndexOf(currTemplate) > 0)
             {
                 return true;
             }

@@ -84,6 +84,7 @@ namespace GalvaNo
             else
             {
                 SetTemplateDetailInfo();
+                this.btnCreate.controlClicked -= btnCreate_Click;
                 this.btnCreate.controlClicked += btnCreate_Click;
                 this.btnCreate.Visible = true;
             }

@@ -189,7 +189,7 @@ namespace TPDotNetDll.Cloud
                     {
                         BucketName = this.CloudBucketName
                     };
-                    foreach (var obj in _amazonS3Client.ListObjects(request).S3Objects)
+                    foreach (var obj in this.ListAllObjects(request))
                     {
                         string path = obj.Key;
                         // Any key that contains the extension anywhere counts as a template, and
@@ -283,7 +283,10 @@ namespace TPDotNetDll.Cloud
                                     {
                                         using (Stream responseStream = response2.ResponseStream)
                                         {
-                                            t.Image = System.Drawing.Image.FromStream(responseStream);
+                                            MemoryStream imageStream = new MemoryStream();
+                                            responseStream.CopyTo(imageStream);
+                                            imageStream.Position = 0;
+                                            t.Image = System.Drawing.Image.FromStream(imageStream);
                                         }
                                     }
                                 }
@@ -456,7 +459,7 @@ namespace TPDotNetDll.Cloud
                     ListObjectsRequest request = new ListObjectsRequest();
                     request.BucketName = this.CloudBucketName;
 
-                    foreach (var obj in _amazonS3Client.ListObjects(request).S3Objects)
+                    foreach (var obj in this.ListAllObjects(request))
                     {
                         string path = obj.Key;
                         bool accepted = false;
@@ -621,7 +624,10 @@ namespace TPDotNetDll.Cloud
 
                         foreach (var pair in file.MetaData)
                         {
-                            request.Metadata.Add(pair.Key.ToString(), pair.Value.ToString());
+                            if (pair.Value != null)
+                            {
+                                request.Metadata.Add(pair.Key.ToString(), pair.Value.ToString());
+                            }
                         }
 
                         _amazonS3Client.PutObject(request);
@@ -783,7 +789,7 @@ namespace TPDotNetDll.Cloud
                     // GetTemplates returns as Value.
                     template.Value = replacedName + TemplateGlobals.TemplateExtension;
                     //Update Description within Template
-                    template.Description = template.Description.Replace(orignalName, replacedName);
+                    template.Description = template.Description == null ? null : template.Description.Replace(orignalName, replacedName);
                 }
                 else
                 {
@@ -894,6 +900,25 @@ namespace TPDotNetDll.Cloud
         private RegionEndpoint GetRegionEndPoint(string regionSystemName)
         {            
             return Amazon.RegionEndpoint.GetBySystemName(regionSystemName);
+        }
+        /// <summary>
+        /// Reads every page of the listing with the current client.
+        /// </summary>
+        private List<S3Object> ListAllObjects(ListObjectsRequest request)
+        {
+            List<S3Object> objects = new List<S3Object>();
+            ListObjectsResponse response;
+            do
+            {
+                response = _amazonS3Client.ListObjects(request);
+                objects.AddRange(response.S3Objects);
+                if (response.S3Objects.Count == 0)
+                {
+                    break;
+                }
+                request.Marker = string.IsNullOrEmpty(response.NextMarker) ? response.S3Objects.Last().Key : response.NextMarker;
+            } while (response.IsTruncated);
+            return objects;
         }
     }
 }

@@ -83,12 +83,12 @@ namespace TPDotNetDll.Database
         {
             if (m_sqlDataReader != null)
             {
-                return Convert.ToInt32(m_sqlDataReader[columnName]);
+                return Convert.ToInt64(m_sqlDataReader[columnName]);
             }
             else
             if (m_sqliteDataReader != null)
             {
-                return Convert.ToInt32(m_sqliteDataReader[columnName]);
+                return Convert.ToInt64(m_sqliteDataReader[columnName]);
             }
             return 0;
         }

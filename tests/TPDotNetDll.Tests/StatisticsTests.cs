@@ -59,7 +59,7 @@ namespace TPDotNetDll.Tests
         {
             var withoutIntercept = Fit(false);
             Assert.Equal(1, withoutIntercept.GetCoeffientsCount());
-            Assert.Equal("Invalid coefficient number!", Assert.Throws<Exception>(() => withoutIntercept.GetEquationString("Y", new List<string> { "X" }, 2)).Message);
+            Assert.Equal("Invalid coefficient number!", Assert.Throws<Exception>(() => withoutIntercept.GetEquationString("Y", new List<string>(), 2)).Message);
 
             var mlra = Fit(true);
             var coefficients = CYVIZOMultipleLinearRegressionAnalysis.GetCoeffientDataTable(mlra, new[] { "X" });

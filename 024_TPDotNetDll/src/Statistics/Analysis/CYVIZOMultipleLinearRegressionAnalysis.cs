@@ -170,10 +170,10 @@ namespace TPDotNetDll.Statistics.Analysis
         {
             string equation = "";
 
-            // There must be more coefficients than names. Two variables plus an intercept give 3
-            // coefficients and pass, but without an intercept, 2 coefficients against 2 names
-            // throw.
-            if (GetCoeffientsCount() <= selectedIndependentVariables.Count)
+            // There must be a name for every coefficient other than the intercept. Two variables
+            // give 2 non-intercept coefficients and pass with 2 names, with or without an intercept.
+            int interceptCount = _multipleLinearRegressionAnalysis.Coefficients.Count(c => c.IsIntercept);
+            if (GetCoeffientsCount() - interceptCount > selectedIndependentVariables.Count)
             {
                 throw new Exception("Invalid coefficient number!");
             }

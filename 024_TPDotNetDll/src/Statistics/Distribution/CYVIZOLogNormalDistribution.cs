@@ -81,7 +81,7 @@ namespace TPDotNetDll.Statistics.Distribution
         /// </summary>
         public double LogProbabilityDensityFunction(double x)
         {
-            return this.ProbabilityFunction(x);
+            return Math.Log(this.ProbabilityFunction(x));
         }
     }
 }

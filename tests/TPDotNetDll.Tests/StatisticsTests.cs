@@ -127,7 +127,7 @@ namespace TPDotNetDll.Tests
         [Fact]
         public void TriangularModeFallsBackToMidRangeWithoutRepeats()
         {
-            Assert.Equal(7, CYVIZOTriangularDistribution.Estimate(new[] { 9.0, 1, 4, 2, 7 }).Mode);
+            Assert.Equal(5, CYVIZOTriangularDistribution.Estimate(new[] { 9.0, 1, 4, 2, 7 }).Mode);
             Assert.Equal(5, CYVIZOTriangularDistribution.Estimate(new[] { 5.0 }).Mode);
             Assert.Equal(double.MinValue, DataUtility.GetStatData(new CYVIZONormalDistribution())["Mean"]);
         }

@@ -315,12 +315,13 @@ namespace TPDotNetDll.Statistics.Distribution
         /// </summary>
         private void FindStandardDeviation()
         {
-            // Uses only the half range, not the mode. Min 0 and max 12 give 6 / √6 ≈ 2.449.
-            double mean = m_minValue + (m_maxValue - m_minValue) / 2;
-            double b = m_maxValue - mean;
+            // Uses min, max and mode. Min 0, max 12 and mode 6 give √6 ≈ 2.449.
+            double a = m_minValue;
+            double b = m_maxValue;
+            double c = m_mode;
 
             // calculate standard deviation
-            m_stdDeviation = b / Math.Sqrt(6); 
+            m_stdDeviation = Math.Sqrt((a * a + b * b + c * c - a * b - a * c - b * c) / 18); 
         }
 
         /// <summary>
@@ -340,7 +341,11 @@ namespace TPDotNetDll.Statistics.Distribution
             {
                 // An x equal to the mode takes this rising side, so the peak is 2 / (max − min).
                 // Min 0, max 10 and mode 4 give 0.2 at x = 4. When the mode equals min, x = min
-                // divides 0 by 0 and gives NaN.
+                // gives the peak directly.
+                if (x == m_mode)
+                {
+                    return 2 / (m_maxValue - m_minValue);
+                }
                 return 2 * (x - m_minValue) / ((m_maxValue - m_minValue) * (m_mode - m_minValue));
             }
             else if (x > m_mode && x <= m_maxValue)
@@ -374,6 +379,10 @@ namespace TPDotNetDll.Statistics.Distribution
             {
                 // Min 0, max 10 and mode 4 give 16 / 40 = 0.4 at x = 4, which is (mode − min) /
                 // (max − min).
+                if (x == m_mode)
+                {
+                    return (m_mode - m_minValue) / (m_maxValue - m_minValue);
+                }
                 return Math.Pow(x - m_minValue, 2) / ((m_maxValue - m_minValue) * (m_mode - m_minValue));
             }
             else if (x > m_mode && x <= m_maxValue)
@@ -397,18 +406,10 @@ namespace TPDotNetDll.Statistics.Distribution
             sortedData.Sort();
 
             int count = sortedData.Count();
-            int halfPointIndex = count / 2;
 
-            if (halfPointIndex * 2 < count)
-            {
-                // Five values give index 3, so {1, 2, 4, 7, 9} returns 7. Four values give index
-                // 2, the third smallest.
-                halfPointIndex++;
-            }
-
-            // The single-value case returns before this call. With no values the index is 0 and
-            // this read throws ArgumentOutOfRangeException.
-            return sortedData[halfPointIndex];
+            // The single-value case returns before this call. With no values this read throws
+            // ArgumentOutOfRangeException. {1, 2, 4, 7, 9} gives (1 + 9) / 2 = 5.
+            return (sortedData[0] + sortedData[count - 1]) / 2;
         }
 
         public string ToString(string format, IFormatProvider formatProvider)

@@ -26,7 +26,7 @@ namespace TPDotNetDll.Statistics.MathCore
 
         public static T[][] ToJagged<T>(this T[,] matrix, bool transpose = false)
         {
-            T[][] result = Matrix.ToJagged<T>(matrix, false);
+            T[][] result = Matrix.ToJagged<T>(matrix, transpose);
             return result;
         }
 

@@ -301,6 +301,7 @@ namespace TPDotNetDll.Templates
                 bool hasName = false;
                 bool isComplete = false;
                 bool isProject = false;
+                bool hasRootName = false;
                 while (xmlReader.Read())
                 {
                     // While isProject is set, Name and DefinitionName elements belong to the
@@ -319,6 +320,7 @@ namespace TPDotNetDll.Templates
                             item.name = CleanUpNameString(name);
                             item.descPath = item.name;
                             nameList.Add(item.name);
+                            hasRootName = true;
                         }
                     }
                     if (xmlReader.NodeType == XmlNodeType.Element && xmlReader.Name == "CostObject")
@@ -362,9 +364,10 @@ namespace TPDotNetDll.Templates
                     // and a level-1 item C give descPath "P\C" and nameList [P, C].
                     if (hasDefName && hasName && !isComplete)
                     {
-                        if (item.level < nameList.Count)
+                        int keep = Math.Max(0, hasRootName ? item.level : item.level - 1);
+                        if (keep < nameList.Count)
                         {
-                            nameList.RemoveRange(item.level, nameList.Count - item.level);
+                            nameList.RemoveRange(keep, nameList.Count - keep);
                         }
                         string descPath = "";
                         foreach (string s in nameList)

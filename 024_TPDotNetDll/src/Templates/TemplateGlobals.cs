@@ -127,7 +127,13 @@ namespace TPDotNetDll.Templates
                         }
                         else
                         {
-                            t.Image = System.Drawing.Image.FromStream(izip.Open());
+                            using (Stream zs = izip.Open())
+                            {
+                                MemoryStream ms = new MemoryStream();
+                                zs.CopyTo(ms);
+                                ms.Position = 0;
+                                t.Image = System.Drawing.Image.FromStream(ms);
+                            }
 
                         }
 

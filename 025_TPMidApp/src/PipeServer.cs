@@ -166,7 +166,7 @@ namespace TPMidApp
                 pipeServer.Close();
                 return;
             }
-            catch (IOException exp)
+            catch (Exception exp)
             {
                 LogMsg("LaunchServer - " + exp.ToString());
                 return;

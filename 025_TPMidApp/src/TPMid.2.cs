@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Diagnostics;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -1953,7 +1954,7 @@ namespace TPMidApp
                 }
 
                 // Save only when the file named by the full path exists. Otherwise SaveAs is given
-                // the bare file name, with no directory or extension.
+                // the full path.
                 if (File.Exists(this.projName))
                 {
                     LogMsg(string.Format("SaveProject - File: {0} found - just save", this.projName));
@@ -1963,7 +1964,7 @@ namespace TPMidApp
                 else
                 {
                     LogMsg(string.Format("SaveProject - File: {0} NOT found - performing SaveAs", this.projName));
-                    tpProj.SaveAs(projFileName);
+                    tpProj.SaveAs(this.projName);
                 }
             }
             catch (Exception ex)
@@ -5090,9 +5091,9 @@ namespace TPMidApp
                         for (int j = 0; j < numbers.Length; j++)
                         {
                             double temp;
-                            // Uses the current culture to parse. With a comma decimal separator,
-                            // "1.5" may fail and stay a string.
-                            if (double.TryParse(numbers[j], out temp))
+                            // Uses the invariant culture to parse, so "1.5" is read with a dot
+                            // decimal separator whatever the machine culture.
+                            if (double.TryParse(numbers[j], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out temp))
                             {
                                 values[j] = temp;
                             }

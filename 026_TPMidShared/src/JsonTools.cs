@@ -688,7 +688,7 @@ namespace TPMidShared
                     }
                     else
                     {
-                        rowSb.Append("\"" + values[row, col].ToString() + "\"");
+                        rowSb.Append("\"" + values[row, col].ToString().Replace("\"", "\"\"") + "\"");
                     }
                 }
                 retVal.Add(rowSb.ToString());

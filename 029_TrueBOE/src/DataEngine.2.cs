@@ -718,9 +718,8 @@ namespace TrueBOE
                 for (int row = 1; row < usedRange.RowCount; row++)
                 {
                     IRange resourceIdCell = usedRange[row, resourceIdIndex];
-                    // This cell value is used without a null check, so an empty cell in that
-                    // column throws.
-                    string resourceId = usedRange[row, mappingItemIdIndex].Value.ToString();
+                    // An empty cell in that column gives an empty string.
+                    string resourceId = Convert.ToString(usedRange[row, mappingItemIdIndex].Value);
 
 
                     // Rows with an empty resource ID cell are skipped.

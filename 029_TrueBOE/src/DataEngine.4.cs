@@ -496,7 +496,7 @@ namespace TrueBOE
                     {
                         // The mapping row receives its percentage share of the resource group's
                         // summed labor.
-                        usedRange[row, col].Value = string.Format(@"=({0}{1} * {2})", percentageAssignedName, index, sumLaborFormula);
+                        usedRange[row, col].Formula = string.Format(@"=({0}{1} * {2})", percentageAssignedName, index, sumLaborFormula);
                     }
                     else if (headerText == NameDefinition.Cost)
                     {

@@ -17,12 +17,11 @@ namespace TrueBOE
         /// </summary>
         private void CreateBurdenRatesDataTable(DataTable burdenRatesJsonTable)
         {
-            if (burdenRatesJsonTable == null)
+            if (burdenRatesJsonTable == null || burdenRatesJsonTable.Rows.Count == 0)
             {
                 return;
             }
-            // There is no check on the row count here, so an empty table throws instead of
-            // returning.
+            // An empty table returns here in the same way as a null table.
             JObject jsonObj = JObject.Parse(burdenRatesJsonTable.Rows[0][0].ToString());
 
             // If a required key is missing, the method returns before clearing the previous
@@ -139,11 +138,11 @@ namespace TrueBOE
             }
             JObject jsonObj = JObject.Parse(cerSelectionJsonTable.Rows[0][0].ToString());
 
-            // The finding-data key is not among the keys checked here, yet its array is read
-            // below.
+            // Every key whose array is read below is checked here.
             if (!jsonObj.ContainsKey(NameDefinition.JsonCERInfoForCostObjectTypes) ||
                 !jsonObj.ContainsKey(NameDefinition.JsonCERInfoForCostObjects) ||
                 !jsonObj.ContainsKey(NameDefinition.JsonCERSelectionForCostObjectTypes) ||
+                !jsonObj.ContainsKey(NameDefinition.JsonCERSelectionsFindingData) ||
                 !jsonObj.ContainsKey(NameDefinition.JsonCERSelectionForCostObjects))
             {
                 return;

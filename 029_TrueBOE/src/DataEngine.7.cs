@@ -417,8 +417,8 @@ namespace TrueBOE
             {
                 return;
             }
-            // The index from GetWorksheetColumnIndex is used as an offset into the used range.
-            worksheet.UsedRange[0, colIndex].EntireColumn.Delete();
+            // The index from GetWorksheetColumnIndex is used as a sheet column index.
+            worksheet.Cells[0, colIndex].EntireColumn.Delete();
         }
 
         /// <summary>

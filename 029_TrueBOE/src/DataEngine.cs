@@ -264,10 +264,13 @@ namespace TrueBOE {
             if (tp6_prj == null) {
                 throw new Exception(NameDefinition.ErrorCantFindProject);
             }
-            // The old configuration is cleared and then replaced entirely by the one stored in the
-            // project. Only the mapping name is overridden afterwards.
-            _reportConfiguration.UserConfiguration.Clear();
-            _reportConfiguration.UserConfiguration = JsonConvert.DeserializeObject<UserConfiguration>(tp6_prj.BOEConfiguration);
+            // When the project holds a stored configuration, the old one is cleared and then
+            // replaced entirely by it. Only the mapping name is overridden afterwards.
+            UserConfiguration storedConfiguration = string.IsNullOrEmpty(tp6_prj.BOEConfiguration) ? null : JsonConvert.DeserializeObject<UserConfiguration>(tp6_prj.BOEConfiguration);
+            if (storedConfiguration != null) {
+                _reportConfiguration.UserConfiguration.Clear();
+                _reportConfiguration.UserConfiguration = storedConfiguration;
+            }
             _reportConfiguration.UserConfiguration.SelectMappingName = currentMappingName;
         }
 

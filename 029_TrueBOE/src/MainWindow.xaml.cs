@@ -714,13 +714,18 @@ namespace TrueBOE
             // configuration or the data meanwhile.
             this.EnableDisableControls(true);
 
-            _dataEngine.SaveUserConfiguration(fileName);
-            Global.TrueBOEMessageBox.Show(NameDefinition.PromptSaveConfigurationFinished, NameDefinition.MessageBoxTitleSaveConfiguration, MessageBoxButton.OK, MessageBoxImage.Information);
-
-            this.EnableDisableControls(false);
-            // Reached only when SaveUserConfiguration returns normally. If it throws, the
-            // exception goes to the caller of this method.
-            this.Cursor = Cursors.Arrow;
+            try
+            {
+                _dataEngine.SaveUserConfiguration(fileName);
+                Global.TrueBOEMessageBox.Show(NameDefinition.PromptSaveConfigurationFinished, NameDefinition.MessageBoxTitleSaveConfiguration, MessageBoxButton.OK, MessageBoxImage.Information);
+            }
+            finally
+            {
+                this.EnableDisableControls(false);
+                // Runs whether SaveUserConfiguration returns normally or throws. If it throws, the
+                // exception still goes to the caller of this method.
+                this.Cursor = Cursors.Arrow;
+            }
         }
         private void GetData()
         {
@@ -864,6 +869,7 @@ namespace TrueBOE
             // in.
             if (_reportConfiguration.ReportPath == string.Empty)
             {
+                _createButtonClicked = false;
                 return;
             }
             #region Create Report Files

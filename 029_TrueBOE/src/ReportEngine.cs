@@ -334,16 +334,13 @@ namespace TrueBOE
         }
 
         /// <summary>
-        /// FromStream is called while the stream is still open, and the stream is disposed as soon
-        /// as the method returns. GDI+ images normally need their source stream kept open for their
-        /// whole lifetime.
+        /// FromStream is called on a memory stream that is left open after the method returns,
+        /// because GDI+ images need their source stream kept open for their whole lifetime.
         /// </summary>
         private System.Drawing.Image ByteArrayToImage(byte[] byteArray)
         {
-            using (MemoryStream ms = new MemoryStream(byteArray))
-            {
-                return System.Drawing.Image.FromStream(ms);
-            }
+            MemoryStream ms = new MemoryStream(byteArray);
+            return System.Drawing.Image.FromStream(ms);
         }
 
         /// <summary>
@@ -837,11 +834,11 @@ namespace TrueBOE
                         // Note: Also attribute value may describe two mapping ids that both have activities mapped to them
                         string topMappingItemId = rows.First()[NameDefinition.MappingItemID].ToString();
                         DataRow mappingIdRow = _reportDataSource.ResourceMappingDataTable.AsEnumerable().FirstOrDefault(r => r.Field<string>(NameDefinition.MappingItemID).ToString() == topMappingItemId);
-                        // A missing mapping row stops the whole attribute loop, not just this
-                        // value, so the attribute values after it are also left out of the report.
+                        // A missing mapping row skips only this attribute value; the attribute
+                        // values after it are still written.
                         if (mappingIdRow == null)
                         {
-                            break;
+                            continue;
                         }
                         string mappingIdName = mappingIdRow[NameDefinition.MappingItemName].ToString();
 
@@ -1966,8 +1963,8 @@ namespace TrueBOE
             string costObjectName = _reportConfiguration.GetCostObjectColName();
             string activityName = _reportConfiguration.GetActivityColName();
             string costColName = _reportConfiguration.GetCostColName();
-            double totalCost = activitiesForThisSection.AsEnumerable().Sum(row => row.Field<double>(costColName));
-            double sectionTotal = sectionDataTable.AsEnumerable().Sum(row => row.Field<double>(costColName));
+            double totalCost = activitiesForThisSection.AsEnumerable().Sum(row => row.Field<double?>(costColName)) ?? 0;
+            double sectionTotal = sectionDataTable.AsEnumerable().Sum(row => row.Field<double?>(costColName)) ?? 0;
 
             DataRow row2 = activities.NewRow();
             row2[NameDefinition.ActivityID] = row1[NameDefinition.ActivityID].ToString();

@@ -113,11 +113,18 @@ namespace TrueBOE.Views
         {
             // Other open projects are dropped before the configuration is rebuilt so the engine
             // holds just the chosen project.
-            _dataEngine.CloseAllProjectsButThisOne(_projectId);
+            // With no newly chosen project, the current data source and its project stay as they are.
+            if (_projectId != string.Empty)
+            {
+                _dataEngine.CloseAllProjectsButThisOne(_projectId);
+            }
 
-            // User configuration and the old mapping list are cleared first; anything kept here
-            // would belong to the previous data source.
-            _reportConfiguration.UserConfiguration.Clear();
+            // User configuration (when a new project was chosen) and the old mapping list are
+            // cleared first; anything kept here would belong to the previous data source.
+            if (_projectId != string.Empty)
+            {
+                _reportConfiguration.UserConfiguration.Clear();
+            }
             _reportConfiguration.MappingNames.Clear();
             _reportConfiguration.SelectMappingName = string.Empty;
             _reportConfiguration.DataSource = DataSourceControl.Text;

@@ -371,9 +371,9 @@ namespace TrueBOE.Views
                 return;
             }
 
-            // The old selections are cleared before the sheet is read. If a later row throws, the
-            // mapping is left holding only the rows already read.
-            cerUserSelections.CERSelectionForCostObjectTypes.Clear();
+            // The sheet is read into a separate list first. The old selections are replaced only
+            // after every row has been read.
+            List<CERSelectionForCostObjectType> newSelections = new List<CERSelectionForCostObjectType>();
             this.wbViewGlobalSettings.GetLock();
 
             try
@@ -424,7 +424,13 @@ namespace TrueBOE.Views
 					cerSelectionForCostObjectType.YAxisItemGroupShortName = selectFullNameDataRow[NameDefinition.ItemGroupShortName].ToString();
 					cerSelectionForCostObjectType.YAxisItemShortName = selectFullNameDataRow[NameDefinition.ItemShortName].ToString();
 
-					cerUserSelections.CERSelectionForCostObjectTypes.Add(cerSelectionForCostObjectType);
+					newSelections.Add(cerSelectionForCostObjectType);
+                }
+
+                cerUserSelections.CERSelectionForCostObjectTypes.Clear();
+                foreach (CERSelectionForCostObjectType newSelection in newSelections)
+                {
+                    cerUserSelections.CERSelectionForCostObjectTypes.Add(newSelection);
                 }
 
 				// Update Item Mapping with User Selection.

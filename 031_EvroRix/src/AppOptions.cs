@@ -1445,10 +1445,10 @@ namespace EvroRix
             string name = form.Name;
             if (name == "MainForm")
             {
-                m_formSizeAndPositionDict[FormSizeAndPositionEnum.MainFormCurrent].Position = form.Location;
-                // For a maximized or minimized form, RestoreBounds gives the normal-state size, so
-                // reopening does not restore to the maximized size. Location is stored as-is in
-                // every state.
+                m_formSizeAndPositionDict[FormSizeAndPositionEnum.MainFormCurrent].Position = isNormal ? form.Location : form.RestoreBounds.Location;
+                // For a maximized or minimized form, RestoreBounds gives the normal-state size and
+                // location, so reopening does not restore to the maximized size or an off-screen
+                // minimized location.
                 m_formSizeAndPositionDict[FormSizeAndPositionEnum.MainFormCurrent].Size = isNormal ? form.Size : form.RestoreBounds.Size;
             }
             else if (name == "OptionsForm")

@@ -28,10 +28,10 @@ namespace EvroRix
         private Guid m_projectId = Guid.Empty;
 
         /// <summary>
-        /// Setting the project triggers a load, but Initialize returns early once factors are
-        /// cached, so a later project change keeps the earlier project's factors.
+        /// Setting the project triggers a load. Changing to a different project discards the
+        /// cached factors, so the new project's factors are loaded.
         /// </summary>
-        public Guid ProjectId { get { return m_projectId; } set { m_projectId = value; Initialize(); } }
+        public Guid ProjectId { get { return m_projectId; } set { if (value != m_projectId) m_cvFactorDict.Clear(); m_projectId = value; Initialize(); } }
 
         public CVFactors(TPDotNetDll.Database.Connections connections)
         {

@@ -205,7 +205,12 @@ namespace EvroRix
                 (ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
                 )
             {
-                DialogResult = base.ShowDialog();
+                m_dr = System.Windows.Forms.DialogResult.None;
+                System.Windows.Forms.DialogResult baseResult = base.ShowDialog();
+                if (m_dr == System.Windows.Forms.DialogResult.None)
+                {
+                    DialogResult = baseResult;
+                }
             }
         }
 
@@ -391,8 +396,8 @@ namespace EvroRix
                 }
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
                 // The iteration count is parsed from the box rather than taken from the stored
-                // content, so both must agree. The key filter allows a '.', and Int32.Parse throws
-                // on text such as "30.5".
+                // content, so both must agree. ValidateFormData keeps Run disabled until the text
+                // parses.
                 int iterations = Int32.Parse(textBoxIterations.Text);
                 DateTime startDate = DateTime.Now;
                 if (ApplicationSpace.Workspace.Calibrations.StartDate != "")
@@ -524,9 +529,8 @@ namespace EvroRix
                 if (colIndex == -1)
                 {
                     ApplicationSpace.Workspace.Project.MangledColumnNameColInfos.Add(name.ToLower(), ci);
-                    // The long-name map gets a null value for the new key. Anything reading this
-                    // map must allow null entries.
-                    ApplicationSpace.Workspace.Project.InputLongNameLowerCaseColInfos.Add(name.ToLower(), null);
+                    // The long-name map gets a copy of the column info for the new key.
+                    ApplicationSpace.Workspace.Project.InputLongNameLowerCaseColInfos.Add(name.ToLower(), ci.Copy());
 
                     foreach (KeyValuePair<string, double> kvp in dck)
                     {
@@ -642,13 +646,17 @@ namespace EvroRix
             {
                 return false;
             }
-            // IsNullOrWhiteSpace already covers the empty case. Numeric parsing happens later, so
-            // text that passes here can still fail to parse on Run.
+            // IsNullOrWhiteSpace already covers the empty case. Both values must also parse as
+            // numbers before Run is enabled.
             if (String.IsNullOrEmpty(textBoxTolerance.Text) || String.IsNullOrWhiteSpace(textBoxTolerance.Text))
             {
                 return false;
             }
             if (String.IsNullOrEmpty(textBoxIterations.Text) || String.IsNullOrWhiteSpace(textBoxIterations.Text))
+            {
+                return false;
+            }
+            if (!Double.TryParse(textBoxTolerance.Text, out _) || !Int32.TryParse(textBoxIterations.Text, out _))
             {
                 return false;
             }

@@ -206,7 +206,10 @@ namespace EvroRix
 		{
 			m_columnMap.Clear();
 			m_rowMap.Clear();
+			Control[] oldControls = m_tablePanel.Controls.Cast<Control>().ToArray();
 			m_tablePanel.Controls.Clear();
+			foreach (Control oldControl in oldControls)
+				oldControl.Dispose();
 			m_tablePanel.ColumnStyles.Clear();
 			m_tablePanel.RowStyles.Clear();
 			m_tablePanel.Visible = false;

@@ -38,12 +38,15 @@ namespace EvroRix
         }
 
         /// <summary>
-        /// Closing is cancelled and the form hidden, so the same instance can be shown again.
+        /// A user close is cancelled and the form hidden, so the same instance can be shown again.
         /// </summary>
         private void CheckForUpdatesForm_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
         {
-            this.Hide();
-            e.Cancel = true;
+            if (e.CloseReason == System.Windows.Forms.CloseReason.UserClosing)
+            {
+                this.Hide();
+                e.Cancel = true;
+            }
         }
 
         protected override void Dispose(bool disposing)

@@ -37,6 +37,7 @@ namespace EvroRix
             MemoryStream stream = new MemoryStream();
             XmlWriterSettings settings = new XmlWriterSettings();
             settings.Indent = true;
+            settings.ConformanceLevel = ConformanceLevel.Fragment;
             using (XmlWriter writer = XmlWriter.Create(stream, settings))
                 writer.WriteString(s);
             return stream;
@@ -79,13 +80,17 @@ namespace EvroRix
                 xmlStr = System.Text.Encoding.UTF8.GetString(ms.ToArray());
             }
 
-            // Builds a length header. Under 255 characters the header is one byte holding the
-            // length, so 200 characters gives 0xC8. Longer strings get a marker followed by a
+            // Builds a length header. Under 255 characters the header is the marker 0xFF 0xFE 0xFF
+            // and one byte holding the length, so 200 characters gives 0xFF 0xFE 0xFF 0xC8 and the
+            // header stays an even number of bytes. Longer strings get a marker followed by a
             // 2-byte or 4-byte little-endian length. The length counts characters, not bytes.
             List<byte> bytes = new List<byte>();
             // The limit of 255 keeps 0xFF free to open the longer markers.
             if (xmlStr.Length < 255)
             {
+                bytes.Add(0xFF);
+                bytes.Add(0xFE);
+                bytes.Add(0xFF);
                 bytes.Add((byte)xmlStr.Length);
             }
             else if (xmlStr.Length < 65534)

@@ -89,9 +89,13 @@ namespace EvroRix
 			// read.
 			if (ApplicationSpace.Workspace.DataTypes.IsCurrency(m_dataType))
 			{
-				// Convert.ToInt32 throws on empty or non-numeric text; no fallback covers that
-				// case.
-				Country c = ApplicationSpace.Workspace.Countries.GetCountry(Convert.ToInt32(m_country));
+				// Empty or non-numeric text is treated the same as an unknown country id.
+				Country c = null;
+				int countryId;
+				if (int.TryParse(m_country, out countryId))
+				{
+					c = ApplicationSpace.Workspace.Countries.GetCountry(countryId);
+				}
 				if (c == null)
 				{
 					// An unknown country id falls back to the project's default country.

@@ -207,11 +207,11 @@ namespace EvroRix
 
                     // Several inputs may share a DisplayName across definitions, so each name maps
                     // to a growing list of ids.
-                    if (_coInputDefDisplayNameToIdsDict.ContainsKey(coInputDef.DisplayName))
+                    if (coInputDef.DisplayName != null && _coInputDefDisplayNameToIdsDict.ContainsKey(coInputDef.DisplayName))
                     {
                         _coInputDefDisplayNameToIdsDict[coInputDef.DisplayName].Add(coInputDef.CostObjectInputDefinitionId);
                     }
-                    else
+                    else if (coInputDef.DisplayName != null)
                     {
                         List<string> coInputList = new List<string>();
                         coInputList.Add(coInputDef.CostObjectInputDefinitionId);

@@ -97,9 +97,9 @@ namespace EvroRix
                     dataValuesString.Add(value.ToString("R", CultureInfo.InvariantCulture));
                 }
                 double valueAsDouble = 0;
-                // The total is parsed with the current culture here. If it fails, only the
+                // The total is parsed with the invariant culture here. If it fails, only the
                 // algorithm name is returned.
-                if (Double.TryParse(m_total, NumberStyles.Any, CultureInfo.CurrentCulture, out valueAsDouble))
+                if (Double.TryParse(m_total, NumberStyles.Any, CultureInfo.InvariantCulture, out valueAsDouble))
                 {
                     valueString += ";" + valueAsDouble.ToString("R", CultureInfo.InvariantCulture) + ";";
                     valueString += string.Join(";", dataValuesString.ToArray());
@@ -188,8 +188,9 @@ namespace EvroRix
 			// is adjusted to it.
 			if (ApplicationSpace.Workspace.DataTypes.IsCurrency(m_dataType))
 			{
-				// Convert.ToInt32 throws on empty or non-numeric country text.
-				Country c = ApplicationSpace.Workspace.Countries.GetCountry(Convert.ToInt32(m_country));
+				// Empty or non-numeric country text is treated as an unknown country id.
+				int countryId;
+				Country c = int.TryParse(m_country, NumberStyles.Integer, CultureInfo.InvariantCulture, out countryId) ? ApplicationSpace.Workspace.Countries.GetCountry(countryId) : null;
 				if (c == null)
 				{
 					// An unknown country id falls back to the project's default country.

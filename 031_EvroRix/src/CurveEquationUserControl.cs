@@ -311,7 +311,8 @@ namespace EvroRix
                 m_trendline.TrendLineType = trendlineType;
 
                 string independentVariaableForm = "[" + m_independentVariableName + "]";
-                dgvRow.Cells["Equation"].Value = GenerateEquationForm(independentVariaableForm);
+                if (m_trendline.IsValid())
+                    dgvRow.Cells["Equation"].Value = GenerateEquationForm(independentVariaableForm);
             }
         }
 

@@ -57,6 +57,10 @@ namespace EvroRix
         {
           curveEquationInCurveFinder.Visible = false;
         }
+        else
+        {
+          curveEquationInCurveFinder.Visible = true;
+        }
       }
     }
 

@@ -170,10 +170,12 @@ namespace EvroRix
                     var tupleKey = new Tuple<string, string>(dataItemSelection.DataItemDefinitionId, dataItemSelection.ShortName);
                     _dataItemDefinitionIdSelectioinShortNameToDataItemSelectionDict.Add(tupleKey, dataItemSelection);
 
-                    // A row with no SelectionListId is keyed with an empty list id, so two such
-                    // rows with the same short name collide here.
-                    var tupleKey2 = new Tuple<string, string>(dataItemSelection.SelectionListId, dataItemSelection.ShortName);
-                    _selectionListIdSelectionShortNameToDataItemSelectionDict.Add(tupleKey2, dataItemSelection);
+                    // A row with no SelectionListId is not indexed by selection list.
+                    if (!string.IsNullOrEmpty(dataItemSelection.SelectionListId))
+                    {
+                        var tupleKey2 = new Tuple<string, string>(dataItemSelection.SelectionListId, dataItemSelection.ShortName);
+                        _selectionListIdSelectionShortNameToDataItemSelectionDict.Add(tupleKey2, dataItemSelection);
+                    }
 
                     if (_dataItemDefinitionIdToSelectionIdsDict.ContainsKey(dataItemSelection.DataItemDefinitionId))
                     {

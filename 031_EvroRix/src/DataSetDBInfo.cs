@@ -70,9 +70,13 @@ namespace EvroRix
             // If there is no '=' or nothing follows it, FullPath keeps its previous value.
             if (ixEquals >= 0 && _connectionString.Length > ixEquals + 1)
             {
-                // Everything after the first '=' is taken and trimmed, so "Data
-                // Source=C:\tfdata\a.db" gives "C:\tfdata\a.db".
-                FullPath = _connectionString.Substring(ixEquals + 1).Trim();
+                // Everything after the first '=' up to the next ';' is taken and trimmed, so "Data
+                // Source=C:\tfdata\a.db;" gives "C:\tfdata\a.db".
+                string value = _connectionString.Substring(ixEquals + 1);
+                int ixSemi = value.IndexOf(';');
+                if (ixSemi >= 0)
+                    value = value.Substring(0, ixSemi);
+                FullPath = value.Trim();
             }
         }
     }

@@ -228,11 +228,10 @@ namespace EvroRix
                             {
                                 findingContent.RSquare = Convert.ToDouble(iDR["RSquare"]);
                             }
-                            // StandardDev is read into StdEOrStdD, but saving writes StdEOrStdD to
-                            // StandardError.
-                            if (iDR["StandardDev"] != DBNull.Value && iDR["StandardDev"] != null)
+                            // StdEOrStdD is read from StandardError, the column saving writes it to.
+                            if (iDR["StandardError"] != DBNull.Value && iDR["StandardError"] != null)
                             {
-                                findingContent.StdEOrStdD = Convert.ToDouble(iDR["StandardDev"]);
+                                findingContent.StdEOrStdD = Convert.ToDouble(iDR["StandardError"]);
                             }
 
                             if (iDR["Optimistic"] != DBNull.Value && iDR["Optimistic"] != null)

@@ -44,7 +44,12 @@ namespace EvroRix
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix &&
                 ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
-                DialogResult = base.ShowDialog();
+                m_dr = DialogResult.None;
+                DialogResult result = base.ShowDialog();
+                if (m_dr == DialogResult.None)
+                {
+                    DialogResult = result;
+                }
             }
         }
 

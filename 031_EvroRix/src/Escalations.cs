@@ -195,8 +195,9 @@ namespace EvroRix
 				DataTable dt = Recordset.ReadDataTable(m_connections.Connection, query);
 				FillDictionary(dt);
 			}
-			catch
+			catch (Exception ex)
 			{
+				Log.Error(ex, "Failed to load escalations");
 				m_escaltionDict.Clear();
 				m_projectId = Guid.Empty;
 			}
@@ -232,6 +233,8 @@ namespace EvroRix
 						escalation.FiscalStart = Convert.ToInt16(row[colName]);
 					else if (colName == "Source")
 						escalation.Source = Convert.ToString(row[colName]);
+					else if (colName == "ProjectId")
+					{ }
 					else
 					{
 						double rate = Convert.ToDouble(row[colName]);

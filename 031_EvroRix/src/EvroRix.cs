@@ -200,12 +200,6 @@ namespace EvroRix
           }
         }
 
-        // in case of one or more search strings set, we need to add "AND" keyword
-        if ((queryString.Length > 0) && (m_filterConditions.Conditions.Count > 0))
-        {
-          queryString += " AND ";
-        }
-
         List<string> filterConditionList = new List<string>();
         foreach (KeyValuePair<GlobalDefinitions.ParentItem, GlobalDefinitions.ChildItem> item in m_filterConditions.Conditions)
         {
@@ -321,6 +315,12 @@ namespace EvroRix
                 break;
               }
           }
+        }
+
+        // in case of one or more search strings set, we need to add "AND" keyword
+        if ((queryString.Length > 0) && (filterConditionList.Count > 0))
+        {
+          queryString += " AND ";
         }
 
         if (filterConditionList.Count > 0)

@@ -73,6 +73,7 @@ namespace EvroRix
 			{
 				m_exchangeRateDict.Clear();
 				m_projectId = Guid.Empty;
+				throw;
 			}
 		}
 

@@ -107,7 +107,7 @@ namespace EvroRix.Forms
 
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
-                DialogResult = base.ShowDialog();
+                m_dr = base.ShowDialog();
             }
         }
 
@@ -265,6 +265,7 @@ namespace EvroRix.Forms
                 // This assignment goes through the private setter and raises
                 // OnSaveFindingFormButtonClicked after the finding has been updated.
                 DialogResult = DialogResult.OK;
+                base.DialogResult = DialogResult.OK;
             }
 
             // Uses the same condition as ShowDialog, so Close is called only when the dialog could

@@ -265,7 +265,8 @@ namespace EvroRix
                             priorityText += "''" + priority + "'',";
                     }
                     // Drops the trailing comma added after the last name.
-                    priorityText = priorityText.Substring(0, priorityText.Length - 1);
+                    if (priorityText.Length > 0)
+                        priorityText = priorityText.Substring(0, priorityText.Length - 1);
                     return priorityText;
                 }
             }
@@ -308,9 +309,10 @@ namespace EvroRix
             public FilterConditions Copy()
             {
                 // The new instance starts from SetDefault. Its default priorities are cleared
-                // below before copying, and TypeGrouping is not copied, so it stays true.
+                // below before copying, and TypeGrouping is copied from this instance.
                 FilterConditions newConditions = new FilterConditions();
                 newConditions.HideEmptyColumn = this.m_hideEmptyColumns;
+                newConditions.m_typeGrouping = this.m_typeGrouping;
                 newConditions.SearchStringList.Clear();
                 newConditions.SearchStringList.AddRange(this.m_searchStringList);
                 newConditions.PropertiesFromDataGrid = this.m_propertiesFromDataGrid;
@@ -698,17 +700,17 @@ namespace EvroRix
                     IntrinsicTypeEnum type = ApplicationSpace.Workspace.DataTypes.ValueTypeToIntrinsicTypeDict[newParentItem.ValueType];
                     if (type == IntrinsicTypeEnum.String)
                         newChildItem.NameList.Add(condition["value"].ToString());
-                    else if (type == IntrinsicTypeEnum.Double)
+                    else if ((type == IntrinsicTypeEnum.Double || type == IntrinsicTypeEnum.Long) && condition["value"].Type != JTokenType.Null)
                     {
                         // An operator containing ">" sets the lower bound and one containing "<"
                         // sets the upper bound. Because ">" is tested first, ">=" and ">" both map
-                        // to Min. Long columns set no bound here.
+                        // to Min.
                         if (condition["operator"].ToString().Contains(">"))
                             newChildItem.Min = Convert.ToDouble(condition["value"]);
                         else if (condition["operator"].ToString().Contains("<"))
                             newChildItem.Max = Convert.ToDouble(condition["value"]);
                     }
-                    else if (type == IntrinsicTypeEnum.Date)
+                    else if (type == IntrinsicTypeEnum.Date && condition["value"].Type != JTokenType.Null)
                     {
                         if (condition["operator"].ToString().Contains(">"))
                             newChildItem.StartDate = Convert.ToDateTime(condition["value"]);

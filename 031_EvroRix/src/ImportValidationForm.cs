@@ -927,7 +927,8 @@ namespace EvroRix
                     {
                         destColumnExists = true;
                     }
-                    else if (ApplicationSpace.Workspace.Project.TempAttributeLongNameLowerCaseColInfos.ContainsKey(destColumnNameLower))
+                    else if (destColInfo.UnitConversion.Kind == Kind.Attribute &&
+                        ApplicationSpace.Workspace.Project.TempAttributeLongNameLowerCaseColInfos.ContainsKey(destColumnNameLower))
                     {
                         destColumnExists = true;
                     }
@@ -1615,6 +1616,10 @@ namespace EvroRix
         /// </summary>
         private void UpdateDataGridColumn(int columnIndex, string propertyName)
         {
+            if (!ApplicationSpace.Workspace.Project.TempNormalizeDict.ContainsKey(propertyName.ToLower()))
+            {
+                return;
+            }
             foreach (KeyValuePair<Guid, UnitConversion> pair in ApplicationSpace.Workspace.Project.TempNormalizeDict[propertyName.ToLower()])
             {
                 var id = pair.Key.ToString();
@@ -2582,7 +2587,9 @@ namespace EvroRix
 
                 if (oldSymbol != newSymbol)
                 {
-                    string newUnit = newSymbol + "/" + GlobalDefinitions.GetDenominator(columnInfo.UnitConversion.Unit);
+                    string newUnit = ApplicationSpace.Workspace.DataTypes.IsRate(columnInfo.UnitConversion.ValueTypeShortName)
+                        ? newSymbol + "/" + GlobalDefinitions.GetDenominator(columnInfo.UnitConversion.Unit)
+                        : newSymbol;
                     cell.Value = cell.Text.Replace(columnInfo.UnitConversion.Unit, newUnit);
                     if (m_e != null)
                     {

@@ -105,10 +105,10 @@ namespace EvroRix
                     dataValuesString.Add(value.ToString("R", CultureInfo.InvariantCulture));
                 }
                 double valueAsDouble = 0;
-                // Unlike the branch above, the total is parsed with the current culture. If it
+                // As in the branch above, the total is parsed with the invariant culture. If it
                 // does not parse, only the algorithm or scale name is returned, with no total and
                 // no period values.
-                if (Double.TryParse(m_total, NumberStyles.Any, CultureInfo.CurrentCulture, out valueAsDouble))
+                if (Double.TryParse(m_total, NumberStyles.Any, CultureInfo.InvariantCulture, out valueAsDouble))
                 {
                     valueString += ";" + valueAsDouble.ToString("R", CultureInfo.InvariantCulture) + ";";
                     valueString += string.Join(";", dataValuesString.ToArray());

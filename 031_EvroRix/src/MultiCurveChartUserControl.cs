@@ -161,7 +161,10 @@ namespace EvroRix
             } //foreach
             // Rebinding through the property also recalculates the dependent value.
             IndependentVariableDataTable = m_independentVariableDataTable;
-            UpdateDependentVariableValue();
+            if (ValidateInputs())
+            {
+                UpdateDependentVariableValue();
+            }
         }
 
         public void ClearIndpendentVariableValueColumns()

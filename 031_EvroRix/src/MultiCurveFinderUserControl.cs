@@ -600,6 +600,7 @@ namespace EvroRix
                     ApplicationSpace.Workspace.MultiCurveFitEngine.MLRA = null;
                     multiCurveChartInMultiCurveFinder.ClearControls();
                     ApplicationSpace.Workspace.ColumnCheckedStateInFindersDict[columnName].CheckedInMultiCurveFinder = false;
+                    e.NewValue = CheckState.Unchecked;
                     ShowHideControls();
                     return;
                 }

@@ -987,7 +987,7 @@ namespace EvroRix
             chartArea1.Name = "ChartArea1";
             this.histogramChart.ChartAreas.Add(chartArea1);
             this.histogramChart.Dock = DockStyle.Fill;
-            this.histogramChart.Enabled = false;
+            this.histogramChart.Enabled = true;
             legend1.Name = "Legend1";
             this.histogramChart.Legends.Add(legend1);
             this.histogramChart.Location = new System.Drawing.Point(0, 0);

@@ -174,6 +174,7 @@ namespace EvroRix
                             this.treeView1.Items.Add(childTreeViewItem);
                             childTreeViewItem = null;
                         }
+                        newItem = true;
                         this.treeView1.Items.Add(keywordTreeViewItem);
                     }
                 }
@@ -404,8 +405,8 @@ namespace EvroRix
         }
 
         /// <summary>
-        /// Matches condition names against top-level headers exactly, comparing header text as
-        /// displayed. Matches are collected first and removed after, since removing while
+        /// Matches condition names against top-level headers exactly, comparing header text
+        /// without any " (count)" suffix. Matches are collected first and removed after, since removing while
         /// enumerating Items would throw.
         /// </summary>
         private void RemoveItems(Dictionary<GlobalDefinitions.ParentItem, GlobalDefinitions.ChildItem> condtions)
@@ -417,7 +418,10 @@ namespace EvroRix
                 string name = kvPair.Key.Name;
                 foreach (TreeViewItem item in treeView1.Items)
                 {
-                    if (item.Header.ToString() == name)
+                    string header = item.Header.ToString();
+                    if (item.Tag != null && item.Tag.ToString() != string.Empty)
+                        header = header.Replace(" (" + item.Tag.ToString() + ")", "");
+                    if (header == name)
                     {
                         removedList.Add(item);
                     }

@@ -155,7 +155,7 @@ namespace EvroRix {
             ApplicationSpace.AddTextPropertyForm.kryptonCheckedListAddMore.Items.AddRange(m_filteredCategory.ToArray());
 
             // check previous filters
-            if (GetTextItemList(filterConditions.SelectedCategory).Count > 0) {
+            if (GetTextItemList(filterConditions.SelectedCategory)?.Count > 0) {
                 foreach (DictionaryEntry entry in m_filteredCategoryMap) {
                     if (filterConditions.CategoryValues.Contains("''" + entry.Value.ToString() + "''")) {
                         string checkedString = entry.Key.ToString();

@@ -300,9 +300,8 @@ namespace EvroRix
         {
             try
             {
-                // Needs a selected data type; with none the cast yields null and reading ShortName
-                // throws.
-                ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.ValueTypeShortName = ((DataType)kryptonComboBoxDataType.SelectedItem).ShortName;
+                // With no selected data type, the column's stored short name is kept.
+                ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.ValueTypeShortName = kryptonComboBoxDataType.SelectedItem != null ? ((DataType)kryptonComboBoxDataType.SelectedItem).ShortName : ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.ValueTypeShortName;
                 ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.Unit = GetDstnUnitString();
                 if (ApplicationSpace.Workspace.DataTypes.IsCurrency(ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.ValueTypeShortName))
                 {
@@ -325,7 +324,7 @@ namespace EvroRix
                 }
 
                 ApplicationSpace.Workspace.Project.ApplyConversion = kryptonCheckBoxApply.Checked;
-                ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.Kind = (GlobalDefinitions.Kind)kryptonComboBoxKind.SelectedItem;
+                ApplicationSpace.Workspace.Project.DstnColumnInfo.UnitConversion.Kind = kryptonComboBoxKind.SelectedItem != null ? (GlobalDefinitions.Kind)kryptonComboBoxKind.SelectedItem : ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.Kind;
                 // FromNormalize is true only while the OnClosedForm handlers run, so the tree view
                 // can tell that the call comes from this dialog. An exception from a handler skips
                 // the reset below.
@@ -416,11 +415,10 @@ namespace EvroRix
                 kryptonComboBoxCountry.Enabled = true;
                 kryptonDateTimePickerEBY.Enabled = true;
                 UpdateCountryComboBox();
-                // Falls back to today only when the stored year is DateTime.MinValue, which lies
-                // outside the picker's range; the range test itself always passes because of the
-                // "||".
-                if ((ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear >= kryptonDateTimePickerEBY.MinDate || ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear <= kryptonDateTimePickerEBY.MaxDate)
-                    && ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear == DateTime.MinValue)
+                // Falls back to today when the stored year is DateTime.MinValue or lies outside
+                // the picker's range.
+                if ((ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear < kryptonDateTimePickerEBY.MinDate || ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear > kryptonDateTimePickerEBY.MaxDate)
+                    || ApplicationSpace.Workspace.Project.SrcColumnInfo.UnitConversion.EconomicBaseYear == DateTime.MinValue)
                 {
                     kryptonDateTimePickerEBY.Value = DateTime.Now;
                 }

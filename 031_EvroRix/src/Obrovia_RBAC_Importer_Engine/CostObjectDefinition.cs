@@ -25,11 +25,17 @@ namespace Obrovia_RBAC_Importer_Engine
                         // Clone the COM instance, so that we know the instance 
                         // won't be changed unnecessarily by user code outside this
                         // scope.
-                        this.costObjectDefinition = (global::TruePlanningApi_16_4.CostObjectDefinition)
-                            Marshal.CreateWrapperOfType(
-                                Marshal.GetComInterfaceForObject(costObjectDefinition,
-                                    typeof(global::TruePlanningApi_16_4.CostObjectDefinition)),
-                                typeof(global::TruePlanningApi_16_4.CostObjectDefinition));
+                        IntPtr unknown = Marshal.GetComInterfaceForObject(costObjectDefinition.Interface,
+                            typeof(global::TruePlanningApi_16_4.CostObjectDefinition));
+                        try
+                        {
+                            this.costObjectDefinition = (global::TruePlanningApi_16_4.CostObjectDefinition)
+                                Marshal.GetUniqueObjectForIUnknown(unknown);
+                        }
+                        finally
+                        {
+                            Marshal.Release(unknown);
+                        }
                     }
 
                     // This constructor is used by the other classes

@@ -26,11 +26,17 @@ namespace Obrovia_RBAC_Importer_Engine
                         {
                             // A new runtime callable wrapper is built for the COM interface, so
                             // this instance holds its own wrapper rather than the caller's.
-                            this.costObjectDefinitions = (global::TruePlanningApi_16_4.CostObjectDefinitions)
-                                Marshal.CreateWrapperOfType(
-                                Marshal.GetComInterfaceForObject(costObjectDefinitions,
-                                     typeof(global::TruePlanningApi_16_4.CostObjectDefinitions)),
+                            var pointer = Marshal.GetComInterfaceForObject(costObjectDefinitions,
                                      typeof(global::TruePlanningApi_16_4.CostObjectDefinitions));
+                            try
+                            {
+                                this.costObjectDefinitions = (global::TruePlanningApi_16_4.CostObjectDefinitions)
+                                    Marshal.GetUniqueObjectForIUnknown(pointer);
+                            }
+                            finally
+                            {
+                                Marshal.Release(pointer);
+                            }
                         }
                         else
                         {

@@ -136,7 +136,7 @@ namespace EvroRix
             var filterParts = new System.Collections.Generic.List<string>();
             for (int k = m_sourceColumnNames.Count(), i = 0; i < k; i++)
             {
-                filterParts.Add($"[{m_sourceColumnNames[i]}] is not null");
+                filterParts.Add($"[{GlobalDefinitions.EscapeSpecialCharacters(m_sourceColumnNames[i])}] is not null");
             }
             
             if (filterParts.Count > 0)
@@ -147,7 +147,7 @@ namespace EvroRix
             if (filterExpression.Length > 0)
             {
                 var src = m_srcDataTable.Select(filterExpression);
-                if (src != null)
+                if (src != null && src.Length > 0)
                 {
                     // The out parameter overwrites m_sourceColumnNames with the names ToMatrix
                     // reports.

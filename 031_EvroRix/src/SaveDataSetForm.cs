@@ -410,29 +410,34 @@ namespace EvroRix
             if (System.IO.File.Exists(dataSetFilePath))
             {
                 ApplicationSpace.Workspace.DatabaseEngine.ConnectDatabase(_curDataSetDBInfo.DataSetId, _curDataSetDBInfo.ConnectionString);
-                DataTable dataSetInfo = ApplicationSpace.Workspace.DatabaseEngine.GetTableData(_curDataSetDBInfo.DataSetId, "DataSetInfo", "Select * FROM DataSetInfo", null, int.MinValue);
-                if (dataSetInfo != null)
+                try
                 {
-                    // DataSetInfo is treated as a single-row table; zero or several rows throw
-                    // here, and the exception is not caught in this form.
-                    if (dataSetInfo.Rows.Count != 1)
+                    DataTable dataSetInfo = ApplicationSpace.Workspace.DatabaseEngine.GetTableData(_curDataSetDBInfo.DataSetId, "DataSetInfo", "Select * FROM DataSetInfo", null, int.MinValue);
+                    if (dataSetInfo != null)
                     {
-                        throw new Exception(string.Format("Invalid DataSetInfo table with {0} rows. It should have only 1 row.",
-                            dataSetInfo.Rows.Count));
+                        // DataSetInfo is treated as a single-row table; zero or several rows throw
+                        // here, and the exception is not caught in this form.
+                        if (dataSetInfo.Rows.Count != 1)
+                        {
+                            throw new Exception(string.Format("Invalid DataSetInfo table with {0} rows. It should have only 1 row.",
+                                dataSetInfo.Rows.Count));
+                        }
+                        _curDataSetDBInfo.Description = dataSetInfo.Rows[0]["Description"].ToString();
+                        _curDataSetDBInfo.Tags = dataSetInfo.Rows[0]["Tags"].ToString();
+                        // The stored time stamp is parsed with the invariant culture, so it must have
+                        // been written in an invariant format to load on machines with other regional
+                        // settings.
+                        _curDataSetDBInfo.TimeStamp = DateTime.Parse(dataSetInfo.Rows[0]["TimeStamp"].ToString(), System.Globalization.CultureInfo.InvariantCulture);
+                        _curDataSetDBInfo.Version = dataSetInfo.Rows[0]["Version"].ToString();
+                        _curDataSetDBInfo.FilterConditions = dataSetInfo.Rows[0]["FilterConditions"].ToString();
                     }
-                    _curDataSetDBInfo.Description = dataSetInfo.Rows[0]["Description"].ToString();
-                    _curDataSetDBInfo.Tags = dataSetInfo.Rows[0]["Tags"].ToString();
-                    // The stored time stamp is parsed with the invariant culture, so it must have
-                    // been written in an invariant format to load on machines with other regional
-                    // settings.
-                    _curDataSetDBInfo.TimeStamp = DateTime.Parse(dataSetInfo.Rows[0]["TimeStamp"].ToString(), System.Globalization.CultureInfo.InvariantCulture);
-                    _curDataSetDBInfo.Version = dataSetInfo.Rows[0]["Version"].ToString();
-                    _curDataSetDBInfo.FilterConditions = dataSetInfo.Rows[0]["FilterConditions"].ToString();
                 }
-
-                // Disconnect is skipped if the read above throws, leaving this data set id
-                // connected.
-                ApplicationSpace.Workspace.DatabaseEngine.DisconnectDatabase(_curDataSetDBInfo.DataSetId);
+                finally
+                {
+                    // Disconnect runs even if the read above throws, so this data set id is not
+                    // left connected.
+                    ApplicationSpace.Workspace.DatabaseEngine.DisconnectDatabase(_curDataSetDBInfo.DataSetId);
+                }
             }
             else
             {

@@ -40,7 +40,12 @@ namespace EvroRix {
             if (ApplicationSpace.Owner == GlobalDefinitions.ApplicationOwner.EvroRix
                 && ApplicationSpace.Workspace.Project.ProjectActionEnum == GlobalDefinitions.ProjectActionEnum.Search)
             {
-                DialogResult = base.ShowDialog();
+                m_dr = System.Windows.Forms.DialogResult.None;
+                System.Windows.Forms.DialogResult dr = base.ShowDialog();
+                if (m_dr == System.Windows.Forms.DialogResult.None)
+                {
+                    DialogResult = dr;
+                }
             }
         }
 

@@ -316,7 +316,7 @@ namespace EvroRix
          }
          set
          {
-            m_errorMessage = "";
+            m_errorMessage = value;
          }
       }
       #endregion

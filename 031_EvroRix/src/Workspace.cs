@@ -493,8 +493,8 @@ namespace EvroRix
                 PostSaveFileOperation();
 
                 // A save that was requested as part of save-and-close finishes by closing the
-                // project.
-                if (ApplicationSpace.EvroRixMessageBox.MessageBoxActionEnum == MessageBoxActionEnum.SaveAndCloseProject)
+                // project once the file has been written.
+                if (ApplicationSpace.EvroRixMessageBox.MessageBoxActionEnum == MessageBoxActionEnum.SaveAndCloseProject && !m_project.IsDirty)
                 {
                     CloseProjectLogic();
                 }
@@ -1482,7 +1482,7 @@ namespace EvroRix
                 {
                     PostSaveFileOperation();
 
-                    if (ApplicationSpace.EvroRixMessageBox.MessageBoxActionEnum == MessageBoxActionEnum.SaveAndCloseProject)
+                    if (ApplicationSpace.EvroRixMessageBox.MessageBoxActionEnum == MessageBoxActionEnum.SaveAndCloseProject && !m_project.IsDirty)
                     {
                         if (ApplicationSpace.ApplicationState == ApplicationState.TransactionalEditExit ||
                             ApplicationSpace.ApplicationState == ApplicationState.TransactionalNewExit ||

@@ -120,7 +120,7 @@ namespace ValvoVex.Engine.SQLite
                         {
                             if (dt.Columns[j].DataType == typeof(Guid))
                             {
-                                command.Parameters[j].Value = row[j].ToString().ToLower();
+                                command.Parameters[j].Value = row[j] == DBNull.Value ? DBNull.Value : (object)row[j].ToString().ToLower();
                             }
                             else
                             {
@@ -150,8 +150,8 @@ namespace ValvoVex.Engine.SQLite
 
             // Check if it's Unc path
             string path = GetFilePath(connectionString);
-            Uri uri = new Uri(path);
-            if (uri.IsUnc)
+            Uri uri;
+            if (Uri.TryCreate(path, UriKind.Absolute, out uri) && uri.IsUnc)
             {
                 path = path.Replace("\\", "/");
                 connectionString = "DataSource = " + path;
@@ -247,6 +247,12 @@ namespace ValvoVex.Engine.SQLite
                 }
             }
 
+            if (topRows > 0)
+            {
+                queryString += " LIMIT @TopRows";
+                sqlParams["@TopRows"] = topRows;
+            }
+
             return _recordSet.ReadDataTable(connection, queryString, sqlParams);
         }
 
@@ -264,7 +270,7 @@ namespace ValvoVex.Engine.SQLite
                 {
                     list.Add(default(T));
                 }
-                else if (columnDataType == typeof(string))
+                else
                 {
                     list.Add((T)Convert.ChangeType(row[columnName], typeof(T)));
                 }
@@ -332,6 +338,11 @@ namespace ValvoVex.Engine.SQLite
             if (!String.IsNullOrEmpty(searchString))
             {
                 queryString += $" WHERE {virtualTableName} MATCH @MatchValue";
+            }
+            if (topRows > 0)
+            {
+                queryString += " LIMIT @TopRows";
+                sqlParams["@TopRows"] = topRows;
             }
             return _recordSet.ReadDataTable(connection, queryString, sqlParams);
         }

@@ -198,14 +198,14 @@ namespace ValvoVex.Model
             DatabaseColumnDefinition ConnectionStringColDef = new DatabaseColumnDefinition("ConnectionString", ConvertDotNetTypeToSQLiteTYPE(typeof(string)), isNotNull: true);
             DatabaseColumnDefinition TimeStampColDef = new DatabaseColumnDefinition("TimeStamp", ConvertDotNetTypeToSQLiteTYPE(typeof(string)));
 
-            // Only the columns added to this list reach the definitions, so the TimeStamp
-            // definition built above is not returned.
+            // Only the columns added to this list reach the definitions.
             tableColDefs.Add(DataSetIdColDef);
             tableColDefs.Add(NameColDef);
             tableColDefs.Add(DescriptionColDef);
             tableColDefs.Add(TagsColDef);
             tableColDefs.Add(DatabaseTypeColDef);
             tableColDefs.Add(ConnectionStringColDef);
+            tableColDefs.Add(TimeStampColDef);
 
             return tableColDefs;
         }

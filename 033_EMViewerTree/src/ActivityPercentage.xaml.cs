@@ -38,7 +38,7 @@ namespace EMViewerTree
 
         /// <summary>
         /// Once UserCanceled is false, text that does not parse as a double keeps the window open.
-        /// Every later close is refused until it parses, because Cancel does not reset the flag.
+        /// The flag is then set back to true, so a later Cancel or title-bar close reports -1.
         /// </summary>
         private void Window_Closing(object sender, System.ComponentModel.CancelEventArgs e)
         {
@@ -48,6 +48,7 @@ namespace EMViewerTree
                 if (!double.TryParse(ActPer_Percentage.Text, out outVal))
                 {
                     e.Cancel = true;
+                    UserCanceled = true;
                 }
                 PercentValue = outVal;
             }

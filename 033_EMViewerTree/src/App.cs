@@ -69,8 +69,8 @@ namespace EMViewerTree
                     // 'commandline' argument was used but the tpmap file location was not given.
                     // Show error and terminate.
                     MessageBox.Show("TrueMapper was launched with the 'commandline' argument but without a *.tpmap file argument");
-                    // Returning here skips Shutdown, so the application keeps running with no
-                    // window open.
+                    // Shut down before returning, since no window will be opened.
+                    this.Shutdown();
                     return;
                 }
 

@@ -1651,6 +1651,24 @@ namespace EMViewerTree
                     ClearWB(TableNameEnum.Wbs_Fiscal_Year, wb);
                 }
 
+                wb = ResultsWin.FindName("WBFiscalYearDevCost") as WorkbookView;
+                if (wb != null)
+                {
+                    ClearWB(TableNameEnum.Wbs_Fiscal_Year_Dev, wb);
+                }
+
+                wb = ResultsWin.FindName("WBFiscalYearProdCost") as WorkbookView;
+                if (wb != null)
+                {
+                    ClearWB(TableNameEnum.Wbs_Fiscal_Year_Prod, wb);
+                }
+
+                wb = ResultsWin.FindName("WBFiscalYearOnSCost") as WorkbookView;
+                if (wb != null)
+                {
+                    ClearWB(TableNameEnum.Wbs_Fiscal_Year_OnS, wb);
+                }
+
                 EditMappingWin.Clear();
             }
 

@@ -614,10 +614,10 @@ namespace EMViewerTree
 
 
 			Dictionary<string, Column> colDict = GetColDict(range.Worksheet.Name);
-			if(colDict != null)
+			if(colDict != null && colDict.ContainsKey(colName))
 			{
-				// The header text is assumed to be a key in the dictionary; a header not present
-				// there throws.
+				// The header text is looked up in the dictionary; a header not present there is
+				// skipped.
 				colDict[colName].Width = range.ColumnWidth;
 			}
 

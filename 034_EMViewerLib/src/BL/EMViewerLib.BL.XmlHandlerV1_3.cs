@@ -590,7 +590,7 @@ namespace EMViewerLib.BL
                     newRes.DefinitionName = curRes.DefinitionName;
                     newRes.Id = curRes.Id.ToString();
                     newRes.EstimatedCost = Convert.ToDecimal(curRes.EstimatedCost);
-                    newRes.StartDate = curRes.StartDate.ToShortDateString();
+                    newRes.StartDate = curRes.StartDate.ToString("d", Global.EngCulture);
 
                     StringBuilder sb = new StringBuilder();
                     bool first = true;
@@ -600,7 +600,7 @@ namespace EMViewerLib.BL
                     {
                         if (first) first = false;
                         else sb.Append(";");
-                        sb.Append(x.ToString());
+                        sb.Append(x.ToString(Global.EngCulture));
                     }
                     newRes.EstimatedCostMonths = sb.ToString();
                     SetTPPbsResourceType(ref newRes, curRes.Type);
@@ -616,7 +616,7 @@ namespace EMViewerLib.BL
                         {
                             if (first) first = false;
                             else sb.Append(";");
-                            sb.Append(x.ToString());
+                            sb.Append(x.ToString(Global.EngCulture));
                         }
                         newRes.LaborRequirementMonths = sb.ToString();
                     }

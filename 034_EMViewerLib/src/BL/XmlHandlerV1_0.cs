@@ -42,7 +42,7 @@ namespace EMViewerLib.BL
         /// <summary>
         /// Builds the WBS tree from the first master-list element. Unlike FillWbsAndPbsNodeFromXml,
         /// it does not check for empty lists: First() throws InvalidOperationException when
-        /// WbsMasterList or PBSCostObjects is empty, even when addAssignments is false.
+        /// WbsMasterList is empty, and an empty PBSCostObjects fails only when addAssignments is true.
         /// </summary>
         private WbsTreeNode InternalFillWbsNodeFromXml(PBSTreeNode pbsNode, string xml, string appPath, out string currencySymbol, bool addAssignments)
         {
@@ -83,7 +83,7 @@ namespace EMViewerLib.BL
             BuildWbsTree(wbsRoot, tpWbsElement);
 
             // Add assignments
-            TPPbsCostObject tpMasterCO = tpWbs.PBSCostObjects.CostObject.First();
+            TPPbsCostObject tpMasterCO = tpWbs.PBSCostObjects.CostObject.FirstOrDefault();
             if (addAssignments == true)
                 AssignAssignmentsFromXml(tpMasterCO, wbsRoot, pbsNode);
 
@@ -338,7 +338,8 @@ namespace EMViewerLib.BL
         /// <summary>
         /// Overwrites fileName with UTF-8 text that includes a byte-order mark. A null tree is
         /// written as an empty array, which FillWbsAndPbsNodeFromXml reads back as a null tree but
-        /// InternalFillWbsNodeFromXml cannot load.
+        /// InternalFillWbsNodeFromXml cannot load for the WBS tree, or for the PBS tree when
+        /// assignments are requested.
         /// </summary>
         public void SaveFullXmlToFile(string projName,
                     Guid projId,

@@ -514,9 +514,8 @@ namespace EMViewerLib.BL
                         newAssEle.WbsElementId = inEle.WbsElementId.ToString();
                         newAssEle.PercentLabor = inEle.PercentLabor;
                         newAssEle.PercentNonLabor = inEle.PercentNonLabor;
-                        // Only CostObject, Global and ActivityInstance can be written. Any other
-                        // assignment type, including ResourceInstance produced on load, throws
-                        // here and stops the save.
+                        // Only CostObject, Global, ActivityInstance and ResourceInstance can be
+                        // written. Any other assignment type throws here and stops the save.
                         SetTPWbsAssignmentElementType(ref newAssEle, inEle.Type);
                         // Hours are kept only for activity-instance assignments that specified
                         // them. Every other case is written as 0, and the loaders treat 0 as "not
@@ -850,7 +849,7 @@ namespace EMViewerLib.BL
         }
 
         /// <summary>
-        /// Maps the domain assignment type to the schema type. Any type other than the three listed
+        /// Maps the domain assignment type to the schema type. Any type other than the four listed
         /// throws.
         /// </summary>
         void SetTPWbsAssignmentElementType(ref LaunchPadUtility.XMLSchemaV1_1.TPWbsAssignmentElement ele, EMViewerLib.Domain.PbsTreeWbsAssignmentElement.PbsTreeWbsAssignmentElementType type)
@@ -865,6 +864,9 @@ namespace EMViewerLib.BL
                     break;
                 case EMViewerLib.Domain.PbsTreeWbsAssignmentElement.PbsTreeWbsAssignmentElementType.ActivityInstance:
                     ele.Type = LaunchPadUtility.XMLSchemaV1_1.TPWbsAssignmentType.Activity;
+                    break;
+                case EMViewerLib.Domain.PbsTreeWbsAssignmentElement.PbsTreeWbsAssignmentElementType.ResourceInstance:
+                    ele.Type = LaunchPadUtility.XMLSchemaV1_1.TPWbsAssignmentType.Resource;
                     break;
                 default:
                     throw new Exception("Wbs Assignment Type not set");

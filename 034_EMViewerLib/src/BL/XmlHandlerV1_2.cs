@@ -46,8 +46,7 @@ namespace EMViewerLib.BL
         /// <summary>
         /// Builds only the WBS tree from the XML and then copies the XML's resource assignments
         /// onto the existing pbsNode tree, matching cost objects by definition name and order. The
-        /// addAssignments flag is passed in but never read, so both public entry points behave the
-        /// same.
+        /// copying is skipped when addAssignments is false.
         /// </summary>
         private WbsTreeNode InternalFillWbsNodeFromXml(PBSTreeNode pbsNode, string xml, string appPath, out string currencySymbol, bool addAssignments)
         {
@@ -88,7 +87,8 @@ namespace EMViewerLib.BL
 
             // Assignments are applied after the WBS tree is complete, because each assignment
             // looks up its WBS element's full name and order in that tree.
-            AssignAssignmentsFromXml(pbsCO, wbsTreeNode, pbsNode);
+            if (addAssignments)
+                AssignAssignmentsFromXml(pbsCO, wbsTreeNode, pbsNode);
 
             currencySymbol = xmlWbsDoc.CurrencySymbol;
             return wbsTreeNode;

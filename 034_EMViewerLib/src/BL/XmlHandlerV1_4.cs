@@ -246,7 +246,7 @@ namespace EMViewerLib.BL
             wbsNode.GetChildren().Clear();
 
             List<TPWbsElement> tpWbsElements
-                = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement);
+                = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement ?? new TPWbsElement[0]);
             List<EMViewerLib.Domain.WbsTreeBase> children = new List<EMViewerLib.Domain.WbsTreeBase>();
             foreach (TPWbsElement ele in tpWbsElements)
             {
@@ -667,21 +667,21 @@ namespace EMViewerLib.BL
                     newRes.Id = res.Id.ToString();
                     newRes.EstimatedCost = Convert.ToDecimal( res.EstimatedCost);
                     
-                    // ToShortDateString formats with the current culture. Reading parses with
-                    // Global.EngCulture.
-                    newRes.StartDate = res.StartDate.ToShortDateString();
+                    // The short date is formatted with Global.EngCulture, which reading also
+                    // parses with.
+                    newRes.StartDate = res.StartDate.ToString("d", Global.EngCulture);
 
                     // Add EstimatedCostMonths;
                     StringBuilder sb = new StringBuilder();
                     bool bFirst = true;
                     // Monthly values are joined with ';' and no trailing separator. For example,
-                    // [100, 250.5] is written as "100;250.5". double.ToString uses the current
-                    // culture.
+                    // [100, 250.5] is written as "100;250.5". Values are formatted with
+                    // Global.EngCulture.
                     foreach(double cost in res.EstimatedCostMonths)
                     {
                         if (bFirst) bFirst = false;
                         else sb.Append(";");
-                        sb.Append(cost.ToString());
+                        sb.Append(cost.ToString(Global.EngCulture));
                     }
                     newRes.EstimatedCostMonths = sb.ToString();
 
@@ -700,7 +700,7 @@ namespace EMViewerLib.BL
                         {
                             if (bFirst) bFirst = false;
                             else sb.Append(";");
-                            sb.Append(lRequire.ToString());
+                            sb.Append(lRequire.ToString(Global.EngCulture));
                         }
                         newRes.LaborRequirementMonths = sb.ToString();
                     }

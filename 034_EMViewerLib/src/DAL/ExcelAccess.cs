@@ -356,6 +356,7 @@ namespace EMViewerLib.DAL
                     break;
                 // Hours keep the default number format.
                 case "Hours":
+                case "":
                     break;
                 case "Cost_Labor":
                     range.Style = "Currency";
@@ -795,6 +796,10 @@ namespace EMViewerLib.DAL
                             range.Value2 = fiscalCol;
                             // store often used resultant
                             finalMapping.Add(dataCol.Caption, lastCol + 1);
+                        }
+                        else
+                        {
+                            finalMapping.Add(dataCol.Caption, colID);
                         }
                     }
 

@@ -72,13 +72,13 @@ namespace EMViewerLib.DAL
 
         /// <summary>
         /// Reads keyName under HKEY_CURRENT_USER and returns "NoVal" when the value is absent; a
-        /// missing key makes Registry.GetValue return null, so ToString throws.
+        /// missing key makes Registry.GetValue return null, which is also returned as "NoVal".
         /// </summary>
         public static string GetRegValueCU(string keyName, string keyId)
         {
             string path = RegBridge_RegCU + keyName;
             object val = Registry.GetValue(path, keyId, RegNoVal);
-            return val.ToString();
+            return val == null ? RegNoVal : val.ToString();
         }
     }
 }

@@ -162,14 +162,13 @@ namespace EMViewerLib.Domain
             if (this.AssignmentElements.Keys.Contains(wbsId))
             {
                 PbsTreeWbsAssignmentElement element = this.AssignmentElements[wbsId];
-                // Hour-specified elements return a fraction (Hours / LaborRequirement). The
-                // percent path returns the stored 0–100 value, so callers get two different
-                // scales. A zero requirement gives 0.
+                // Hour-specified elements return Hours / LaborRequirement on the same 0–100 scale
+                // as the stored percent. A zero requirement gives 0.
                 if(element.HourValueSpecified)
                 {
                     if(this.LaborRequirement > 0.0)
                     {
-                        retVal = element.Hours / this.LaborRequirement;
+                        retVal = element.Hours / this.LaborRequirement * 100.0;
                     }
                 }
                 else
@@ -324,10 +323,9 @@ namespace EMViewerLib.Domain
                             percent = e.Hours / ActLaborHours;
                         }
 
-                        // Here percent is already a fraction (0.2), so dividing by 100 again makes
-                        // LaborPercent 0.002. The percent branch below stores a fraction (0.2) in
-                        // the same field.
-                        toRet.LaborPercent = percent / 100.0;
+                        // Here percent is already a fraction (0.2), so it is stored as is. The
+                        // percent branch below stores a fraction (0.2) in the same field.
+                        toRet.LaborPercent = percent;
                         toRet.LaborCost = percent * this.EstimatedCost;
                         // Hours are set only for ResourceInstance elements. Other hour-specified
                         // types leave Hours at the CostBucket default.

@@ -413,9 +413,9 @@ namespace EMViewerLib.Domain
 				// never leaves the project marked open.
 				projectOpenFlag = true;
 				ProjectDirtyStatusChanged(true);
-				OpenTruePlanning();
 				try
 				{
+					OpenTruePlanning();
 					_tpBridge.OpenProject(td);
 					if (ProjectOpenEvent != null)
 					{
@@ -449,10 +449,9 @@ namespace EMViewerLib.Domain
 
 				projectOpenFlag = true;
 				ProjectDirtyStatusChanged(true);
-				OpenTruePlanningForFile();
-
 				try
 				{
+					OpenTruePlanningForFile();
 					_tpBridge.OpenProjectFromFile(td);
 					if (ProjectOpenEvent != null)
 					{
@@ -1930,6 +1929,8 @@ namespace EMViewerLib.Domain
 				_wbsTreeNode.FillWBSTreeList(ref _wbsTreeList);
 			if(fileToUse != fileName)
 				XmlHandlerFactory.DeleteTempXmlFile(fileToUse);
+
+			RebuildDictionaries();
 		}
 
 		#endregion

@@ -412,7 +412,16 @@ internal partial class Module1
 	internal static unsafe QUAVEVEL_Object* InitObjectFromString(QUAVEVEL_Object* self, ATL.o* value)
 	{
 		// Builds the managed string from a BSTR allocated from the ATL string.
-		string str = new string(AllocSysString((ATL.gh*)value));
+		char* bstr = AllocSysString((ATL.gh*)value);
+		string str;
+		try
+		{
+			str = new string(bstr);
+		}
+		finally
+		{
+			SysFreeString(bstr);
+		}
 		IntPtr handle = (IntPtr)GCHandle.Alloc(str, GCHandleType.Normal);
 		*(long*)self = handle.ToInt64();
 		return self;

@@ -418,8 +418,9 @@ namespace TruePlannerPlugIn
 				XmlNode varNode = varsNode.ChildNodes[i];
 				string userData = attStr(varNode, XML_USER_DATA_ATT);
 				string value = attStr(varNode, XML_VARIABLEVALUE_ATT);
+				string name = attStr(varNode, XML_NAME_ATT);
 
-				LANVEMEXVarInfo lanvemexVarInfo = host.vars.FirstOrDefault(x => x.userData == userData);
+				LANVEMEXVarInfo lanvemexVarInfo = host.vars.FirstOrDefault(x => x.userData == userData && (userData != "" || x.name == name));
 				if (lanvemexVarInfo != null && !String.IsNullOrEmpty(value))
 				{
 					host.setValue(lanvemexVarInfo, value);

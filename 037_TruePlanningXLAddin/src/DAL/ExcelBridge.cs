@@ -150,6 +150,7 @@ namespace TruePlanningXLAddin.DAL
                     if (wks.Visible != Excel.XlSheetVisibility.xlSheetVisible)
                     {
                         saveVis = wks.Visible;
+                        changedVis = true;
                         wks.Visible = Excel.XlSheetVisibility.xlSheetVisible;
                     }
                     
@@ -388,6 +389,7 @@ namespace TruePlanningXLAddin.DAL
                     if (wks.Visible != Excel.XlSheetVisibility.xlSheetVisible)
                     {
                         saveVis = wks.Visible;
+                        changedVis = true;
                         wks.Visible = Excel.XlSheetVisibility.xlSheetVisible;
                     }
 
@@ -460,6 +462,7 @@ namespace TruePlanningXLAddin.DAL
                     if (wks.Visible != Excel.XlSheetVisibility.xlSheetVisible)
                     {
                         saveVis = wks.Visible;
+                        changedVis = true;
                         wks.Visible = Excel.XlSheetVisibility.xlSheetVisible;
                     }
                     //clear the Table below the headers

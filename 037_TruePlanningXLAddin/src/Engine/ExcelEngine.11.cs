@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Linq;
+using System.Globalization;
 using System.Text.RegularExpressions;
 
 using TruePlanningXLBrain;
@@ -34,7 +35,13 @@ namespace TruePlanningXLAddin.Engine
                 Excel.Range topLeft = workSheet.Cells[1, colNum];
                 Excel.Range bottomRight = workSheet.Cells[maxRow, colNum];
                 var area = workSheet.Range[topLeft, bottomRight];
-                object[,] cells = area.Value2;
+                object rawValue = area.Value2;
+                object[,] cells = rawValue as object[,];
+                if (cells == null)
+                {
+                    cells = (object[,])Array.CreateInstance(typeof(object), new[] { 1, 1 }, new[] { 1, 1 });
+                    cells[1, 1] = rawValue;
+                }
                 // convert to a zero based array
                 Array destinationArray = Array.CreateInstance(typeof(object), cells.GetLength(0), cells.GetLength(1));
                 int bytesToCopy = cells.GetLength(0) * cells.GetLength(1);
@@ -384,12 +391,12 @@ namespace TruePlanningXLAddin.Engine
                             {
                                 // A numeric value is written back as a number rather than text, so
                                 // the cell's number format still applies.
-                                newFormula = string.Format("={0}", outValue);
+                                newFormula = string.Format(CultureInfo.InvariantCulture, "={0}", outValue);
                             }
                             else
                             { 
                                 // Nope it isn't a number. 
-                                newFormula = string.Format("=\"{0}\"", cellValue);
+                                newFormula = string.Format("=\"{0}\"", cellValue.Replace("\"", "\"\""));
                             }
 
                             newName = string.Format("{0}_{1}_{2}_TPXL", 
@@ -428,7 +435,10 @@ namespace TruePlanningXLAddin.Engine
                         if (!string.IsNullOrEmpty(newFormula))
                         {
                             // Scrub the value to get rid of "," as is for just util commas added to teh numnber.
-                            newFormula = newFormula.Replace(",", "");
+                            if (!newFormula.StartsWith("=\"", StringComparison.Ordinal))
+                            {
+                                newFormula = newFormula.Replace(",", "");
+                            }
                             xlCell.Formula = newFormula;
                         }
                     }

@@ -213,7 +213,7 @@ namespace TruePlanningXLAddin.Engine
                         if (r1.GetType() == typeof(double))
                         {
                             double d;
-                            if (double.TryParse(r1.ToString(),System.Globalization.NumberStyles.Number,
+                            if (double.TryParse(((double)r1).ToString(System.Globalization.CultureInfo.InvariantCulture),System.Globalization.NumberStyles.Number,
                                 System.Globalization.CultureInfo.InvariantCulture, out d))
                             {
                                 v[r, c] = d;

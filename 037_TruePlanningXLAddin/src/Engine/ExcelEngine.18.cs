@@ -236,7 +236,10 @@ namespace TruePlanningXLAddin.Engine
                         else
                         {
                             // A two-digit suffix such as "(12)" adds 4 characters, so 26 + 4 = 30.
-                            sheetname2 = sheetname2.Substring(0, 26);
+                            if (sheetname2.Length > 26)
+                            {
+                                sheetname2 = sheetname2.Substring(0, 26);
+                            }
                         }
 
                         //append it

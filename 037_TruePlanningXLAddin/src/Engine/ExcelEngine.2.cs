@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using TruePlanningXLBrain;
 using TruePlanningXLDomain;
@@ -81,14 +82,16 @@ namespace TruePlanningXLAddin.Engine
             if (destcolnum.Count > 0)
             {
 
-                // This deletes every sheet column to the right of the column count that remains
-                // after the removal, up to the last used column. It relies on the removed columns
-                // sitting after all the kept ones.
-                Range r3 = sheet.Cells[1, ED_target.ColCnt + 1];
-                Range r4 = sheet.Cells[GetLastRowUsed(sheet), lastColumnUsed];
-                Range delRange = sheet.get_Range(r3, r4);
+                // This deletes each removed column from the sheet, from right to left so the
+                // positions of the columns still to be deleted stay valid.
+                foreach (int delCol in destcolnum.Distinct().OrderByDescending(c => c))
+                {
+                    Range r3 = sheet.Cells[1, delCol + 1];
+                    Range r4 = sheet.Cells[GetLastRowUsed(sheet), delCol + 1];
+                    Range delRange = sheet.get_Range(r3, r4);
 
-                delRange.Columns.Delete(System.Reflection.Missing.Value);
+                    delRange.Columns.Delete(System.Reflection.Missing.Value);
+                }
             }
 
             for (int colNum = 0; colNum < ED_source.ColCnt; colNum++)

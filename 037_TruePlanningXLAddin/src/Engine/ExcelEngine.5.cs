@@ -37,6 +37,7 @@ namespace TruePlanningXLAddin.Engine
                 {
                     xlSheetVisibility = worksheetByType.Visible;
                     worksheetByType.Visible = XlSheetVisibility.xlSheetVisible;
+                    visibilityChanged = true;
                 }
                 int rowCnt = si.EData.RowCnt;
                 int colCnt = si.EData.ColCnt;

@@ -578,7 +578,7 @@ namespace TruePlanningXLBrain
                 minDate = dates.Values.ToList().Min();
                 // Row 2 gets the earliest start date found, which is also the baseline for every
                 // column offset.
-                dates.Add(2, minDate);
+                dates[2] = minDate;
             }
 
             int numberOfColumns = 0;

@@ -201,6 +201,12 @@ namespace TruePlanningXLBrain
 			{
 				calcInputGridMap = new List<Tuple<string, string, int, int>>();
 			}
+			if (EDList.Count() == 0)
+			{
+				LogMsg("FillIndividualCalculstorSheet - no data returned for temporals - stop processing");
+				LogMsg("FillIndividualCalculstorSheet - complete");
+				return;
+			}
 			// For each input column from 5 on, a "Value" mapping is recorded. If any row from 3
 			// down holds units text, that column is also queued for a units column. The offset
 			// shifts later sheet columns right by one for each units column inserted before them.
@@ -348,6 +354,13 @@ namespace TruePlanningXLBrain
 
 			var EDList = eb.myTP.GetCalculatorInputData(TPFileName, calcNameList);
 			var EDListOut = eb.myTP.GetCalculatorOutputData(TPFileName, calcNameList);
+
+			if (EDList.Count() == 0)
+			{
+				LogMsg("FillIndividualCalculatorSheetDetailed- no data returned for temporals - stop processing");
+				LogMsg("FillIndividualCalculatorSheetDetailed- complete");
+				return;
+			}
 
 			EDList.First().AddColumn(4);
 

@@ -226,9 +226,9 @@ namespace TruePlanningXLBrain
                             }
                         }
 
-                        // The length test works because the opening text is exactly two characters
-                        // long, so a separator goes in before every value except the first.
-                        if (myStrDet.Length > 2)
+                        // A separator goes in before every value except the first row's, even
+                        // when that first value is empty.
+                        if (dataRow != currGrouping.Value[0])
                         {
                             myStrDet += "\",\"";
                         }
@@ -346,8 +346,8 @@ namespace TruePlanningXLBrain
                     {
                         // Walks up from the current row to the nearest row that names a
                         // measurement system in column 5; that row decides whether the limits are
-                        // converted. Row 2 itself is never checked.
-                        for (int metricRow = r; metricRow > 2; metricRow--)
+                        // converted. Row 2 is the last row checked.
+                        for (int metricRow = r; metricRow >= 2; metricRow--)
                         {
                             // get measurement system row
                             if (detailData[metricRow, 5] != null && detailData[metricRow, 5].ToString() == "Metric")

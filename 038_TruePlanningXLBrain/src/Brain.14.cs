@@ -411,12 +411,12 @@ namespace TruePlanningXLBrain
             var inputRw = 1;
             var firstUnitCol = 2;
             string wizName = string.Empty;
-            // Scans column 0 from the clicked row down to row 2 and keeps overwriting, so the name
-            // ends up from the lowest non-empty row in that range, not the nearest.
+            // Scans column 0 from the clicked row down to row 2 and stops at the first non-empty
+            // row, so the name comes from the nearest wizard at or above the row.
             for (int i = hdrRw; i >= firstUnitCol; i--)
             {
                 if (vals[i, headerRw] != null && !string.IsNullOrEmpty(vals[i, headerRw].ToString()))
-                { wizName = vals[i, headerRw].ToString(); }
+                { wizName = vals[i, headerRw].ToString(); break; }
             }
             if (string.IsNullOrEmpty(wizName))
             { return new Tuple<string, string, string, string, string, List<string>>(string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, new List<string>()); }
@@ -463,14 +463,15 @@ namespace TruePlanningXLBrain
         /// </summary>
         public bool CheckForSheetById(string SheetId)
         {
+            myEDList = null;
             var esi = new ExcelSheetInfo(myPrefs)
             {
                 Command = "ExcelCmd_CheckForSheetById",
                 SheetId = SheetId
             };
             eb.myCmd.ExcelCmd(esi);
-            // The command sets myEDList only when the sheet is found, but myEDList is not cleared
-            // first here, so an earlier value can carry over.
+            // The command sets myEDList only when the sheet is found, and myEDList is cleared
+            // first here, so an earlier value cannot carry over.
             return (myEDList != null);
         }
 
@@ -501,6 +502,7 @@ namespace TruePlanningXLBrain
         /// </summary>
         public bool CheckForSheetByTwoPartId(string a1SheetId, string b1SheetId)
         {
+            myEDList = null;
             var esi = new ExcelSheetInfo(myPrefs)
             {
                 SheetId = a1SheetId,
@@ -508,7 +510,7 @@ namespace TruePlanningXLBrain
                 Command = "ExcelCmd_CheckForSheetByTwoPartId"
             };
             eb.myCmd.ExcelCmd(esi);
-            // Like CheckForSheetById, relies on myEDList left by the command without clearing it
+            // Like CheckForSheetById, relies on myEDList left by the command after clearing it
             // beforehand.
             return (myEDList != null);
         }
@@ -594,6 +596,7 @@ namespace TruePlanningXLBrain
         /// </summary>
         public bool SheetExistsByTwoPartId(string a1SheetId, string b1SheetId)
         {
+            myEDList = null;
             var esi = new ExcelSheetInfo(myPrefs)
             {
                 SheetId = a1SheetId,
@@ -710,7 +713,7 @@ namespace TruePlanningXLBrain
             //Determine if sheet was found
             //A minimum of info will be set if the sheet is not found.  Do not check esi object
             //but check if ExcelDataList is null
-            if (!esiSet) { myEDList = null; }
+            if (!esiSet) { myEDList = null; return; }
             List<ExcelData> retList = new List<ExcelData>();
             foreach (ExcelData eData in myEDList)
             {

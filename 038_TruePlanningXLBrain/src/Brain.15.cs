@@ -177,7 +177,7 @@ namespace TruePlanningXLBrain {
 					,"Start Date"
 					,"End Date"
 					,"Calculated Start Date"
-					,"Calculated Start Date"
+					,"Calculated End Date"
                   };
         }
         private class PbsE {

@@ -250,7 +250,9 @@ namespace TruePlanningXLBrain
                         }
                         else
                         {
+                            calibCONamesToRunPkg.Add(CO2S(excelData.GetCell(xlrow, colCOOrder)));
                             calibCONamesToRun.Add("CO name not found");
+                            calibCONamesToRunPackText.Add(CO2S(excelData.GetCell(xlrow, colCOLevel)));
                         }
                     }
                 }

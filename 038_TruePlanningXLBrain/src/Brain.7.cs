@@ -131,7 +131,7 @@ namespace TruePlanningXLBrain
                                 var matchingSelectionTuple = selectionFilterList.Where(z => selectionListId.Equals(z.SelectionListId.ToString(), StringComparison.InvariantCultureIgnoreCase) && z.DispName == displayName);
                                 if (matchingSelectionTuple.Any())
                                 {
-                                    shortHeaders[colInOutList[calcCol]] = matchingSelectionTuple.First().ShortName;
+                                    shortHeaders[displayNamesInputOrder.FindIndex(x => x == displayHeaders[calcCol])] = matchingSelectionTuple.First().ShortName;
                                 }
                             }
                         }
@@ -169,7 +169,7 @@ namespace TruePlanningXLBrain
                                 var matchingSelectionTuple = selectionFilterList.Where(z => selectionListId.Equals(z.SelectionListId.ToString(), StringComparison.InvariantCultureIgnoreCase) && z.DispName == displayName);
                                 if (matchingSelectionTuple.Any())
                                 {
-                                    shortHeaders[colInOutList[calcCol]] = matchingSelectionTuple.First().ShortName;
+                                    shortHeaders[displayNamesInputOrder.FindIndex(x => x == displayHeaders[calcCol])] = matchingSelectionTuple.First().ShortName;
                                 }
                             }
                         }

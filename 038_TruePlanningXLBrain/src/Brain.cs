@@ -469,7 +469,7 @@ namespace TruePlanningXLBrain
                             }
                             else
                             {
-                                currentHeading = ((object[,])edHeading.Data)[1, colNum].ToString();
+                                currentHeading = ((object[,])edHeading.Data)[1, colNum]?.ToString() ?? "";
                             }
                         }
 

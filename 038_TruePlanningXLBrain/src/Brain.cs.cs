@@ -95,13 +95,14 @@ namespace TruePlanningXLBrain
                 }
                 int otherRow = rowSt;
                 // The escalation set may be blank on the first row of a set and given on the row
-                // after it. No other rows are checked. If the first row is the last one in the
-                // array, reading the next row goes past the end.
+                // after it. No other rows are checked. The next row is used only if it exists and
+                // belongs to the same set.
                 if (arr[otherRow, eName] == null || string.IsNullOrEmpty(arr[otherRow, eName].ToString()))
                 {
                     //see if next row has it
                     otherRow = rowSt + 1;
-                    if (arr[otherRow, eName] == null || string.IsNullOrEmpty(arr[otherRow, eName].ToString()))
+                    if (otherRow >= ed.RowCnt || arr[otherRow, wName] == null || arr[otherRow, wName].ToString() != wsName
+                        || arr[otherRow, eName] == null || string.IsNullOrEmpty(arr[otherRow, eName].ToString()))
                     {
                         throw new Exception("Worksheet set: " + wsName + " cannot be created because the Escalation Set name is missing");
                     }
@@ -187,9 +188,9 @@ namespace TruePlanningXLBrain
                     //only need to update if different
                     if (newws != newname)
                     {
-                        //start from one past the spot where the first instance was found because the first row will be replaced
+                        //search every data row, because rows of this set can appear anywhere on the sheet
                         nrow++;
-                        for (int row = nrow; row < ed.RowCnt; row++)
+                        for (int row = 2; row < ed.RowCnt; row++)
                         {
                             if (narr[row, wName] != null && narr[row, wName].ToString() == newws)
                             {
@@ -658,12 +659,12 @@ namespace TruePlanningXLBrain
                 {
                     // Edited cells in the header rows, in the key columns, or outside the data
                     // read from the sheet are dropped.
-                    if (tup.Item1 >= 2 && tup.Item2 >= 4 && tup.Item1 < ed.RowCnt && tup.Item2 < ed.ColCnt)
+                    if (tup.Item1 >= 2 && tup.Item2 >= 4 && tup.Item1 < ed.RowCnt && tup.Item2 < ed.ColCnt && inputCols.Contains(tup.Item2))
                     {
                         TPTuple t = new TPTuple()
                         {
                             Row = tup.Item1 - 2,
-                            Column = tup.Item2 - 4,
+                            Column = inputCols.IndexOf(tup.Item2),
                             Value = ((object[,])ed.Data)[tup.Item1, tup.Item2]
                         };
                         tuples.Add(t);

@@ -129,11 +129,13 @@ namespace TruePlanningXLBrain
             esi.SheetName = "MC";
             esi.FullSheetNameInfo = "MC";
             esi.Command = "ExcelCmd_GetModelCenterTPFileName";
+            myEDList = null;
+            esiSet = false;
 
             eb.myCmd.ExcelCmd(esi);
             // esiSet and myEDList are filled by the command callback; when nothing comes back, no
             // project is opened.
-            if (!esiSet)
+            if (!esiSet || myEDList == null)
             {
                 return;
             }
@@ -467,7 +469,7 @@ namespace TruePlanningXLBrain
                         // Leaves the whole method as soon as the probe falls outside the sheet
                         // data or lands on an empty cell, so later cells of the range are not
                         // checked.
-                        if (excelRow > obData.GetLength(0) || excelColumn > obData.GetLength(1) || obData[excelTopRow,excelTopColumn] == null)
+                        if (excelTopRow >= obData.GetLength(0) || excelTopColumn >= obData.GetLength(1) || obData[excelTopRow,excelTopColumn] == null)
                         {
                             //Outside of range skip
                             return;

@@ -106,6 +106,10 @@ namespace TruePlanningXLDAL
 
         public bool IsProjectResultDirty(string projname)
         {
+            if (myTPMidClient == null)
+            {
+                myTPMidClient = new TPMidClient(Guid.NewGuid().ToString(), myLog);
+            }
             return myTPMidClient.IsProjectResultDirty(projname, myReg, myTPVersion);
         }
 

@@ -642,20 +642,23 @@ namespace TruePlanningXLDAL
         private List<TPTuple> GetGenericData(string pName, IRegBridge regBridge, string tpVersion, string cmd)
         {
             List<TPTuple> myData = new List<TPTuple>();
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            // The server opens each connection by sending its client id. The command is written
-            // only when that id matches, so a pipe held by some other server is never sent project
-            // data.
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, pName));
-                string val = pipeSsClient.ReadString();
-                string err = JsonTools.GetErrorFromJson(val);
-                if (!string.IsNullOrEmpty(err))
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                // The server opens each connection by sending its client id. The command is written
+                // only when that id matches, so a pipe held by some other server is never sent project
+                // data.
+                if (pipeSsClient.ReadString() == clientId)
                 {
-                    throw new Exception(err);
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, pName));
+                    string val = pipeSsClient.ReadString();
+                    string err = JsonTools.GetErrorFromJson(val);
+                    if (!string.IsNullOrEmpty(err))
+                    {
+                        throw new Exception(err);
+                    }
+                    myData = JsonTools.GetTuplesFromString(val);
                 }
-                myData = JsonTools.GetTuplesFromString(val);
             }
             return myData;
         }
@@ -676,17 +679,20 @@ namespace TruePlanningXLDAL
                 sb.Append(";");
                 sb.Append(s);
             }
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, sb.ToString()));
-                string val = pipeSsClient.ReadString();
-                string err = JsonTools.GetErrorFromJson(val);
-                if (!string.IsNullOrEmpty(err))
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                if (pipeSsClient.ReadString() == clientId)
                 {
-                    throw new Exception(err);
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, sb.ToString()));
+                    string val = pipeSsClient.ReadString();
+                    string err = JsonTools.GetErrorFromJson(val);
+                    if (!string.IsNullOrEmpty(err))
+                    {
+                        throw new Exception(err);
+                    }
+                    myData = JsonTools.GetTuplesFromString(val);
                 }
-                myData = JsonTools.GetTuplesFromString(val);
             }
             return myData;
         }
@@ -709,22 +715,25 @@ namespace TruePlanningXLDAL
                 sb.Append(s);
             }
 
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, sb.ToString()));
-                string retString = pipeSsClient.ReadString();
-                // we have 2 json strings coming back that need to be separated
-                string[] retArr = Regex.Split(retString, "}{");
-                // The error check runs on the whole reply before it is split, so an error in
-                // either object is thrown before any parsing.
-                string err = JsonTools.GetErrorFromJson(retString);
-                if (!string.IsNullOrEmpty(err))
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                if (pipeSsClient.ReadString() == clientId)
                 {
-                    throw new Exception(err);
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString(cmd, sb.ToString()));
+                    string retString = pipeSsClient.ReadString();
+                    // we have 2 json strings coming back that need to be separated
+                    string[] retArr = Regex.Split(retString, "}{");
+                    // The error check runs on the whole reply before it is split, so an error in
+                    // either object is thrown before any parsing.
+                    string err = JsonTools.GetErrorFromJson(retString);
+                    if (!string.IsNullOrEmpty(err))
+                    {
+                        throw new Exception(err);
+                    }
+                    myData = JsonTools.GetTuplesFromString(retArr.First() + "}");
+                    myMapData = JsonTools.GetTuplesFromString("{" + retArr.Last());
                 }
-                myData = JsonTools.GetTuplesFromString(retArr.First() + "}");
-                myMapData = JsonTools.GetTuplesFromString("{" + retArr.Last());
             }
             returnList.Add(myData);
             returnList.Add(myMapData);
@@ -745,16 +754,19 @@ namespace TruePlanningXLDAL
                 // The JSON is built before connecting, so a serialisation failure happens before
                 // any pipe is opened.
                 string jsonToSend = JsonTools.GenJsonForTuples(cmd, cmdData, data);
-                StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-                if (pipeSsClient.ReadString() == clientId)
+                using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
                 {
-                    // send the json with all the TPTuples to server
-                    pipeSsClient.WriteString(jsonToSend);
-                    rtnStat = pipeSsClient.ReadString();
-                    string err = JsonTools.GetErrorFromJson(rtnStat);
-                    if (!string.IsNullOrEmpty(err))
+                    StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                    if (pipeSsClient.ReadString() == clientId)
                     {
-                        rtnStat = err;
+                        // send the json with all the TPTuples to server
+                        pipeSsClient.WriteString(jsonToSend);
+                        rtnStat = pipeSsClient.ReadString();
+                        string err = JsonTools.GetErrorFromJson(rtnStat);
+                        if (!string.IsNullOrEmpty(err))
+                        {
+                            rtnStat = err;
+                        }
                     }
                 }
             }

@@ -297,7 +297,7 @@ namespace TruePlanningXLDomain
             if (tupList.Count > 0)
             {
                 this.RowCnt = tupList.Max(z => z.Row);
-                this.ColCnt = tupList.Max(z => z.Column);
+                this.ColCnt = Math.Max(tupList.Max(z => z.Column), 1);
             }
             else
             {
@@ -1901,7 +1901,7 @@ namespace TruePlanningXLDomain
 
         /// <summary>
         /// Overwrites the listed columns with inData's. This grid first grows to inData's height,
-        /// but RowCnt is not updated.
+        /// and RowCnt follows.
         /// </summary>
         public void CopyColumns(ExcelData inData,
                                 List<int> colList)
@@ -1917,6 +1917,7 @@ namespace TruePlanningXLDomain
                     }
                 }
                 this.Data = data;
+                this.RowCnt = inData.RowCnt;
             }
 
             foreach (int ind in colList)

@@ -69,6 +69,7 @@ namespace TruePlanningXLDomain
             Units = new List<string>();
             foreach (string tS in iV.Units)
             { Units.Add(tS); }
+            Calculators = iV.Calculators == null ? new List<string>() : new List<string>(iV.Calculators);
 
 
         }
@@ -348,7 +349,7 @@ namespace TruePlanningXLDomain
             // Number with an empty unit.
             foreach (string s in new List<string>()
                 {
-                    "NumberPerUnitWeight;", "NumbePerSoftwareSize;", "SoftwareSize;", "Software Size;",
+                    "NumberPerUnitWeight;", "NumberPerSoftwareSize;", "NumbePerSoftwareSize;", "SoftwareSize;", "Software Size;",
                     "HoursPerNumber;", "DefectsPerNumber;",
                     "CurrencyPerNumber;", "Currency;", "CurrencyPerUnitWeight;",
                     "CurrencyPerArea;",

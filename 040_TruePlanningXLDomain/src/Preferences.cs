@@ -397,7 +397,7 @@ namespace TruePlanningXLDomain
 						// add if not temporal
 						if (this.selectedImpMet.ContainsKey(order) == false)
 						{
-							InputMetricSelection imet = new InputMetricSelection { Name = nam, Type = typ, Order = order };
+							InputMetricSelection imet = new InputMetricSelection { Name = nam, Type = typ, Order = order, FullPath = fp };
 							this.selectedImpMet.Add(order, imet);
 						}
 					}
@@ -414,7 +414,7 @@ namespace TruePlanningXLDomain
 					string fp = im.fPath.Value;
 					if (this.pastImpMet.ContainsKey(order) == false)
 					{
-						InputMetricSelection imet = new InputMetricSelection { Name = nam, Type = typ, Order = order };
+						InputMetricSelection imet = new InputMetricSelection { Name = nam, Type = typ, Order = order, FullPath = fp };
 						this.pastImpMet.Add(order, imet);
 					}
 				}

@@ -103,12 +103,11 @@ namespace TruePlanningXLDomain
 
 			foreach (KeyValuePair<int, TPWizard> tpWiz in tpWizards)
 			{
-				// Collects the rows below a name; no stop at the next name, so a group also takes
-				// later groups' rows.
+				// Collects the rows below a name; stops at the next name row.
 				int startRow = tpWiz.Key  + 1;
 				for (int row = startRow; row < inExcel.RowCnt; row++)
 				{
-					if (String.IsNullOrWhiteSpace(CO2S(inVals, tpWiz.Key, wizDataCol)))
+					if (!String.IsNullOrEmpty(CO2S(inVals, row, wizDataCol)))
 					{
 						break;
 					}

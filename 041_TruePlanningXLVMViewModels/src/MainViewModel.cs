@@ -961,7 +961,7 @@ namespace TruePlanningXLVM.ViewModels
 
 				// Any project file already written under the new name is deleted, so a failed
 				// create leaves no partial file.
-				if(File.Exists(myBrain.GetTPFileName()))
+				if(myBrain.GetTPFileName() != origTPFilePath && File.Exists(myBrain.GetTPFileName()))
 				{
 					File.Delete(myBrain.GetTPFileName());
 				}

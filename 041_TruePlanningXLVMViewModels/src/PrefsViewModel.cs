@@ -125,6 +125,7 @@ namespace TruePlanningXLVM.ViewModels
         {
             // get the values selected on the form and save them to preferences
             myView.GetValues(ref myPrefs);
+            myBrain.UpdatePreferences(myPrefs);
             SaveData();
 
             myView.CloseDialog();

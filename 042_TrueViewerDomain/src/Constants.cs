@@ -212,7 +212,7 @@ namespace TrueViewerDomain
             {
                 // The element whose file name is ROOT in any letter case never becomes a folder;
                 // other elements with its path still do.
-                if (e.FileName.ToUpper() == "ROOT")
+                if (e.FileName != null && e.FileName.ToUpper() == "ROOT")
                 {
                     continue;
                 }

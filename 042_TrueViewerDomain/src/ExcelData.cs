@@ -558,7 +558,7 @@ namespace TrueViewerDomain
             // rows, one extra row is reserved for the header.
             int newRowCnt = RowCnt + (inData.RowCnt - 1);
             if (RowCnt == 0) newRowCnt++;
-            int newColCnt = maxGridColIndex + 1;
+            int newColCnt = Math.Max(maxGridColIndex + 1, ColCnt);
 
             Object[,] newGrid = new Object[newRowCnt, newColCnt];
 

@@ -94,7 +94,7 @@ namespace TrueViewerDomain
             // the already-rewritten type.
             if (retVal.Contains("Component Type (Number;"))
             {
-                retVal = retVal.Replace("Component Type (Number;", "Component Type; (Text;");
+                retVal = retVal.Replace("Component Type (Number;", "Component Type (Text;");
             }
             if (retVal.Contains("Security Level (Number;"))
             {

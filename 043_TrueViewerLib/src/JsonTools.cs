@@ -157,7 +157,7 @@ namespace TrueViewerLib
                                 reader.Read();
                                 // The value is kept as text whatever its JSON type, e.g. 12.5
                                 // becomes "12.5".
-                                var tuple = new TPTuple() { Row = row, Column = column, Value = reader.Value.ToString() };
+                                var tuple = new TPTuple() { Row = row, Column = column, Value = reader.Value == null ? null : reader.Value.ToString() };
                                 tupleList.Add(tuple);
                             }
                         }

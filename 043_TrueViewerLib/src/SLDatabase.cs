@@ -58,9 +58,8 @@ namespace TrueViewerLib
                 // at least one element and may run past the limit by the size of its last element.
                 int batchSize = 1000000;
                 int startNRecord = 0;
-                bool keepGoing = true;
-                // When eList.eleList is empty, the inner loop never runs and keepGoing stays true.
-                // This outer loop therefore depends on at least one element being present.
+                bool keepGoing = eList.eleList.Count() > 0;
+                // When eList.eleList is empty, keepGoing starts false and no batch is written.
                 while (keepGoing)
                 {
                     List<PbsElement> pbsList = new List<PbsElement>();
@@ -178,7 +177,7 @@ namespace TrueViewerLib
                             {
                                 // Column 0 of the data table is the id column, which holds the
                                 // tpCostObjects coId written by InsertDataInTrans.
-                                if (coList.Contains(r[0]) == false)
+                                if (coList.Contains(r[0].ToString()) == false)
                                     coList.Add(r[0].ToString());
                             }
 

@@ -1446,6 +1446,10 @@ namespace TrueViewerLib
                     LogMsg($"Closed TP.Application");
                 }
 
+                tpProj = null;
+                tpSes = null;
+                tpApp = null;
+                ProjectOpen = false;
                 throw;
             }
 
@@ -2076,7 +2080,7 @@ namespace TrueViewerLib
             for (int tColInd = 4; tColInd < inData.ColCnt; tColInd++)
             {
                 //If header
-                if (dataArray[0, 1] != null)
+                if (dataArray[0, tColInd] != null)
                 {
                     string currHeader = dataArray[0, tColInd].ToString();
 
@@ -2169,6 +2173,7 @@ namespace TrueViewerLib
             {
                 retVal.Append("Level;Row;Name;Definition Name");
             }
+            int baseLen = retVal.Length;
 
             List<string> doNotReplist = new List<string>() { "LEVEL", "ROW", "NAME", "DEFINITION NAME", "ROW (NUMBER;;INPUT)" };
             if (workSheetSetPresent)
@@ -2209,6 +2214,11 @@ namespace TrueViewerLib
                     }
                 }
 
+            }
+
+            if (retVal.Length == baseLen)
+            {
+                retVal.Append(";");
             }
 
             return retVal.ToString();
@@ -2351,7 +2361,7 @@ namespace TrueViewerLib
 
         /// <summary>
         /// Flattens array values in column 2 into "[a,b,c]" text, and empty arrays into "". Cells
-        /// whose value is null would throw on GetType.
+        /// whose value is null are left as they are.
         /// </summary>
         private void ConvertToStrings(ref object[,] data)
         {
@@ -2360,7 +2370,7 @@ namespace TrueViewerLib
             for (int tInd = 0; tInd < rowCnt; tInd++ )
             {
                 //convert object to string in JSON datatype is string
-                if (data[tInd, 2].GetType().ToString().ToLower().Contains("object"))
+                if (data[tInd, 2] != null && data[tInd, 2].GetType().ToString().ToLower().Contains("object"))
                 {
                     object[] valObject = data[tInd, 2] as object[];
                     int valCnt = valObject.GetLength(0);

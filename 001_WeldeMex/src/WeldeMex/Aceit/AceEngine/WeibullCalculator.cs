@@ -85,9 +85,9 @@ namespace WeldeMex.Aceit.AceEngine
                     double offset = 0;
                     do
                     {
-                        // Each point uses the fraction at the start of its period. The first point
-                        // has offset 0, so it holds only the share reached at time 0.
-                        currentCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, offset / dateRange);
+                        // Each point uses the fraction at the end of its period, as the bins do, so
+                        // the last point reaches a fraction of 1.
+                        currentCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, (offset + 1.0) / dateRange);
                         currentFactor = currentCumulativePercent - previousCumulativePercent;
                         previousCumulativePercent = currentCumulativePercent;
                         curvePoints.Add(Tuple.Create(offset + startDateValue, currentFactor));
@@ -100,16 +100,16 @@ namespace WeldeMex.Aceit.AceEngine
         }
 
         /// <summary>
-        /// The share of the final period, from the cumulative percent at (range-2)/range to
-        /// (range-1)/range. This matches the last point of the unbinned curve.
+        /// The share of the final period, from the cumulative percent at (range-1)/range to
+        /// 1. This matches the last point of the unbinned curve.
         /// </summary>
         public static Tuple<double, double> GetLastWeibullCurvePoint(double startDateValue, double finishDateValue, double shape, double finishPercentSpent)
         {
             double range = finishDateValue - startDateValue + 1.0;
             double lastCumulativePercent;
 
-            double previousCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, (range - 2.0) / range);
-            lastCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, (range - 1.0) / range);
+            double previousCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, (range - 1.0) / range);
+            lastCumulativePercent = Module1.GetWeibullCumulativePercent(shape, finishPercentSpent, 1.0);
             return Tuple.Create(finishDateValue, lastCumulativePercent - previousCumulativePercent);
         }
 

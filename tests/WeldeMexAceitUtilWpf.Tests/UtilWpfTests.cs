@@ -49,4 +49,16 @@ public class UtilWpfTests
         Assert.Equal(new[] { "a", "b", "c" }, list);
         Assert.Equal(1, raised);
     }
+
+    [Fact]
+    public void RemoveRangeReportsAndDisposesOnlyWhatLeftTheList()
+    {
+        MemoryStream twice = new MemoryStream(), absent = new MemoryStream();
+        var list = new ObservableCollection<MemoryStream>(twice, twice, new MemoryStream()) { SupportsBulkCollectionActions = true, DisposesItems = true };
+        NotifyCollectionChangedEventArgs removed = null;
+        list.CollectionChanged += (s, e) => removed = e;
+        list.RemoveRange(new[] { twice, absent });
+        Assert.Equal(new[] { twice }, removed.OldItems);
+        Assert.True(twice.CanRead && absent.CanRead);
+    }
 }

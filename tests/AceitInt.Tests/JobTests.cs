@@ -129,5 +129,27 @@ namespace AceitInt.Tests
             Assert.Equal("120", engine.GetAttribute(columns.GetColumnID("FY 2027")));
             session.Close();
         }
+
+        [Fact]
+        public void ExternalProductSave_AddsEachSeriesIntoItsOwnYear()
+        {
+            string map = NewEstimateAndMap("FileOpened", out string estimate);
+            Run(map);
+            XDocument doc = XDocument.Load(map);
+            doc.Root.Element("LaunchType").Value = "ExternalProductSave";
+            // No labor hours, labor in 2025 and 2027, non-labor in 2027 only, with a trailing separator.
+            foreach (XElement element in doc.Descendants("WbsElement"))
+                element.Element("WbsResults").ReplaceWith(XElement.Parse("<WbsResults><WbsResult><TotalCost>200</TotalCost><LaborRequirement>0</LaborRequirement><LaborRequirementFiscalYear />"
+                    + "<LaborCost>160</LaborCost><LaborCostFiscalYear>FY2025~!~120;FY2027~!~40</LaborCostFiscalYear><NonLaborCost>40</NonLaborCost><NonLaborCostFiscalYear>FY2027~!~40;</NonLaborCostFiscalYear></WbsResult></WbsResults>"));
+            doc.Save(map);
+            Run(map);
+
+            var session = new Session();
+            session.Open(estimate);
+            ColumnCollection columns = session.Estimate.Columns;
+            Assert.Equal("120", session.Estimate[3].GetAttribute(columns.GetColumnID("FY 2025")));
+            Assert.Equal("80", session.Estimate[3].GetAttribute(columns.GetColumnID("FY 2027")));
+            session.Close();
+        }
     }
 }

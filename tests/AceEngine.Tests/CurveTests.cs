@@ -54,6 +54,7 @@ namespace AceEngine.Tests
             var weibull = WeibullCalculator.GetWeibullCurve(2020, 2021, WeibullCalculator.RayleighShape, 90, new List<double> { 2020, 2021 });
             Assert.Equal(1 - Math.Pow(0.1, 0.25), weibull[0].Item2, 9);
             Assert.Equal(0.9, weibull.Sum(p => p.Item2), 9);
+            Assert.Equal(weibull.Select(p => p.Item2), WeibullCalculator.GetWeibullCurve(2020, 2021, WeibullCalculator.RayleighShape, 90).Select(p => p.Item2));
             Assert.True(WeibullCalculator.IsValidShape(WeibullCalculator.RayleighShape));
             Assert.False(WeibullCalculator.IsValidShape(0));
             Assert.True(WeibullCalculator.IsValidFinishPercentSpent(90));

@@ -69,8 +69,7 @@ namespace AceitInt
         static void ProcessFromLaunchPad(string mapFile, string saveFile)
         {
             WeldeMex.Aceit.AceEngine.Session session = new WeldeMex.Aceit.AceEngine.Session();
-            WeldeMex.Aceit.AceEngine.AceError.Code code = new WeldeMex.Aceit.AceEngine.AceError.Code();
-            code = session.Open(mapFile);
+            WeldeMex.Aceit.AceEngine.AceError.Code code = session.Open(mapFile);
             if(code != WeldeMex.Aceit.AceEngine.AceError.Code.NoError)
             {
                 Console.WriteLine(code.ToString());
@@ -121,7 +120,6 @@ namespace AceitInt
             AssignParentness(ref elementsFromExcel);
 
             session = new WeldeMex.Aceit.AceEngine.Session();
-            code = new WeldeMex.Aceit.AceEngine.AceError.Code();
             code = session.Open(mapFile);
             if (elementsFromExcel.Count < 1)
             {
@@ -246,8 +244,7 @@ namespace AceitInt
             session.Packager = new WeldeMex.Aceit.Workspace.Packager();
             session.Librarian = new WeldeMex.Aceit.Librarian.AceitLibrarian(session.Packager);
 
-            WeldeMex.Aceit.AceEngine.AceError.Code code = new WeldeMex.Aceit.AceEngine.AceError.Code();
-            code = session.Open(targetFile);
+            WeldeMex.Aceit.AceEngine.AceError.Code code = session.Open(targetFile);
             if (code != WeldeMex.Aceit.AceEngine.AceError.Code.NoError)
             {
                 Console.WriteLine(code.ToString());
@@ -363,7 +360,6 @@ namespace AceitInt
             int OrderIndex = 9;
             SortedDictionary<int, AceitElement> retVal = new SortedDictionary<int, AceitElement>();
 
-            int count = 0;
             foreach (var item in data)
             {                
                 AceitElement el = new AceitElement();
@@ -421,7 +417,6 @@ namespace AceitInt
                     el.FYTotalCost.Add(FYCost);
                 }                                
                 retVal.Add(el.Order, el);
-                count++;
             }
             return retVal;
         }
@@ -501,8 +496,7 @@ namespace AceitInt
             session.Packager = new WeldeMex.Aceit.Workspace.Packager();
             session.Librarian = new WeldeMex.Aceit.Librarian.AceitLibrarian(session.Packager);
 
-            WeldeMex.Aceit.AceEngine.AceError.Code code = new WeldeMex.Aceit.AceEngine.AceError.Code();
-            code = session.Open(targetFile);
+            WeldeMex.Aceit.AceEngine.AceError.Code code = session.Open(targetFile);
             if (code != WeldeMex.Aceit.AceEngine.AceError.Code.NoError)
             {
                 Console.WriteLine(code.ToString());

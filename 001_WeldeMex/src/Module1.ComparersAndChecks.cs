@@ -49,15 +49,15 @@ internal partial class Module1
 	{
 		if (_Count > 768614336404564650L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		return _Count * 24;
 	}
 
 	/// <summary>
-	/// Requests of 4096 bytes or more go through htq, smaller ones through plain new, and a zero
+	/// Requests of 4096 bytes or more go through AllocateLarge, smaller ones through plain new, and a zero
 	/// count yields null without allocating. Example: 100 entries make 2400 bytes and take the new
-	/// path, while 200 entries make 4800 bytes and take the htq path.
+	/// path, while 200 entries make 4800 bytes and take the AllocateLarge path.
 	/// </summary>
 	internal static unsafe std.ph *AllocateEntries24(std.pe *allocator, ulong _Count)
 	{
@@ -65,13 +65,13 @@ internal partial class Module1
 		// would let _Count * 24 overflow.
 		if (_Count > 768614336404564650L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 24;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{
@@ -353,7 +353,7 @@ internal partial class Module1
 	[return: MarshalAs(UnmanagedType.U1)]
 	internal static unsafe bool IsValidNameBuffer(sbyte *Buffer)
 	{
-		return iyd(Buffer, hpu);
+		return IsValidName(Buffer, IdentifierPunctuation);
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
@@ -362,7 +362,7 @@ internal partial class Module1
 		int result = 0;
 		if (c != 0)
 		{
-			if (isalnum((byte)c) != 0 || strchr(hpu, c) != null)
+			if (isalnum((byte)c) != 0 || strchr(IdentifierPunctuation, c) != null)
 			{
 				result = 1;
 			}
@@ -395,12 +395,12 @@ internal partial class Module1
 
 	internal static unsafe void ApplyFirstSearchMode(TModelProperties *properties)
 	{
-		niz(properties, TICEInflator.TSearchMode.smCorrelation);
+		SetSearchMode(properties, TICEInflator.TSearchMode.smCorrelation);
 	}
 
 	internal static unsafe void ApplySecondSearchMode(TModelProperties *properties)
 	{
-		niz(properties, TICEInflator.TSearchMode.smDoubleQuick);
+		SetSearchMode(properties, TICEInflator.TSearchMode.smDoubleQuick);
 	}
 
 	[return: MarshalAs(UnmanagedType.U1)]
@@ -412,9 +412,9 @@ internal partial class Module1
 
 	internal static unsafe void SetColumnTitleIfUnset(TColumn *column, sbyte *TitleStr)
 	{
-		if (!nkb(column))
+		if (!HasColumnTitle(column))
 		{
-			nlx(column, TitleStr);
+			SetColumnTitle(column, TitleStr);
 		}
 	}
 
@@ -547,7 +547,7 @@ internal partial class Module1
 	{
 		if (_Count > 256204778801521550L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		return _Count * 72;
 	}
@@ -556,13 +556,13 @@ internal partial class Module1
 	{
 		if (_Count > 256204778801521550L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 72;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{
@@ -818,7 +818,7 @@ internal partial class Module1
 	{
 		if (_Count > 461168601842738790L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		return _Count * 40;
 	}
@@ -827,13 +827,13 @@ internal partial class Module1
 	{
 		if (_Count > 461168601842738790L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 40;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{
@@ -953,7 +953,7 @@ internal partial class Module1
 	{
 		if (_Count > 177372539170284150L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		return _Count * 104;
 	}
@@ -962,13 +962,13 @@ internal partial class Module1
 	{
 		if (_Count > 177372539170284150L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 104;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{
@@ -1087,13 +1087,13 @@ internal partial class Module1
 	{
 		if (_Count > 256204778801521550L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 72;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{
@@ -1201,13 +1201,13 @@ internal partial class Module1
 	{
 		if (_Count > 768614336404564650L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 24;
 		void* result;
 		if (byteCount >= 4096)
 		{
-			result = htq(byteCount);
+			result = AllocateLarge(byteCount);
 		}
 		else if (byteCount != 0)
 		{

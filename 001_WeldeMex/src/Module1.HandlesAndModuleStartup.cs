@@ -144,19 +144,19 @@ internal partial class Module1
     internal static unsafe void ExecuteSessionActivity(TSessionActivities* self, TActivityDirector.TAction* Event)
     {
         DirectorDo((TActivityDirector*)self, Event);
-        mwv(self, Event, ActionDirectionEnum.Do);
+        NotifySessionListeners(self, Event, ActionDirectionEnum.Do);
     }
 
     internal static unsafe void UndoSessionActivity(TSessionActivities* self, TActivityDirector.TAction* Event)
     {
         DirectorUndo((TActivityDirector*)self, Event);
-        mwv(self, Event, ActionDirectionEnum.Undo);
+        NotifySessionListeners(self, Event, ActionDirectionEnum.Undo);
     }
 
     internal static unsafe void RedoSessionActivity(TSessionActivities* self, TActivityDirector.TAction* Event)
     {
         DirectorRedo((TActivityDirector*)self, Event);
-        mwv(self, Event, ActionDirectionEnum.Redo);
+        NotifySessionListeners(self, Event, ActionDirectionEnum.Redo);
     }
 
 
@@ -736,7 +736,7 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static bool HasLockObject()
     {
-        return nek() != null;
+        return GetLockObject() != null;
     }
 
     [DebuggerStepThrough]
@@ -767,14 +767,14 @@ internal partial class Module1
     [DebuggerStepThrough]
     internal static void EnterLock()
     {
-        Monitor.Enter(nek());
+        Monitor.Enter(GetLockObject());
     }
 
     [DebuggerStepThrough]
     [SecurityCritical]
     internal static void ExitLock()
     {
-        Monitor.Exit(nek());
+        Monitor.Exit(GetLockObject());
     }
 
     [DebuggerStepThrough]

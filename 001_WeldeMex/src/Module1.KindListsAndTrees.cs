@@ -218,15 +218,15 @@ internal partial class Module1
 	{
 		// 768614336404564650 is the largest ulong divided by the 24-byte node size
 		// (18446744073709551615 / 24). A larger count would overflow _Count * 24, so it is passed
-		// to htp before any multiplication.
+		// to ThrowLengthError before any multiplication.
 		if (_Count > 768614336404564650uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 24uL;
-		// Byte counts of 4096 or more go through htq and smaller ones through @new. A zero count
+		// Byte counts of 4096 or more go through AllocateLarge and smaller ones through @new. A zero count
 		// returns null without allocating, so callers must accept null for an empty request.
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (std.aav*)result;
 	}
 
@@ -819,10 +819,10 @@ internal partial class Module1
 		// _Count * 4 would wrap to a small size.
 		if (_Count > 4611686018427387903uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 4;
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (EQ_TOKEN.TType*)result;
 	}
 
@@ -856,10 +856,10 @@ internal partial class Module1
 		// _Count * 8 from wrapping.
 		if (_Count > 2305843009213693951uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 8;
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (TRowFormat**)result;
 	}
 
@@ -879,10 +879,10 @@ internal partial class Module1
 		// _Count * 24 from wrapping.
 		if (_Count > 768614336404564650uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 24;
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (std.ue*)result;
 	}
 
@@ -956,10 +956,10 @@ internal partial class Module1
 		// The limit is the largest ulong divided by 4, so _Count * 4 cannot wrap.
 		if (_Count > 4611686018427387903uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 4;
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (uint*)result;
 	}
 
@@ -1064,10 +1064,10 @@ internal partial class Module1
 		// example, 4 nodes need 256 bytes and take the @new path.
 		if (_Count > 288230376151711743uL)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong num = _Count * 64;
-		void* result = ((num >= 4096) ? htq(num) : ((num == 0uL) ? null : @new(num)));
+		void* result = ((num >= 4096) ? AllocateLarge(num) : ((num == 0uL) ? null : @new(num)));
 		return (std.acf*)result;
 	}
 

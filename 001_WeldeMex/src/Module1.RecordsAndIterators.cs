@@ -544,7 +544,7 @@ internal unsafe partial class Module1
 	}
 
 	/// <summary>
-	/// Allocates room for _Count case nodes of 24 bytes each. Any count above the limit goes to htp
+	/// Allocates room for _Count case nodes of 24 bytes each. Any count above the limit goes to ThrowLengthError
 	/// before the multiply, so the byte count cannot wrap past 64 bits.
 	/// </summary>
 	internal static std.CaseSource* AllocateCaseNodes(std.nf* _Al, ulong _Count)
@@ -553,13 +553,13 @@ internal unsafe partial class Module1
 		// unsigned 64-bit value.
 		if (_Count > 768614336404564650L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 24;
-		// Requests of 4096 bytes or more go through htq and smaller ones through new. A zero count
+		// Requests of 4096 bytes or more go through AllocateLarge and smaller ones through new. A zero count
 		// allocates nothing and yields null, so callers must accept a null block for an empty
 		// request.
-		void* memory = (void*)((byteCount >= 4096) ? htq(byteCount) : ((byteCount != 0L) ? @new(byteCount) : null));
+		void* memory = (void*)((byteCount >= 4096) ? AllocateLarge(byteCount) : ((byteCount != 0L) ? @new(byteCount) : null));
 		return (std.CaseSource*)memory;
 	}
 
@@ -1135,26 +1135,26 @@ internal unsafe partial class Module1
 	/// </summary>
 	internal static ulong GetIntArrayByteSize(ulong _Count)
 	{
-		// Above this count, times 4 would overflow 64 bits, so the count is handed to htp first.
+		// Above this count, times 4 would overflow 64 bits, so the count is handed to ThrowLengthError first.
 		if (_Count > 4611686018427387903L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		return _Count * 4;
 	}
 
 	/// <summary>
-	/// Same size rule as GetIntArrayByteSize, then the same split as AllocateCaseNodes: htq from
+	/// Same size rule as GetIntArrayByteSize, then the same split as AllocateCaseNodes: AllocateLarge from
 	/// 4096 bytes up, new below, null for a count of zero.
 	/// </summary>
 	internal static int* AllocateInts(std.nl* self, ulong _Count)
 	{
 		if (_Count > 4611686018427387903L)
 		{
-			htp();
+			ThrowLengthError();
 		}
 		ulong byteCount = _Count * 4;
-		void* memory = (void*)((byteCount >= 4096) ? htq(byteCount) : ((byteCount != 0L) ? @new(byteCount) : null));
+		void* memory = (void*)((byteCount >= 4096) ? AllocateLarge(byteCount) : ((byteCount != 0L) ? @new(byteCount) : null));
 		return (int*)memory;
 	}
 

@@ -410,8 +410,6 @@ unsafe partial class Module1 {
 	internal static unsafe char* _RtfHelpItemTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpItem");
 	internal static unsafe char* _IdTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Id");
 	internal static unsafe void ngc(global::TTag* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static void htp() { throw new global::System.NotSupportedException(); }
-	internal static unsafe void* htq(ulong a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* LocalResultResultsLabel(object a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool HasProperRiskStats(global::TResults* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::TResults* GetProperBuyingYearResults(global::TResults* a0, bool a1, bool a2) { throw new global::System.NotSupportedException(); }
@@ -431,7 +429,7 @@ unsafe partial class Module1 {
 	internal static unsafe bool nfz(sbyte* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int nga(sbyte* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void mvv(global::WeldeMex.Aceit.AceEngine.SessionEventFunction* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void mwv(global::TSessionActivities* a0, global::TActivityDirector.TAction* a1, global::WeldeMex.Aceit.AceEngine.ActionDirectionEnum a2) { throw new global::System.NotSupportedException(); }
+	internal static unsafe void NotifySessionListeners(global::TSessionActivities* a0, global::TActivityDirector.TAction* a1, global::WeldeMex.Aceit.AceEngine.ActionDirectionEnum a2) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void* myi(global::zl* a0, global::NodeHeadPointer* a1) { throw new global::System.NotSupportedException(); }
 	internal static int __scrt_native_dllmain_reason;
 	internal static bool ndc() { throw new global::System.NotSupportedException(); }
@@ -448,7 +446,7 @@ unsafe partial class Module1 {
 	internal static void ndx() { throw new global::System.NotSupportedException(); }
 	internal static unsafe void ndu(global::LanguageSupport* a0) { throw new global::System.NotSupportedException(); }
 	internal static void nej(object a0) { throw new global::System.NotSupportedException(); }
-	internal static object nek() { throw new global::System.NotSupportedException(); }
+	internal static object GetLockObject() { throw new global::System.NotSupportedException(); }
 	internal static void nel() { throw new global::System.NotSupportedException(); }
 	internal static unsafe delegate*<void>* hog;
 	internal static unsafe delegate*<void>* hok;
@@ -510,10 +508,10 @@ unsafe partial class Module1 {
 	internal static unsafe sbyte* hps;
 	internal static unsafe sbyte* hpr;
 	internal static unsafe void nis(global::TCase.iterator* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool iyd(sbyte* a0, sbyte* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void niz(global::TModelProperties* a0, object a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool nkb(global::TColumn* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe void nlx(global::TColumn* a0, sbyte* a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe bool IsValidName(sbyte* a0, sbyte* a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe void SetSearchMode(global::TModelProperties* a0, object a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe bool HasColumnTitle(global::TColumn* a0) { throw new global::System.NotSupportedException(); }
+	internal static unsafe void SetColumnTitle(global::TColumn* a0, sbyte* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool nkx(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::TRiskParameter.TPreset nky(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int nkz(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }

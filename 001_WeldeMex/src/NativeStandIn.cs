@@ -190,7 +190,7 @@ internal sealed unsafe class EngineEstimate
 internal unsafe partial class Module1
 {
     /// <summary>The characters besides letters and digits that names may hold.</summary>
-    internal static sbyte* hpu = (sbyte*)Marshal.StringToHGlobalAnsi("_").ToPointer();
+    internal static sbyte* IdentifierPunctuation = (sbyte*)Marshal.StringToHGlobalAnsi("_").ToPointer();
 
     internal static int isalnum(byte Character)
     {

@@ -307,21 +307,21 @@ unsafe partial class Module1 {
 	internal static unsafe global::NativeItemList* CopyNativeItemList(global::NativeItemList* a0, global::NativeItemList* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool CheckItemIndex(global::TICE* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void DestructAction(global::TActivityDirector.TAction* a0) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nhv(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nua(global::TResults* a0, int a1, bool a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nhf(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double ntz(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nty(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double ntx(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double ntw(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nhy(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool nhx(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningPriorQuantity(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningTotalSharedQuantity(global::TResults* a0, int a1, bool a2) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningCurveSlope(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningT1RefCost(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningT1Cost(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningRate(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningRateSlope(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningYearBuyQty(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
+	internal static unsafe bool IsBrokenLearningRow(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::EQ_TOKEN* ConstructToken(global::EQ_TOKEN* a0, global::EQ_TOKEN* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int nhw(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nhu(global::TResults* a0, int a1, int a2, object a3) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int nht(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe int nhs(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
-	internal static unsafe double nhr(global::TResults* a0, int a1, int a2, object a3) { throw new global::System.NotSupportedException(); }
+	internal static unsafe int GetNumberLearningBreaks(global::TResults* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningUnitResult(global::TResults* a0, int a1, int a2, object a3) { throw new global::System.NotSupportedException(); }
+	internal static unsafe int GetLearningYearForUnit(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
+	internal static unsafe int GetLearningBreakForUnit(global::TResults* a0, int a1, int a2) { throw new global::System.NotSupportedException(); }
+	internal static unsafe double GetLearningYearResult(global::TResults* a0, int a1, int a2, object a3) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void TModelProperties_SetInputType(global::TModelProperties* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* GetTitle(global::TCase* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* GetDescription(global::TCase* a0) { throw new global::System.NotSupportedException(); }

@@ -61,7 +61,7 @@ namespace WeldeMex.Aceit.AceEngine
                     {
                         // The KeepAlive after each native read stops this object from being
                         // collected while the call is still using its pointer.
-                        double r = Module1.nhv(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningPriorQuantity(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
@@ -69,37 +69,37 @@ namespace WeldeMex.Aceit.AceEngine
                     {
                         // The true flag is passed only for TotalSharedQuantity; no other read
                         // passes it.
-                        double r = Module1.nua(this.m_Results, this.m_Index, true);
+                        double r = Module1.GetLearningTotalSharedQuantity(this.m_Results, this.m_Index, true);
                         System.GC.KeepAlive(this);
                         return r;
                     }
                 case LearningCurveParameter.LearningSlope:
                     {
-                        double r = Module1.nhf(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningCurveSlope(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
                 case LearningCurveParameter.T1RefCost:
                     {
-                        double r = Module1.ntz(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningT1RefCost(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
                 case LearningCurveParameter.T1Cost:
                     {
-                        double r = Module1.nty(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningT1Cost(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
                 case LearningCurveParameter.LearningRate:
                     {
-                        double r = Module1.ntx(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningRate(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
                 case LearningCurveParameter.LearningRateSlope:
                     {
-                        double r = Module1.ntw(this.m_Results, this.m_Index);
+                        double r = Module1.GetLearningRateSlope(this.m_Results, this.m_Index);
                         System.GC.KeepAlive(this);
                         return r;
                     }
@@ -109,21 +109,21 @@ namespace WeldeMex.Aceit.AceEngine
 
         public unsafe double GetYearBuyQty(int year)
         {
-            double r = Module1.nhy(this.m_Results, this.m_Index, year);
+            double r = Module1.GetLearningYearBuyQty(this.m_Results, this.m_Index, year);
             System.GC.KeepAlive(this);
             return r;
         }
 
         public unsafe bool IsBrokenLearningRow()
         {
-            bool r = Module1.nhx(this.m_Results, this.m_Index);
+            bool r = Module1.IsBrokenLearningRow(this.m_Results, this.m_Index);
             System.GC.KeepAlive(this);
             return r;
         }
 
         public unsafe int GetNumberLearningBreaks()
         {
-            int r = Module1.nhw(this.m_Results, this.m_Index);
+            int r = Module1.GetNumberLearningBreaks(this.m_Results, this.m_Index);
             System.GC.KeepAlive(this);
             return r;
         }
@@ -134,7 +134,7 @@ namespace WeldeMex.Aceit.AceEngine
         /// </summary>
         public unsafe double GetPriorQuantity()
         {
-            double r = Module1.nhv(this.m_Results, this.m_Index);
+            double r = Module1.GetLearningPriorQuantity(this.m_Results, this.m_Index);
             System.GC.KeepAlive(this);
             return r;
         }
@@ -146,7 +146,7 @@ namespace WeldeMex.Aceit.AceEngine
             // The cast needs LearningResultType to keep the same numeric values as
             // TResults.TLearnResultType (1 to 3); renumbering either enum would make this request
             // a different result.
-            double r = Module1.nhu(this.m_Results, this.m_Index, UnitNumber, ((TResults.TLearnResultType)(Type)));
+            double r = Module1.GetLearningUnitResult(this.m_Results, this.m_Index, UnitNumber, ((TResults.TLearnResultType)(Type)));
             System.GC.KeepAlive(this);
             return r;
         }
@@ -154,7 +154,7 @@ namespace WeldeMex.Aceit.AceEngine
         /// <param name="UnitNumber">unit number 1...n</param>
         public unsafe int GetYearForUnit(int UnitNumber)
         {
-            int r = Module1.nht(this.m_Results, this.m_Index, UnitNumber);
+            int r = Module1.GetLearningYearForUnit(this.m_Results, this.m_Index, UnitNumber);
             System.GC.KeepAlive(this);
             return r;
         }
@@ -162,7 +162,7 @@ namespace WeldeMex.Aceit.AceEngine
         /// <param name="UnitNumber">unit number 1...n</param>
         public unsafe int GetBreakForUnit(int UnitNumber)
         {
-            int r = Module1.nhs(this.m_Results, this.m_Index, UnitNumber);
+            int r = Module1.GetLearningBreakForUnit(this.m_Results, this.m_Index, UnitNumber);
             System.GC.KeepAlive(this);
             return r;
         }
@@ -172,7 +172,7 @@ namespace WeldeMex.Aceit.AceEngine
         {
             // Same native call as the cumulative version below, told apart only by the result-type
             // argument.
-            double r = Module1.nhr(this.m_Results, this.m_Index, year, ((TResults.TLearnResultType)(LearningResultType.AverageUnitCost)));
+            double r = Module1.GetLearningYearResult(this.m_Results, this.m_Index, year, ((TResults.TLearnResultType)(LearningResultType.AverageUnitCost)));
             System.GC.KeepAlive(this);
             return r;
         }
@@ -180,7 +180,7 @@ namespace WeldeMex.Aceit.AceEngine
         /// <param name="year">year associated with the cummulative av unit cost</param>
         public unsafe double GetYearCummulativeAverageUnitCost(int year)
         {
-            double r = Module1.nhr(this.m_Results, this.m_Index, year, ((TResults.TLearnResultType)(LearningResultType.CummulativeAverageUnitCost)));
+            double r = Module1.GetLearningYearResult(this.m_Results, this.m_Index, year, ((TResults.TLearnResultType)(LearningResultType.CummulativeAverageUnitCost)));
             System.GC.KeepAlive(this);
             return r;
         }

@@ -439,9 +439,9 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe TRiskParameter.TPreset GetRiskPresetOrDefault(TRiskSpecification *specification)
 	{
-		if (nkx(specification, TRiskParameter.TKindOf.kldPlace))
+		if (HasRiskParameter(specification, TRiskParameter.TKindOf.kldPlace))
 		{
-			return nky(specification, TRiskParameter.TKindOf.kldPlace);
+			return GetRiskParameterPreset(specification, TRiskParameter.TKindOf.kldPlace);
 		}
 		return TRiskParameter.TPreset.kpSummer;
 	}
@@ -457,9 +457,9 @@ internal partial class Module1
 	internal static unsafe bool HasSpecialRiskPreset(TRiskSpecification *specification)
 	{
 		int result = 0;
-		if (nkx(specification, TRiskParameter.TKindOf.kldCorrMatrix))
+		if (HasRiskParameter(specification, TRiskParameter.TKindOf.kldCorrMatrix))
 		{
-			if (nky(specification, TRiskParameter.TKindOf.kldCorrMatrix) == TRiskParameter.TPreset.kpCustom || nkz(specification, TRiskParameter.TKindOf.kldCorrMatrix) != hqi && nkz(specification, TRiskParameter.TKindOf.kldCorrMatrix) != 0.0)
+			if (GetRiskParameterPreset(specification, TRiskParameter.TKindOf.kldCorrMatrix) == TRiskParameter.TPreset.kpCustom || nkz(specification, TRiskParameter.TKindOf.kldCorrMatrix) != hqi && nkz(specification, TRiskParameter.TKindOf.kldCorrMatrix) != 0.0)
 			{
 				result = 1;
 			}

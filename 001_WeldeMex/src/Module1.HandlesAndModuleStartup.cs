@@ -57,7 +57,7 @@ internal partial class Module1
     internal static unsafe void* managedHandle;
 
     /// <summary>
-    /// Counts EnsureLockObject calls not yet matched by DecrementLockCount; nel runs when it drops
+    /// Counts EnsureLockObject calls not yet matched by DecrementLockCount; ReleaseLockObject runs when it drops
     /// back to zero.
     /// </summary>
     [FixedAddressValueType]
@@ -759,7 +759,7 @@ internal partial class Module1
         handleRefCount--;
         if (handleRefCount == 0)
         {
-            nel();
+            ReleaseLockObject();
         }
     }
 

@@ -1290,25 +1290,25 @@ internal unsafe partial class Module1
 
 	/// <summary>
 	/// Returns 1 or 0 rather than bool, so callers that test for nonzero keep working; the answer
-	/// comes only from nfz.
+	/// comes only from IsNumber.
 	/// </summary>
 	internal static int IsNumString(sbyte* num_string)
 	{
-		return nfz(num_string) ? 1 : 0;
+		return IsNumber(num_string) ? 1 : 0;
 	}
 
 	/// <summary>
-	/// True when nga reports a nonzero result for the text, or failing that when nfz accepts it;
-	/// nfz is not consulted once nga is nonzero.
+	/// True when nga reports a nonzero result for the text, or failing that when IsNumber accepts it;
+	/// IsNumber is not consulted once nga is nonzero.
 	/// </summary>
 	internal static bool HasEquationOrNumber(sbyte* Equation)
 	{
 		bool hasEquation = nga(Equation) != 0;
-		return hasEquation || nfz(Equation);
+		return hasEquation || IsNumber(Equation);
 	}
 
 	/// <summary>
-	/// Only the nga test; text that nfz alone would accept as a number gives false here.
+	/// Only the nga test; text that IsNumber alone would accept as a number gives false here.
 	/// </summary>
 	internal static bool HasEquation(sbyte* Equation)
 	{

@@ -409,7 +409,7 @@ unsafe partial class Module1 {
 	internal static unsafe char* _RtfHelpItemListTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpItemList");
 	internal static unsafe char* _RtfHelpItemTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("RtfHelpItem");
 	internal static unsafe char* _IdTag = (char*)global::System.Runtime.InteropServices.Marshal.StringToHGlobalUni("Id");
-	internal static unsafe void ngc(global::TTag* a0, int a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe void SetTagFontID(global::TTag* a0, int a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe char* LocalResultResultsLabel(object a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool HasProperRiskStats(global::TResults* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe global::TResults* GetProperBuyingYearResults(global::TResults* a0, bool a1, bool a2) { throw new global::System.NotSupportedException(); }
@@ -426,7 +426,7 @@ unsafe partial class Module1 {
 	internal static unsafe void lxq(global::AccessCollection.iterator* a0, global::AccessCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void iqi(global::KeyCollection.iterator* a0, global::KeyCollection* a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int* irw(int* a0, int* a1, int* a2, global::std.nl* a3) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool nfz(sbyte* a0) { throw new global::System.NotSupportedException(); }
+	internal static unsafe bool IsNumber(sbyte* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int nga(sbyte* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void mvv(global::WeldeMex.Aceit.AceEngine.SessionEventFunction* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void NotifySessionListeners(global::TSessionActivities* a0, global::TActivityDirector.TAction* a1, global::WeldeMex.Aceit.AceEngine.ActionDirectionEnum a2) { throw new global::System.NotSupportedException(); }
@@ -447,7 +447,7 @@ unsafe partial class Module1 {
 	internal static unsafe void ndu(global::LanguageSupport* a0) { throw new global::System.NotSupportedException(); }
 	internal static void nej(object a0) { throw new global::System.NotSupportedException(); }
 	internal static object GetLockObject() { throw new global::System.NotSupportedException(); }
-	internal static void nel() { throw new global::System.NotSupportedException(); }
+	internal static void ReleaseLockObject() { throw new global::System.NotSupportedException(); }
 	internal static unsafe delegate*<void>* hog;
 	internal static unsafe delegate*<void>* hok;
 	internal static ulong hoh;
@@ -512,8 +512,8 @@ unsafe partial class Module1 {
 	internal static unsafe void SetSearchMode(global::TModelProperties* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe bool HasColumnTitle(global::TColumn* a0) { throw new global::System.NotSupportedException(); }
 	internal static unsafe void SetColumnTitle(global::TColumn* a0, sbyte* a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe bool nkx(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
-	internal static unsafe global::TRiskParameter.TPreset nky(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe bool HasRiskParameter(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
+	internal static unsafe global::TRiskParameter.TPreset GetRiskParameterPreset(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static unsafe int nkz(global::TRiskSpecification* a0, object a1) { throw new global::System.NotSupportedException(); }
 	internal static int hqi;
 	internal static unsafe void jci(global::std.py* a0) { throw new global::System.NotSupportedException(); }

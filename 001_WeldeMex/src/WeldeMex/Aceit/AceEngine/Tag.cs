@@ -7,7 +7,7 @@ public partial class Tag : ChangeNotifyingBase, IDisposable {
 
 	public unsafe int FontID {
 		set {
-			Module1.ngc(m_Tag, value);
+			Module1.SetTagFontID(m_Tag, value);
 			// Keeps this object reachable until the native call returns, so it cannot be finalized
 			// mid-call.
 			GC.KeepAlive(this);

@@ -77,7 +77,12 @@ namespace EMViewerTree
 		{
 			// below code disables dragging and dropping if we are running another command.
 			if (!myMVM.CanRunPerformDrop())
+			{
+				TextBlock skipped = sender as TextBlock;
+				if (skipped != null)
+					this.origFontSize = skipped.FontSize;
 				return;
+			}
 
 			TextBlock tb = sender as TextBlock;
 			if (tb != null)

@@ -58,7 +58,7 @@ namespace EMViewerLib.BL
 
             WbsTreeElement wbsRootEle = new WbsTreeElement();
             // First() throws on an empty master list; unlike FillWbsAndPbsNodeFromXml, this path
-            // requires at least one WBS element and one PBS cost object.
+            // requires at least one WBS element, and a PBS cost object when assignments are added.
             TP.TPWbsElement xmlRootElement = xmlWbsDoc.WbsMasterList.WbsElement.First();
             wbsRootEle.Indent = xmlRootElement.Indent;
             // For the root only, a name that holds the delimiter is cut to the text before the
@@ -83,7 +83,7 @@ namespace EMViewerLib.BL
             WbsTreeNode wbsTreeNode = new WbsTreeNode(wbsRootEle);
             BuildWbsTree(wbsTreeNode, xmlRootElement);
 
-            TP.TPPbsCostObject pbsCO = xmlWbsDoc.PBSCostObjects.CostObject.First();
+            TP.TPPbsCostObject pbsCO = xmlWbsDoc.PBSCostObjects.CostObject.FirstOrDefault();
 
             // Assignments are applied after the WBS tree is complete, because each assignment
             // looks up its WBS element's full name and order in that tree.

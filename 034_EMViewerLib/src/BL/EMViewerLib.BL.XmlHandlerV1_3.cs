@@ -196,7 +196,7 @@ namespace EMViewerLib.BL
             // Clears first, so rebuilding into an existing node does not duplicate children.
             wbsNode.GetChildren().Clear();
 
-            List<TPWbsElement> subEleLst = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement);
+            List<TPWbsElement> subEleLst = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement ?? new TPWbsElement[0]);
             List<WbsTreeBase> theChildren = new List<WbsTreeBase>();
 
             foreach (TPWbsElement tpEle in subEleLst)

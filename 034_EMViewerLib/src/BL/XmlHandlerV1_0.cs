@@ -177,10 +177,9 @@ namespace EMViewerLib.BL
         {
             wbsNode.GetChildren().Clear();
 
-            // WbsElements and its array must be non-null, or the List constructor and the child
-            // test throw. The writer always emits an empty array for childless elements, so its
-            // own files satisfy this.
-            List<TPWbsElement> kids = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement);
+            // WbsElements must be non-null, or the List constructor and the child test throw. A
+            // childless element reads back with a null array, which counts as empty.
+            List<TPWbsElement> kids = new List<TPWbsElement>(tpWbsElement.WbsElements.WbsElement ?? new TPWbsElement[0]);
 
             List<WbsTreeBase> wbsBaseChildren = new List<WbsTreeBase>();
 

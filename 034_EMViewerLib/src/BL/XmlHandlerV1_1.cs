@@ -150,8 +150,8 @@ namespace EMViewerLib.BL
         /// <summary>
         /// Rebuilds wbsNode's children from the XML element. An element whose child list is null or
         /// empty becomes a leaf; any other element becomes a node and is built recursively. Every
-        /// element, including leaves, must have a non-null WbsElements container, and this element
-        /// must have a non-null child array.
+        /// element, including leaves, must have a non-null WbsElements container; a null child array
+        /// here counts as empty.
         /// </summary>
         void BuildWbsTree(EMViewerLib.Domain.WbsTreeNode wbsNode, LaunchPadUtility.XMLSchemaV1_1.TPWbsElement tpWbsElement)
         {
@@ -159,7 +159,7 @@ namespace EMViewerLib.BL
             // instead of appending duplicates.
             wbsNode.GetChildren().Clear(); //Clear out the existing children to start from scratch
 
-            List<LaunchPadUtility.XMLSchemaV1_1.TPWbsElement> kidWbses = new List<LaunchPadUtility.XMLSchemaV1_1.TPWbsElement>(tpWbsElement.WbsElements.WbsElement);
+            List<LaunchPadUtility.XMLSchemaV1_1.TPWbsElement> kidWbses = new List<LaunchPadUtility.XMLSchemaV1_1.TPWbsElement>(tpWbsElement.WbsElements.WbsElement ?? new LaunchPadUtility.XMLSchemaV1_1.TPWbsElement[0]);
             // Children are added in file order, and the Order values are not used to re-sort them.
             foreach (LaunchPadUtility.XMLSchemaV1_1.TPWbsElement kidWbs in kidWbses)
             {

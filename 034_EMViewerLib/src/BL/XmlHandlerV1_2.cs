@@ -196,10 +196,9 @@ namespace EMViewerLib.BL
         private void BuildWbsTree(WbsTreeNode wbsNode, TP.TPWbsElement tpWbsElement)
         {
             wbsNode.GetChildren().Clear();
-            // Assumes WbsElements and its array are never null for any element read from the XML.
-            // The writer always emits an empty array for this reason, so a hand-written file
-            // without it throws here.
-            List<TP.TPWbsElement> tpWbsEles = new List<TP.TPWbsElement>(tpWbsElement.WbsElements.WbsElement);
+            // Assumes WbsElements is never null for any element read from the XML; a childless
+            // element reads back with a null array, which counts as empty.
+            List<TP.TPWbsElement> tpWbsEles = new List<TP.TPWbsElement>(tpWbsElement.WbsElements.WbsElement ?? new TP.TPWbsElement[0]);
             
             List<WbsTreeBase> kids = new List<WbsTreeBase>();
 

@@ -1,5 +1,7 @@
 using System;
+using System.Globalization;
 using System.IO;
+using System.Threading;
 using Microsoft.Win32;
 using System.Linq;
 using EMViewerLib.Domain;
@@ -61,6 +63,44 @@ namespace EMViewerLib.Tests
             PbsTreeWbsAssignmentElement e = p.GetPBSAct(Development).myRes.SelectMany(r => r.AssignmentElements.Values).First(a => a.WbsElementId == Design);
             Assert.Equal("1.1 Design", e.WbsElementName);
             File.Delete(saved);
+        }
+
+        [Fact]
+        public void SavedMapKeepsDatesAndMonthsUnderAnotherCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                TPProject p = Open(Path.Combine(Dir, "Data", "Sample.tpmap"));
+                PBSTreeResource labor = p.GetPBSAct(Development).myRes.First();
+                labor.StartDate = new DateTime(2027, 3, 15);
+                labor.EstimatedCostMonths[0] = 250.5;
+                string saved = Path.Combine(Path.GetTempPath(), "emv-" + Guid.NewGuid() + ".tpmap");
+                p.StoreFullXml(saved);
+
+                labor = Open(saved).GetPBSAct(Development).myRes.First();
+                Assert.Equal(new DateTime(2027, 3, 15), labor.StartDate);
+                Assert.Equal(250.5, labor.EstimatedCostMonths[0]);
+                File.Delete(saved);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
+        public void MapWhoseRootHasNoChildrenOpens()
+        {
+            string text = File.ReadAllText(Path.Combine(Dir, "Data", "Sample.tpmap"));
+            int start = text.IndexOf("<WbsElements>");
+            int end = text.LastIndexOf("</WbsElements>") + "</WbsElements>".Length;
+            string file = Path.Combine(Path.GetTempPath(), "emv-" + Guid.NewGuid() + ".tpmap");
+            File.WriteAllText(file, text.Substring(0, start) + "<WbsElements />" + text.Substring(end));
+
+            Assert.Equal("Wbs", Open(file).GetWbsElementPath(new Guid("00000000-0000-0000-0000-0000000000a0")));
+            File.Delete(file);
         }
     }
 }

@@ -230,7 +230,8 @@ namespace GalvaNo
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            // Equal places have the same CompleteInformation, so its hash agrees with Equals.
+            return _completeInformation == null ? 0 : _completeInformation.GetHashCode();
         }
         #endregion
 

@@ -53,6 +53,15 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void CreateChart_ReadsTheAxisScales()
+        {
+            CChartModel model = ChartOf(CreateChart()).ChartModel;
+            Assert.Equal(100, model.m_axisX.m_scale.m_maximum);
+            Assert.Equal("True", model.m_axisY.m_scale.m_autoMinimum);
+            Assert.Equal(0, model.m_axisY.m_scale.m_minimum);
+        }
+
+        [Fact]
         public void CreateChart_FailsWithReason()
         {
             var control = new PRICEChartControl();

@@ -62,6 +62,20 @@ public class SQLiteDBEngineTests : IDisposable
     }
 
     [Fact]
+    public void RelativePathsConnectAndTopRowsLimitTheRows()
+    {
+        string relative = Guid.NewGuid() + ".tpds";
+        engine.CreateDatabase(Guid.NewGuid(), relative);
+        engine.DisconnectAllDatabases();
+        File.Delete(relative);
+        engine.ConnectDatabase(id, "DataSource = " + path);
+
+        string q = $"SELECT * FROM {Globals.DATATABLE_NAME_FINDINGS}";
+        Assert.Equal(2, engine.GetTableData(id, Globals.DATATABLE_NAME_FINDINGS, q, null, 2).Rows.Count);
+        Assert.Single(engine.ExecuteFullTextSearch(id, "v" + Globals.DATATABLE_NAME_FINDINGS, "radar", 1).Rows);
+    }
+
+    [Fact]
     public void DeleteKeepsTheFullTextIndexInStepAndUnconnectedSetsAreRefused()
     {
         engine.ExecuteNonQuery(id, $"DELETE FROM {Globals.DATATABLE_NAME_FINDINGS} WHERE FindingId = 'f1'");

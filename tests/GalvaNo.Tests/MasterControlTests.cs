@@ -1,6 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Windows.Forms;
 using Microsoft.Win32;
 using TruePlannerHost;
 using Xunit;
@@ -62,6 +64,20 @@ namespace GalvaNo.Tests
             Assert.Equal(new[] { "DOTNETMESSAGE_NEW_FROMTEMPLATE " + template }, Run("StartMasterControl", "", "Budget Plan|pictureBoxPin", "Budget Plan"));
             using (var key = Registry.CurrentUser.OpenSubKey(TestEnvironment.TruePlannerKey))
                 Assert.Equal("Satellite;", key.GetValue("PinnedTemplates"));
+        }
+
+        [Fact]
+        public void StartTemplatesStepBackToTheFirst()
+        {
+            using (var host = new GalvaNoHost("StartMasterControl", ""))
+            {
+                Func<Control, IEnumerable<Control>> all = null;
+                all = c => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(all));
+                StartControl start = all(host).OfType<StartControl>().First();
+                var ordered = Globals.GetOrderedTemplateList(Globals.FeaturedTemplates);
+                Assert.True(start.HasPreviousTemplate(ordered[1]));
+                Assert.Same(ordered[0], start.GetPreviousTemplate(ordered[1]));
+            }
         }
 
         [Fact]

@@ -271,8 +271,8 @@ namespace Trendline
 
             for (int i = 0; i < n; i++)
             {
-                double Xpow = (double)m_X[i];
-                double Ypow = (double)m_Y[i];
+                double Xpow = m_X[i];
+                double Ypow = m_Y[i];
 
                 t_triang[0] = t_triang[0] + Ypow;
 
@@ -586,10 +586,10 @@ namespace Trendline
                 return;
             }
 
-            slope = (double)numerator / (double)denominator;
+            slope = numerator / denominator;
 
             //Intercept of SLOPE
-            yIntercept = (avgY - (slope * (double)avgX));
+            yIntercept = (avgY - (slope * avgX));
 
             return;
         }
@@ -613,7 +613,7 @@ namespace Trendline
                 if (yArray[i] <= 0)
                     return false;
 
-                double y = (double)yArray[i];
+                double y = yArray[i];
                 logYArray[i] = Math.Log(y, logBase);
             }
             return true;
@@ -629,8 +629,8 @@ namespace Trendline
             ref double[] m_trendlineY)
         {
             //Generate X Axis
-            double minXValue = (double)x.Min();
-            double maxXValue = (double)x.Max();
+            double minXValue = x.Min();
+            double maxXValue = x.Max();
             int noOfSeries = x.Count();
             m_trendlineX = new double[noOfSeries];
             m_trendlineY = new double[noOfSeries];
@@ -638,14 +638,14 @@ namespace Trendline
             //Pick start and end limit to generate trendline points
             double steps = (maxXValue - minXValue) / (noOfSeries - 1);
 
-            m_trendlineX[0] = (double)minXValue;
+            m_trendlineX[0] = minXValue;
             for (int k = 1; k < (noOfSeries - 1); k++)
             {
-                m_trendlineX[k] = m_trendlineX[k - 1] + (double)steps;
+                m_trendlineX[k] = m_trendlineX[k - 1] + steps;
             }
             // The last point is set to the maximum directly, so accumulated step rounding cannot
             // shift the end of the curve.
-            m_trendlineX[noOfSeries - 1] = (double)maxXValue;
+            m_trendlineX[noOfSeries - 1] = maxXValue;
         }
 
         public static void ComputeTrendLineData(double[] m_X,
@@ -658,7 +658,7 @@ namespace Trendline
             //Gets the curve values
             for (int i = 0; i < m_X.Count(); i++)
             {
-                m_trendlineY[i] = Convert.ToDouble(alg.SolveForYValue((double)m_trendlineX[i]));
+                m_trendlineY[i] = Convert.ToDouble(alg.SolveForYValue(m_trendlineX[i]));
             }
         }
 
@@ -678,12 +678,12 @@ namespace Trendline
             for (int i = 0; i < x.Count(); i++)
             {
                 //Compute R Square to check how well the data fits
-                numerator += (double)((x[i] - avgX)) *
-                    (double)((y[i] - avgY));
+                numerator += (x[i] - avgX) *
+                    (y[i] - avgY);
 
-                xMeanSqResiduals += Math.Pow((double)(x[i] - avgX), 2);
+                xMeanSqResiduals += Math.Pow((x[i] - avgX), 2);
 
-                yMeanSqResiduals += Math.Pow((double)(y[i] - avgY), 2);
+                yMeanSqResiduals += Math.Pow((y[i] - avgY), 2);
             }
 
             if (numerator == 0 &&
@@ -695,7 +695,7 @@ namespace Trendline
             }
 
             m_r2 = Math.Pow(numerator, 2) / (xMeanSqResiduals *
-                (double)yMeanSqResiduals);
+                yMeanSqResiduals);
         }
 
         /// <summary>

@@ -661,8 +661,8 @@ namespace Trendline
                 Trendline.TrendlineEngine.ComputeR2(m_X, m_Y, m_avgX, m_avgY, ref m_r2);
                 Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_avgY, m_r2, TrendLineType.Linear, ref m_standardError);
                 m_equationForm = GenerateEquationForm();
-                m_coefficients.Add((double)m_slope);
-                m_coefficients.Add((double)m_yIntercept);
+                m_coefficients.Add(m_slope);
+                m_coefficients.Add(m_yIntercept);
                 // This runs last so that the trend line points come from SolveForYValue using the
                 // slope and intercept just set. On any failure the catch clears every output and
                 // marks the fit invalid.
@@ -678,8 +678,8 @@ namespace Trendline
         {
             if (this.IsCalculationValid)
             {
-                double slope = (double)m_slope;
-                double yIntercept = (double)m_yIntercept;
+                double slope = m_slope;
+                double yIntercept = m_yIntercept;
                 return slope * x + yIntercept;
             }
 
@@ -692,8 +692,8 @@ namespace Trendline
 
             //slope(m) = sum( (X - Xavg)*(Y-Yavg) ) / sum( (X - Xavg)(X - Xavg) )
             //yIntercept(b) = Yavg - slope * Xavg;
-            double slope = (double)m_slope;
-            double yIntercept = (double)m_yIntercept;
+            double slope = m_slope;
+            double yIntercept = m_yIntercept;
 
             // UInt32.MaxValue is the "no rounding" sentinel. In that mode the equation keeps
             // {coef0}/{coef1} placeholders, with the sign written outside them, so the caller can
@@ -841,7 +841,7 @@ namespace Trendline
                     Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(m_X, m_LOGY, m_avgX, m_avgLOGY, ref m_slope, ref m_yIntercept);
                     // The intercept of the line fitted to ln(y) is ln(c), so c = e^intercept. For
                     // example, an intercept of 0.6931 gives c of about 2.
-                    m_c = System.Math.Exp((double)m_yIntercept);
+                    m_c = System.Math.Exp(m_yIntercept);
                     Trendline.TrendlineEngine.ComputeR2(m_X, m_LOGY, m_avgX, m_avgLOGY, ref m_r2);
                     // R² is measured in log space (ln y against x), but the standard error is
                     // passed the raw y values and their mean, so the two statistics describe
@@ -849,7 +849,7 @@ namespace Trendline
                     Trendline.TrendlineEngine.ComputeStandardError(m_Y, m_Y.Average(), m_r2, TrendLineType.Exponential, ref m_standardError);
                     m_equationForm = GenerateEquationForm();
                     m_coefficients.Add(m_c);
-                    m_coefficients.Add((double)m_slope);
+                    m_coefficients.Add(m_slope);
 
                     Trendline.TrendlineEngine.ComputeTrendLineData(this.m_X, this, ref m_trendlineX, ref m_trendlineY);
                 }
@@ -873,8 +873,8 @@ namespace Trendline
 
             //slope(m) = sum( (X - Xavg)*(Y-Yavg) ) / sum( (X - Xavg)(X - Xavg) )
             //yIntercept(b) = Yavg - slope * Xavg;
-            double c = (double)m_c;
-            double slope = (double)m_slope;
+            double c = m_c;
+            double slope = m_slope;
 
             if (m_decimalPlaces == System.UInt32.MaxValue)
             {
@@ -936,8 +936,8 @@ namespace Trendline
         {
             if (this.IsCalculationValid)
             {
-                double c = (double)m_c;
-                double slope = (double)m_slope;
+                double c = m_c;
+                double slope = m_slope;
 
                 // This is the same as c * Math.Exp(slope * x). A large slope * x overflows to
                 // infinity rather than throwing.
@@ -1005,8 +1005,8 @@ namespace Trendline
 
             //slope(m) = sum( (X - Xavg)*(Y-Yavg) ) / sum( (X - Xavg)(X - Xavg) )
             //yIntercept(b) = Yavg - slope * Xavg;
-            double slope = (double)m_slope;
-            double yIntercept = (double)m_yIntercept;
+            double slope = m_slope;
+            double yIntercept = m_yIntercept;
 
 
             if (m_decimalPlaces == System.UInt32.MaxValue)
@@ -1106,8 +1106,8 @@ namespace Trendline
                 {
                     throw new System.Exception("Invalid X value.");
                 }
-                double slope = (double)m_slope;
-                double yIntercept = (double)m_yIntercept;
+                double slope = m_slope;
+                double yIntercept = m_yIntercept;
 
                 return slope * System.Math.Log(x) + yIntercept;
             }
@@ -1157,7 +1157,7 @@ namespace Trendline
                     Trendline.TrendlineEngine.ComputeLinearSlopeAndYIntercept(this.m_LOGX, this.m_LOGY, m_avgLOGX, m_avgLOGY, ref this.m_slope, ref this.m_yIntercept);
                     // As in the exponential fit, the intercept is ln(c). For example, an intercept
                     // of 0 gives c = 1, which the equation text then shows as a bare x^slope.
-                    m_c = System.Math.Exp((double)this.m_yIntercept);
+                    m_c = System.Math.Exp(this.m_yIntercept);
                     Trendline.TrendlineEngine.ComputeR2(this.m_LOGX, this.m_LOGY, this.m_avgLOGX, this.m_avgLOGY, ref m_r2);
                     // The standard error uses the raw y values and their plain average, while R²
                     // above is computed on ln(x) and ln(y).
@@ -1319,8 +1319,8 @@ namespace Trendline
         {
             if (this.IsCalculationValid)
             {
-                double c = (double)m_c;
-                double slope = (double)m_slope;
+                double c = m_c;
+                double slope = m_slope;
 
                 // Math.Pow with a negative x and a non-integer slope gives NaN, not an exception.
                 return c * System.Math.Pow(x, slope);

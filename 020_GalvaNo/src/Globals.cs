@@ -756,8 +756,8 @@ namespace GalvaNo
             tlp.RowStyles.Clear();
             // Old child controls are disposed before being cleared, because Controls.Clear only
             // detaches them and would leave their handles alive.
-            foreach (var controlInctlp in tlp.Controls.Cast<Control>().ToList())
-                ((Control)controlInctlp).Dispose();
+            foreach (var control in tlp.Controls.Cast<Control>().ToList())
+                control.Dispose();
 
             tlp.Controls.Clear();
 

@@ -446,7 +446,7 @@ namespace GalvaNo
 
             // A missing value counts as enabled (default 1), but a missing registry key counts as
             // disabled.
-            if (Convert.ToInt32(key.GetValue("SearchOnlineTemplatesFlag", 1)) == (int)1)
+            if (Convert.ToInt32(key.GetValue("SearchOnlineTemplatesFlag", 1)) == 1)
                 return true;
 
             return false;

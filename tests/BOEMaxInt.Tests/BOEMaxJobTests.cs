@@ -118,6 +118,18 @@ namespace BOEMaxInt.Tests
             Assert.Equal(new[] { "1:", "1.1:ENG=300" }, Budget("Ground Station"));
         }
 
+        [Fact]
+        public void Wbs_KeepsAChildThatSharesAResourceKey_AndAResourceOfAnUnknownCode()
+        {
+            var rows = _service.Data.Budgets.Single(b => b.Project == "Ground Station").Rows;
+            rows.Insert(1, new BudgetTbl { assignment1 = "1.1.1", assignment1description = "Survey Report" });
+            rows[2].resources = rows[2].resources.Concat(new[] { new BudgetResourceTbl { resourcecode = "GEO", value = 5 } }).ToArray();
+
+            var wbs = new BOEMaxBridge().GetWbs("Ground Station", "demo.user", "<password>").Select(w => w[0] + " " + w[1]).ToArray();
+            Assert.Contains("1.1.1 Survey Report", wbs);
+            Assert.Contains("1.1.2 GEO - ", wbs);
+        }
+
         string[] Budget(string project)
         {
             return _service.Data.Budgets.Single(b => b.Project == project).Rows

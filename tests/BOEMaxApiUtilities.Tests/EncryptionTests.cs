@@ -10,5 +10,6 @@ public class EncryptionTests
         Assert.NotEqual("user name 42", secret);
         Assert.Equal(secret, Encryption.Encrypt("user name 42"));
         Assert.Equal("user name 42", Encryption.Decrypt(secret));
+        Assert.Equal("contraseña", Encryption.Decrypt(Encryption.Encrypt("contraseña")));
     }
 }

@@ -48,6 +48,10 @@ namespace TPMidApp.Tests
             client.CalculateProject(project, reg, TPVersion);
             client.SaveProject(reg, TPVersion);
             Assert.Contains("Value=\"25\"", File.ReadAllText(project));
+            // A project whose file is gone is saved again under its full path.
+            File.Delete(project);
+            client.SaveProject(reg, TPVersion);
+            Assert.True(File.Exists(project));
 
             client.StopPipeServer(reg, TPVersion);
             Assert.True(server.WaitForExit(20000));

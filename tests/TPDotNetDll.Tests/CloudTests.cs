@@ -69,6 +69,12 @@ namespace TPDotNetDll.Tests
             Assert.False(drive.GetFile("", "x"));
             Assert.False(drive.DeleteFiles(new List<string>()));
             Assert.False(drive.UploadTemplate(new Template(), Path.Combine(folder, "none.tpprt")));
+            // A template with an empty field still uploads.
+            string package = TemplatePackage.Write(folder, "Blank");
+            var blank = TemplateGlobals.ParseTemplateFromFile(package);
+            blank.Manager = null;
+            Assert.True(drive.UploadTemplate(blank, package));
+            Assert.True(drive.DeleteTemplate(blank));
 
             Assert.Equal("Q1_ Plan_2", drive.ReplaceInvalidCharactors("Q1: Plan#2"));
             Assert.False(drive.IsCloudDriveValidCharactors("a/b?"));

@@ -42,6 +42,12 @@ namespace TPDotNetDll.Tests
             Assert.Equal(new Size(64, 64), template.Image.Size);
             Assert.Equal(new[] { "Sat", @"Sat\Bus", @"Sat\Bus\Panel" }, template.CoTreeItems.costObjects.Select(c => c.descPath));
             Assert.Equal(new[] { 0, 1, 2 }, template.CoTreeItems.costObjects.Select(c => c.level));
+            // Without a CustomName, a second top item is not nested under the first one's path.
+            var unnamed = new Template();
+            unnamed.FillCOTreeFromXMLStream(new StreamReader(new MemoryStream(System.Text.Encoding.UTF8.GetBytes("<Project><System><CostObjects>"
+                + "<CostObject><DefinitionName>Assembly</DefinitionName><Name>Bus</Name><CostObjects><CostObject><DefinitionName>Hardware</DefinitionName><Name>Panel</Name></CostObject></CostObjects></CostObject>"
+                + "<CostObject><DefinitionName>Assembly</DefinitionName><Name>Mast</Name></CostObject></CostObjects></System></Project>"))));
+            Assert.Equal(new[] { "Bus", @"Bus\Panel", "Mast" }, unnamed.CoTreeItems.costObjects.Skip(1).Select(c => c.descPath));
 
             Assert.Throws<Exception>(() => TemplateGlobals.ParseTemplateFromFile(Path.Combine(folder, "Old.zip")));
 

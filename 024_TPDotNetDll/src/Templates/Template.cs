@@ -127,7 +127,7 @@ namespace TPDotNetDll.Templates
                 {
                     if (lastName == "Name")
                     {
-                        Name = (string)reader.Value;
+                        Name = reader.Value;
                         // Value is the template's file name, derived here from Name.
                         Value = Name + TemplateExtension;
                         continue;
@@ -140,47 +140,47 @@ namespace TPDotNetDll.Templates
                     }
                     if (lastName == "AppVersion")
                     {
-                        AppVersion = (string)reader.Value;
+                        AppVersion = reader.Value;
                         continue;
                     }
                     if (lastName == "Title")
                     {
-                        Title = (string)reader.Value;
+                        Title = reader.Value;
                         continue;
                     }
                     if (lastName == "Subject")
                     {
-                        Subject = (string)reader.Value;
+                        Subject = reader.Value;
                         continue;
                     }
                     if (lastName == "Author")
                     {
-                        Author = (string)reader.Value;
+                        Author = reader.Value;
                         continue;
                     }
                     if (lastName == "Manager")
                     {
-                        Manager = (string)reader.Value;
+                        Manager = reader.Value;
                         continue;
                     }
                     if (lastName == "Company")
                     {
-                        Company = (string)reader.Value;
+                        Company = reader.Value;
                         continue;
                     }
                     if (lastName == "Category")
                     {
-                        Category = (string)reader.Value;
+                        Category = reader.Value;
                         continue;
                     }
                     if (lastName == "Description")
                     {
-                        Description = (string)reader.Value;
+                        Description = reader.Value;
                         continue;
                     }
                     if (lastName == "Keywords")
                     {
-                        Keywords = (string)reader.Value;
+                        Keywords = reader.Value;
                         continue;
                     }
                     if (lastName == "Size")
@@ -316,7 +316,7 @@ namespace TPDotNetDll.Templates
                         xmlReader.Read();
                         if (xmlReader.NodeType == XmlNodeType.Text)
                         {
-                            string name = (string)xmlReader.Value;
+                            string name = xmlReader.Value;
                             item.name = CleanUpNameString(name);
                             item.descPath = item.name;
                             nameList.Add(item.name);
@@ -345,7 +345,7 @@ namespace TPDotNetDll.Templates
                         xmlReader.Read();
                         if (xmlReader.NodeType == XmlNodeType.Text)
                         {
-                            item.defName = (string)xmlReader.Value;
+                            item.defName = xmlReader.Value;
                             hasDefName = true;
                         }
                     }
@@ -354,7 +354,7 @@ namespace TPDotNetDll.Templates
                         xmlReader.Read();
                         if (xmlReader.NodeType == XmlNodeType.Text)
                         {
-                            string name = (string)xmlReader.Value;
+                            string name = xmlReader.Value;
                             item.name = CleanUpNameString(name);
                             hasName = true;
                         }

@@ -188,6 +188,25 @@ namespace TrueViewerLib.Tests
         }
 
         [Fact]
+        public void FindingsFromATemplateWithNoInputColumnsKeepsItsMetrics()
+        {
+            ImportAndSearch("Antenna");
+            string template = Path.Combine(dir, "template.xlsx");
+            var headers = new ExcelData();
+            headers.SetDataSize(1, 5);
+            new[] { "Level", "Row", "Name", "Definition Name", "Estimated Cost (Number;;Metric)" }.Select((h, i) => { headers.SetCell(0, i, h); return h; }).ToList();
+            new ExcelAccess().SaveFile(template, headers);
+
+            string output = Path.Combine(dir, "findings.xlsx");
+            vm.BuildFindingsFileFromTemplate(template, output, true);
+            Assert.Equal("Findings file " + output + " created", eng.WaitForTask());
+
+            object[,] cells = Sheet(output, "Cost Objects");
+            Assert.Equal("Antenna", cells[1, 2]);
+            Assert.Equal("900", Convert.ToString(cells[1, 4]));
+        }
+
+        [Fact]
         public void FindingsFileOfAMissingProjectReportsTheError()
         {
             string file = ImportAndSearch("Antenna");

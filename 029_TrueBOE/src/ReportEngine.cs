@@ -688,7 +688,7 @@ namespace TrueBOE
                         DataRow mappingIdRow = _reportDataSource.ResourceMappingDataTable.AsEnumerable().FirstOrDefault(r => r.Field<string>(NameDefinition.MappingItemID).ToString() == topMappingItemId);
                         if (mappingIdRow == null)
                         {
-                            break;
+                            continue;
                         }
                         string mappingIdName = mappingIdRow[NameDefinition.MappingItemName].ToString();
 

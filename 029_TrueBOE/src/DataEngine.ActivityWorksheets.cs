@@ -27,9 +27,7 @@ namespace TrueBOE
         private void CreateMainDataColumnAddressDict()
         {
             IWorksheet ws = _reportDataSource.GetWorksheet(NameDefinition.WorksheetMainData);
-            // HandleError is called without returning, so the worksheet is passed on regardless;
-            // CreateDataColumnAddressDict returns early on a null worksheet and leaves the
-            // dictionary untouched.
+            // HandleError throws, so a missing worksheet stops here.
             if (ws == null)
                 HandleError("Missing Worksheet " + NameDefinition.WorksheetMainData + "!");
 

@@ -332,8 +332,7 @@ namespace TrueBOE {
         /// <param name="totalSteps">The total steps.</param>
         /// <returns>A new integer value.</returns>
         public int GetData(int startingStep, int totalSteps) {
-            // HandleError does not stop the method here, so execution goes on and exports the
-            // first project in the set.
+            // HandleError throws, so the method stops here unless exactly one project is open.
             if (_projectIds.Count != 1) {
                 HandleError("Multiple projects are opened right now. Can't create BOE report for multiple projects.");
             }

@@ -86,16 +86,16 @@ namespace TrueViewerLib
 
 
                     //convert headers to v6.2 findings file version.
-                    ((object[,])tData.Data)[0, 3] = "Definition Name";
-                    ((object[,])tData.Data)[0, 6] = "Start Date (Date;;Input)";
+                    tData.Data[0, 3] = "Definition Name";
+                    tData.Data[0, 6] = "Start Date (Date;;Input)";
                     // The new column at index 4 pushes the original columns 4 and above one place
                     // to the right. Each data row gets the source file name in this column, so
                     // rows stay traceable after several projects are merged.
                     tData.AddColumn(4);
-                    ((object[,])tData.Data)[0, 4] = "Source File";
+                    tData.Data[0, 4] = "Source File";
                     for (int rowInd = 1; rowInd < tData.RowCnt; rowInd++)
                     {
-                        ((object[,])tData.Data)[rowInd, 4] = $"{dataToUse.FileName}{dataToUse.Extension}";
+                        tData.Data[rowInd, 4] = $"{dataToUse.FileName}{dataToUse.Extension}";
                     }
                     
 
@@ -2310,13 +2310,13 @@ namespace TrueViewerLib
         {
             int retVal = 0;
             int currRow = startRow;
-            if (((object[,])eData.Data)[startRow, retVal] == null)
+            if (eData.Data[startRow, retVal] == null)
             {
                 return currRow;
             }
 
             int parsedVal = -1;
-            if (Int32.TryParse(((object[,])eData.Data)[startRow, retVal].ToString(), out parsedVal) == false)
+            if (Int32.TryParse(eData.Data[startRow, retVal].ToString(), out parsedVal) == false)
             {
                 return currRow;
             }
@@ -2328,11 +2328,11 @@ namespace TrueViewerLib
             {
                 // A null or non-numeric level ends the scan without a parent or sibling having
                 // been found.
-                if (((object[,])eData.Data)[tInd, retVal] == null)
+                if (eData.Data[tInd, retVal] == null)
                 {
                     break;
                 }
-                if(Int32.TryParse(((object[,])eData.Data)[tInd, retVal].ToString(), out parsedVal) == false)
+                if(Int32.TryParse(eData.Data[tInd, retVal].ToString(), out parsedVal) == false)
                 {
                     break;
                 }

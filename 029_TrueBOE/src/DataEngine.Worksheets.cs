@@ -737,7 +737,7 @@ namespace TrueBOE
                                 // to DateTime.
                                 if (column.DataType == typeof(DateTime))
                                 {
-                                    newRow[column.ColumnName] = (DateTime)DateTime.FromOADate((double)value);
+                                    newRow[column.ColumnName] = DateTime.FromOADate((double)value);
                                 }
                                 else
                                 {

@@ -166,10 +166,11 @@ namespace EvroRix
 		public Guid ProjectId
 		{
 			get { return m_projectId; }
-			// Setting the project loads data only the first time; once entries exist a later
-			// ProjectId change does not reload them.
+			// Changing to a different project discards the loaded entries, so the new project's
+			// escalations are loaded.
 			set
 			{
+				if (value != m_projectId) m_escaltionDict.Clear();
 				m_projectId = value;
 				Initialize();
 			}

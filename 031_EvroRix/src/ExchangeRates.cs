@@ -35,7 +35,7 @@ namespace EvroRix
 
 	/// <summary>
 	/// Loads exchange rates for the project set in ProjectId, or the global table when the id is
-	/// empty; only the first load takes effect.
+	/// empty; changing to a different project discards the loaded rates.
 	/// </summary>
 	public class ExchangeRates
 	{
@@ -44,6 +44,7 @@ namespace EvroRix
 			get { return m_projectId; }
 			set
 			{
+				if (value != m_projectId) m_exchangeRateDict.Clear();
 				m_projectId = value;
 				Initialize();
 			}

@@ -60,6 +60,23 @@ namespace EvroRix.Tests
         }
 
         [Fact]
+        public void SearchTextKeepsTheCategoryBeingBrowsed()
+        {
+            ImportParts();
+            GlobalDefinitions.FilterConditions conditions = ApplicationSpace.Workspace.TreeViewFilterConditions;
+            conditions.SearchStringList.Add("Part B");
+            conditions.Conditions.Add(new GlobalDefinitions.ParentItem { Name = "Definition Name", ValueType = ApplicationSpace.Workspace.DataTypes.ShortNameToValueTypeDict["Text"] },
+                new GlobalDefinitions.ChildItem());
+            conditions.SelectedCategory = "Definition Name";
+            ApplicationSpace.SearchUserControl.DoSearch();
+
+            DataTable category = ApplicationSpace.Workspace.TreeViewCategoryDataTable;
+            conditions.SetDefault();
+            Assert.NotNull(category);
+            Assert.Equal("Definition Name", category.Rows[0]["Name"]);
+        }
+
+        [Fact]
         public void SaveAsWritesAKnowledgeFileThatAnUnlicensedCopyMayNotOpen()
         {
             ImportParts();

@@ -311,6 +311,10 @@ namespace EvroRix.Tests
             CalibrateFindingsForm form = ApplicationSpace.CalibrateFindingsForm;
             form.GetInputComboBox().SelectedItem = "Weight";
             form.GetTargetComboBox().SelectedItem = "Cost";
+            // The iterations box lets a '.' through; Run waits for a whole number.
+            form.SetIterations("30.5");
+            Assert.False(form.GetOKButtonEnabled());
+            form.SetIterations("30");
             Assert.True(form.GetOKButtonEnabled());
             form.kryptonButtonOK_Click(null, null);
 

@@ -251,9 +251,9 @@ namespace EvroRix
 			// Add the panels to the table
 			if (m_tablePanel.ColumnCount != 1)
 			{
-				for (int c = 0; c < (int)m_tablePanel.ColumnCount; c++)
+				for (int c = 0; c < m_tablePanel.ColumnCount; c++)
 				{
-					for (int r = 0; r < (int)m_tablePanel.RowCount; r++)
+					for (int r = 0; r < m_tablePanel.RowCount; r++)
 					{
 						if (c == r)
 						{

@@ -140,15 +140,15 @@ namespace EvroRix
             {
                 // Example with 100 values: SquareRoot gives ceil(10) = 10; Sturges gives ceil(6.64
                 // + 1) = 8; Rice gives 2 × 4.64 = 9.28, truncated to 9.
-                m_binsCount = (int)Math.Ceiling(Math.Sqrt((double)YValues.Count()));
+                m_binsCount = (int)Math.Ceiling(Math.Sqrt(YValues.Count()));
             }
             else if (m_binsOption == BinOption.SturgesFormula)
             {
-                m_binsCount = (int)Math.Ceiling(Math.Log((double)YValues.Count(), 2) + 1);
+                m_binsCount = (int)Math.Ceiling(Math.Log(YValues.Count(), 2) + 1);
             }
             else if (m_binsOption == BinOption.RiceRule)
             {
-                m_binsCount = (int)(2 * Math.Pow((double)YValues.Count(), 1.0 / 3.0));
+                m_binsCount = (int)(2 * Math.Pow(YValues.Count(), 1.0 / 3.0));
             }
         }
 

@@ -172,13 +172,12 @@ namespace EvroRix
 					var tupleKey2 = new Tuple<string, string>(coOutputDef.CostObjectDefinitionId, coOutputDef.ShortName);
 					_coDefOutputShortNameToCoOutputDefDict.Add(tupleKey2, coOutputDef);
 
-					// A null DisplayName makes ContainsKey throw, so every kept row needs a
-					// display name.
-					if (_coOutputDefDisplayNameToIdsDict.ContainsKey(coOutputDef.DisplayName))
+					// A row with a null DisplayName is not indexed by display name.
+					if (coOutputDef.DisplayName != null && _coOutputDefDisplayNameToIdsDict.ContainsKey(coOutputDef.DisplayName))
 					{
 						_coOutputDefDisplayNameToIdsDict[coOutputDef.DisplayName].Add(coOutputDef.CostObjectOutputDefinitionId);
 					}
-					else
+					else if (coOutputDef.DisplayName != null)
 					{
 						List<string> lstStrId = new List<string>();
 						lstStrId.Add(coOutputDef.CostObjectOutputDefinitionId);

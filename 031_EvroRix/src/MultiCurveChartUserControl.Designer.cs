@@ -216,7 +216,7 @@ namespace EvroRix
             chartArea2.Name = "ChartArea1";
             this.chartMultiCurve.ChartAreas.Add(chartArea2);
             this.chartMultiCurve.Dock = System.Windows.Forms.DockStyle.Fill;
-            this.chartMultiCurve.Enabled = false;
+            this.chartMultiCurve.Enabled = true;
             legend2.Name = "Legend1";
             this.chartMultiCurve.Legends.Add(legend2);
             this.chartMultiCurve.Location = new System.Drawing.Point(0, 0);

@@ -3038,11 +3038,14 @@ namespace EvroRix
         // Logic for closing the validation form
         private void ImportValidation_FormClosing(object sender, FormClosingEventArgs e)
         {
-            // Closing is cancelled and the form hidden, so the same instance is reused for the
+            // A user close is cancelled and the form hidden, so the same instance is reused for the
             // next import. CloseLogic runs on every path.
             CloseLogic();
-            this.Hide();      // don't destroy form, to avoid of re-create memory cost
-            e.Cancel = true;  // don't terminate form
+            if (e.CloseReason == CloseReason.UserClosing)
+            {
+                this.Hide();      // don't destroy form, to avoid of re-create memory cost
+                e.Cancel = true;  // don't terminate form
+            }
         }
 
         public void Close()

@@ -4941,9 +4941,9 @@ namespace TPMidApp
             int tupCnt = data.GetLength(0);
             for (int i = 0; i < tupCnt; i++)
             {
-                // A null value cell throws NullReferenceException here. The test matches any type
+                // A null value cell is left as it is. The test matches any type
                 // name containing "object", i.e. object[].
-                if (data[i, 2].GetType().ToString().ToLower().Contains("object"))
+                if (data[i, 2] != null && data[i, 2].GetType().ToString().ToLower().Contains("object"))
                 {
                     object[] values = data[i, 2] as object[];
                     int len = values.GetLength(0);
@@ -4982,7 +4982,7 @@ namespace TPMidApp
             int tupCnt = data.GetLength(0);
             for (int i = 0; i < tupCnt; i++)
             {
-                if (data[i, 2].GetType().ToString().ToLower().Contains("object"))
+                if (data[i, 2] != null && data[i, 2].GetType().ToString().ToLower().Contains("object"))
                 {
                     object[] values = data[i, 2] as object[];
                     int len = values.GetLength(0);

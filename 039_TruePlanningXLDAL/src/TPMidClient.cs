@@ -455,13 +455,16 @@ namespace TruePlanningXLDAL
         public string RemoveGlobalEsc( string globalEscalName, IRegBridge regBridge, string tpVersion)
         {
             string returnVal = string.Empty;
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                // The escalation name is sent as the whole command data, and the raw reply is
-                // returned without an error check.
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdRemoveGlobalEsc", globalEscalName));
-                returnVal = pipeSsClient.ReadString();
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                if (pipeSsClient.ReadString() == clientId)
+                {
+                    // The escalation name is sent as the whole command data, and the raw reply is
+                    // returned without an error check.
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdRemoveGlobalEsc", globalEscalName));
+                    returnVal = pipeSsClient.ReadString();
+                }
             }
             return returnVal;
         }
@@ -474,27 +477,33 @@ namespace TruePlanningXLDAL
         public List<string> GetDefaultCountryEscNames(string pName, IRegBridge regBridge, string tpVersion)
         {
             List<string> returnNames = new List<string>();
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdGetDefaultCountryEscNames", pName));
-                string rtnString = pipeSsClient.ReadString();
-                // The reply is a ";" separated list. An empty reply splits into one empty string,
-                // not an empty list.
-                returnNames = rtnString.Split(';').ToList();
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                if (pipeSsClient.ReadString() == clientId)
+                {
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdGetDefaultCountryEscNames", pName));
+                    string rtnString = pipeSsClient.ReadString();
+                    // The reply is a ";" separated list. An empty reply splits into one empty string,
+                    // not an empty list.
+                    returnNames = rtnString.Split(';').ToList();
+                }
             }
             return returnNames;
         }
 
         public void SetDefaultCountryEscNames(string defaults, IRegBridge regBridge, string tpVersion)
         {
-            StreamStringClient pipeSsClient = new StreamStringClient(GetNamedPipe(regBridge, tpVersion));
-            if (pipeSsClient.ReadString() == clientId)
+            using (var pipeClient = GetNamedPipe(regBridge, tpVersion))
             {
-                pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdSetDefaultCountryEscNames", defaults));
-                // The reply is read so the exchange finishes in order, but its content is not
-                // used.
-                string rtnString = pipeSsClient.ReadString();
+                StreamStringClient pipeSsClient = new StreamStringClient(pipeClient);
+                if (pipeSsClient.ReadString() == clientId)
+                {
+                    pipeSsClient.WriteString(JsonTools.GenerateSimpleJsonCmdString("CmdSetDefaultCountryEscNames", defaults));
+                    // The reply is read so the exchange finishes in order, but its content is not
+                    // used.
+                    string rtnString = pipeSsClient.ReadString();
+                }
             }
         }
 

@@ -74,6 +74,21 @@ namespace TruePlanningXL.Tests
         }
 
         [Fact]
+        public void WizardUpdate_TakesEachWizardsOwnRowsOnly()
+        {
+            var wizards = ExcelHost.Sheet(4, null, null, null, null, null, null, null, null,
+                "Board", null, null, null, null, "Cost", "3", null,
+                "Frame", null, null, null, null, "Weight", "9", "lb");
+            var project = ExcelHost.Sheet(4, null, null, null, null, null, null, "Weight", null,
+                null, "Board", null, null, null, "Frame", null, null);
+
+            TruePlanningXLDomain.TPWizard.BuildUpdateGrid(wizards, ref project);
+
+            Assert.Null(project.GetCell(2, 2));
+            Assert.Equal(new object[] { "9", "lb" }, new[] { project.GetCell(3, 2), project.GetCell(3, 3) });
+        }
+
+        [Fact]
         public void FlipAutoCalc_IsSavedWithThePreferences()
         {
             bool before = host.VM.AutoCalcOn();

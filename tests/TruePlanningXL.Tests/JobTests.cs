@@ -55,6 +55,17 @@ namespace TruePlanningXL.Tests
         }
 
         [Fact]
+        public void CreateProject_ThatFails_KeepsTheOpenProjectsFile()
+        {
+            host.Sheets.Remove("PBS");
+
+            host.VM.CreateProject("Book1", "United States", "Default", "2024", false, Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".tpprj"));
+
+            Assert.Contains(host.Messages, m => m.StartsWith("Error: Cannot create project because a valid Excel sheet"));
+            Assert.True(File.Exists(project));
+        }
+
+        [Fact]
         public void Calculate_WritesTheProjectBackToTheSheet()
         {
             host.Commands.Clear();

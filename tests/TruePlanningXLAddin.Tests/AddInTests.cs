@@ -266,6 +266,52 @@ namespace TruePlanningXLAddin.Tests
         }
 
         [Fact]
+        public void FillSheetWithData_LeavesAHiddenSheetHidden()
+        {
+            Excel.Worksheet sheet = host.Sheet("Input Diff", "Input Diff");
+            sheet.Visible = Excel.XlSheetVisibility.xlSheetHidden;
+            var brain = TruePlanningXLBrain.Brain.GetBrains(null);
+            var data = new TruePlanningXLDomain.ExcelData();
+            data.SetDataSize(2, 1);
+            data.SetCell(0, 0, "Input Diff");
+            data.SetCell(1, 0, "Board");
+            try
+            {
+                new Engine.ExcelEngine(brain).ProcessCmd(new TruePlanningXLDomain.ExcelSheetInfo(brain.GetPreferences(), data) { Command = "ExcelCmd_FillSheetWithDataNoFormattingClear", SheetId = "Input Diff" });
+
+                Assert.Equal("Board", sheet.Cells[2, 1].Value2);
+                Assert.Equal(Excel.XlSheetVisibility.xlSheetHidden, sheet.Visible);
+            }
+            finally
+            {
+                sheet.Delete();
+            }
+        }
+
+        [Fact]
+        public void CalibrationColumns_AreReplacedWhereverTheyStand()
+        {
+            Excel.Worksheet sheet = host.Sheet("Calibrated", "Calibrated", "Calibration Target", "Weight");
+            sheet.Cells[2, 2].Value2 = "Estimated Cost";
+            sheet.Cells[2, 3].Value2 = 12.0;
+            var brain = TruePlanningXLBrain.Brain.GetBrains(null);
+            var data = new TruePlanningXLDomain.ExcelData();
+            data.SetDataSize(2, 1);
+            data.SetCell(0, 0, "Calibration Target");
+            data.SetCell(1, 0, "Labor Cost");
+            try
+            {
+                new Engine.ExcelEngine(brain).ProcessCmd(new TruePlanningXLDomain.ExcelSheetInfo(brain.GetPreferences(), data) { Command = "ExcelCmd_ReplaceOrAppendColumnByHeader", SheetId = "Calibrated", CmdData = "0" });
+
+                Assert.Equal(new object[] { "Weight", 12.0, "Calibration Target", "Labor Cost" }, new[] { sheet.Cells[1, 2].Value2, sheet.Cells[2, 2].Value2, sheet.Cells[1, 3].Value2, sheet.Cells[2, 3].Value2 });
+            }
+            finally
+            {
+                sheet.Delete();
+            }
+        }
+
+        [Fact]
         public void UpdateSingleCell_WritesIntoTheNamedSheet()
         {
             Excel.Worksheet sheet = host.Sheet("Calc", "Calculator");

@@ -319,10 +319,10 @@ namespace TruePlanningXLBrain
                     {
                         //drill down to get whether or not metric or imperial
                         string metOrImp = "";
-                        // Walks up from the clicked row to row 3 and takes the nearest "Metric" or
+                        // Walks up from the clicked row to row 2 and takes the nearest "Metric" or
                         // "Imperial" in column 5; if none is found metOrImp stays empty, and
                         // Contains("") then keeps every selection.
-                        for (int i = hdrRw; i > 2; i--)
+                        for (int i = hdrRw; i >= 2; i--)
                         {
                             if (vals[i, 5] != null && vals[i, 5].ToString() == "Metric")
                             { metOrImp = "Metric"; break; }

@@ -177,7 +177,6 @@ namespace TruePlanningXLBrain
                     }
                 }
                 //go through the uploaded list and find a unique name for each
-                int nrow = 1;
                 foreach (string newws in rowList)
                 {
                     string newname = newws;
@@ -189,13 +188,11 @@ namespace TruePlanningXLBrain
                     if (newws != newname)
                     {
                         //search every data row, because rows of this set can appear anywhere on the sheet
-                        nrow++;
                         for (int row = 2; row < ed.RowCnt; row++)
                         {
                             if (narr[row, wName] != null && narr[row, wName].ToString() == newws)
                             {
                                 ed.SetCell(row, wName, newname);
-                                nrow = row;
                             }
                         }
                     }

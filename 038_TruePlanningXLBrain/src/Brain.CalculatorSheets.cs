@@ -286,13 +286,6 @@ namespace TruePlanningXLBrain
 				EDList.First().AppendEData(EDListOut.First());
 			}
 
-			if (EDList.Count() == 0)
-			{
-				LogMsg("FillIndividualCalculstorSheet - no data returned for temporals - stop processing");
-				LogMsg("FillIndividualCalculstorSheet - complete");
-				return;
-			}
-
 			UpdateCalculatorSelectionList(EDList[1], calcId);
 
 			// Any data row (column 2 set) with a value from column 5 onward is marked "No" in the
@@ -385,13 +378,6 @@ namespace TruePlanningXLBrain
 				}
 				EDListOut.First().RemoveColumns(new List<int>() { 0, 1, 2, 3 });
 				EDList.First().AppendEData(EDListOut.First());
-			}
-
-			if (EDList.Count() == 0)
-			{
-				LogMsg("FillIndividualCalculatorSheetDetailed- no data returned for temporals - stop processing");
-				LogMsg("FillIndividualCalculatorSheetDetailed- complete");
-				return;
 			}
 
 			UpdateCalculatorSelectionListGuidToString(EDList[1], calcId);

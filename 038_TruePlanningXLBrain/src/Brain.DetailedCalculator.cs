@@ -299,7 +299,7 @@ namespace TruePlanningXLBrain
             string errStr = string.Empty;
             FillCalculatorInputList();
             // The calculator ID is read from row 0, column 1 of the sheet.
-            string calcId = ((object[,])d.Data)[0, 1].ToString();
+            string calcId = d.Data[0, 1].ToString();
             List<TPCalculatorInput> calcInputListFiltered = calcInputList.Where(z => z.CheckCalcId(calcId)).ToList();
             List<string> hNameFilters = new List<string>();
             foreach (TPCalculatorInput cur in calcInputListFiltered)

@@ -37,7 +37,7 @@ namespace TruePlanningXLBrain
         private void FillPBSSheetInternal()
         {
             ExcelData headerEddyBurger = GetSingleSheetData("ExcelCmd_GetHeadersFromSheet", "Cost Objects");
-            if (headerEddyBurger == null || (object[,])headerEddyBurger.Data == null)
+            if (headerEddyBurger == null || headerEddyBurger.Data == null)
             {
                 LogMsg("FillPBSSheetInternal - Error getting headers");
                 throw new Exception("Call to get headers failed to return data");
@@ -254,7 +254,7 @@ namespace TruePlanningXLBrain
             // The sheet data is re-read so that curRowCount matches the sheet's current number of
             // rows.
             headerEddyBurger = this.EDID("Cost Objects");
-            if (headerEddyBurger == null || (object[,])headerEddyBurger.Data == null)
+            if (headerEddyBurger == null || headerEddyBurger.Data == null)
             {
                 LogMsg("FillPBSSheetInternal - Error getting headers");
                 throw new Exception("Call to get headers failed to return data");
@@ -424,7 +424,7 @@ namespace TruePlanningXLBrain
                     {
                         string display;
                         int curCol = newMetricUnitEDList.First().GetColumnNumberForHeader(1, "Unit~!~" + v.Key);
-                        display = (string)((object[,])newMetricUnitEDList.First().Data)[i, curCol];
+                        display = (string)newMetricUnitEDList.First().Data[i, curCol];
                         if (display == null)
                         {
                             display = "";

@@ -128,11 +128,11 @@ namespace TruePlanningXLBrain
                         {
                             // Columns whose header row says "Metric" are outputs and are never
                             // replayed as changes; a cell that is null on either side is skipped.
-                            if ((((object[,]) origData.Data)[rowCntr, colCntr] != null) 
-                                && (((object[,])newData.Data)[rowCntr, colCntr] != null)
-                                && (((object[,])origData.Data)[rowCntr, colCntr].ToString() !=
-                                ((object[,]) newData.Data)[rowCntr, colCntr].ToString())
-                                && ((((object[,]) newData.Data)[1, colCntr]).ToString() != "Metric"))
+                            if ((origData.Data[rowCntr, colCntr] != null) 
+                                && (newData.Data[rowCntr, colCntr] != null)
+                                && (origData.Data[rowCntr, colCntr].ToString() !=
+                                newData.Data[rowCntr, colCntr].ToString())
+                                && ((newData.Data[1, colCntr]).ToString() != "Metric"))
                             {
                                 // Ignoring is switched off just for this call so the change is
                                 // recorded, then switched back on for the rest of the scan.

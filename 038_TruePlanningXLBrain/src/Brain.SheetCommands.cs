@@ -80,7 +80,7 @@ namespace TruePlanningXLBrain
                 // Reads the cell at row 0, column 1 of the temporal sheet; it throws if Data is
                 // not a 2-D object array or that cell is null, even though the value is not used
                 // afterwards.
-                var rowOneCellOne = ((object[,])blankED.Data)[0, 1].ToString();
+                var rowOneCellOne = blankED.Data[0, 1].ToString();
 
                 //compare the fixed column headers
                 var vsHeaderRetMsg = firstBlankED.CompareColumns(blankED, columnsToFind, headerSearchPlacementAll, $"{dataSheet} sheet has mismatched PBS in the following cells: ");

@@ -395,7 +395,7 @@ namespace TruePlanningXLBrain
                     throw new Exception(string.Format("Excel information for sheet: {0} not obtained", pbs)); 
                 }
                 ExcelData edCur = myEDList.First();
-                string inputName = ((object[,])edCur.Data)[0, 1].ToString();
+                string inputName = edCur.Data[0, 1].ToString();
                 edOut.SetCell(1, col, inputName);
 
                 // Every temporal sheet must list the same cost objects in columns 0-3 as the first
@@ -428,9 +428,9 @@ namespace TruePlanningXLBrain
                 // was copied from the header sheet.
                 for (int row = 2; row < edCur.RowCnt; row++)
                 {
-                    if (((object[,])edCur.Data)[row, rcol] != null)
+                    if (edCur.Data[row, rcol] != null)
                     {
-                        string dateString = ((object[,])edCur.Data)[row, rcol].ToString();
+                        string dateString = edCur.Data[row, rcol].ToString();
                         DateTime locDateTime = DateTime.MinValue;
                         double val = double.MinValue;
                         // A number is taken as an OLE date and written as yyyy-MM-dd, for example
@@ -450,13 +450,13 @@ namespace TruePlanningXLBrain
                             }
                             if (old)
                             {
-                                ((object[,])edOut.Data)[row, rcol] = locDateTime.Year.ToString() + "-" + locDateTime.Month.ToString("d2") + "-" + locDateTime.Day.ToString("d2");
+                                edOut.Data[row, rcol] = locDateTime.Year.ToString() + "-" + locDateTime.Month.ToString("d2") + "-" + locDateTime.Day.ToString("d2");
                             }
                         }
 
                         else if (DateTime.TryParse(dateString, out locDateTime))
                         {
-                            ((object[,])edOut.Data)[row, rcol] = ((object[,])edCur.Data)[row, rcol];
+                            edOut.Data[row, rcol] = edCur.Data[row, rcol];
                         }
 
                     }
@@ -480,9 +480,9 @@ namespace TruePlanningXLBrain
                     // numDecs is 0.
                     for (int col1 = 5; col1 < edCur.ColCnt; col1++)
                     {
-                        if (((object[,])edCur.Data)[row, col1] != null)
+                        if (edCur.Data[row, col1] != null)
                         {
-                            string tempStr = ((object[,])edCur.Data)[row, col1].ToString();
+                            string tempStr = edCur.Data[row, col1].ToString();
                             double val = -1;
                             if (double.TryParse(tempStr, out val))
                             {
@@ -510,9 +510,9 @@ namespace TruePlanningXLBrain
                             {
                                 line.Append("\",\"");
                             }
-                            if (((object[,])edCur.Data)[row, ci] != null)
+                            if (edCur.Data[row, ci] != null)
                             {
-                                string tempStr = ((object[,])edCur.Data)[row, ci].ToString();
+                                string tempStr = edCur.Data[row, ci].ToString();
                                 double val = -1;
                                 if (double.TryParse(tempStr, out val))
                                 {
@@ -542,7 +542,7 @@ namespace TruePlanningXLBrain
                     line.Append("\"]");
                     if (line.ToString() != "[]")
                     {
-                        ((object[,])edOut.Data)[row, col] = line.ToString();
+                        edOut.Data[row, col] = line.ToString();
                     }
                 }
                 //increment the cost object number for the worksheet
@@ -562,7 +562,7 @@ namespace TruePlanningXLBrain
             for (int i = 4; i < edOut.ColCnt; i++)
             {
                 sb.Append(";");
-                sb.Append(((object[,])edOut.Data)[1, i]);
+                sb.Append(edOut.Data[1, i]);
             }
 
             string retstr = eb.myTP.TestFastComNativeUpdateTemporals(td, sb.ToString());
@@ -662,7 +662,7 @@ namespace TruePlanningXLBrain
                         {
                             Row = tup.Item1 - 2,
                             Column = inputCols.IndexOf(tup.Item2),
-                            Value = ((object[,])ed.Data)[tup.Item1, tup.Item2]
+                            Value = ed.Data[tup.Item1, tup.Item2]
                         };
                         tuples.Add(t);
                     }
@@ -722,9 +722,9 @@ namespace TruePlanningXLBrain
                 object[,] sheetArr = ed.GetSingleColumnArray(0);
                 ExcelData edExisting = eb.myTP.GetEscData(TPFileName).First();
                 List<string> setNames = new List<string>();
-                for (int row = 2; row < ((object[,])edExisting.Data).GetLength(0); row++)
+                for (int row = 2; row < edExisting.Data.GetLength(0); row++)
                 {
-                    setNames.Add(((object[,])edExisting.Data)[row, 0].ToString());
+                    setNames.Add(edExisting.Data[row, 0].ToString());
                 }
                 //find the name in Excel data
                 for (int row = 2; row < sheetArr.Length; row++)
@@ -870,7 +870,7 @@ namespace TruePlanningXLBrain
             {
                 // myEDList can contain sheets other than Input View ones. Only those whose cell
                 // (0,0) reads "Input View" are used.
-                if (Object.Equals(((object[,])ed.Data)[0, 0], "Input View"))
+                if (Object.Equals(ed.Data[0, 0], "Input View"))
                 {
                     edDataList.Add(ed);
                 }
@@ -885,7 +885,7 @@ namespace TruePlanningXLBrain
                 //we will only copy data from a sheet if the number is not 0
                 for (int col = 4; col < ed.ColCnt; col++)
                 {
-                    if (((object[,])ed.Data)[inRow, col] != null && !String.IsNullOrEmpty(((object[,])ed.Data)[inRow, col].ToString()))
+                    if (ed.Data[inRow, col] != null && !String.IsNullOrEmpty(ed.Data[inRow, col].ToString()))
                     {
                         //now lets find where that header exists on the PBS
                         int headerCol = -1;
@@ -893,7 +893,7 @@ namespace TruePlanningXLBrain
                         // case or type counts as a new input.
                         for (int col1 = 3; col1 < edPBS.ColCnt; col1++)
                         {
-                            if (((object[,])edPBS.Data)[pbsRow, col1] != null && Object.Equals(((object[,])edPBS.Data)[pbsRow, col1], ((object[,])ed.Data)[inRow, col]))
+                            if (edPBS.Data[pbsRow, col1] != null && Object.Equals(edPBS.Data[pbsRow, col1], ed.Data[inRow, col]))
                             {
                                 //ok here is a match
                                 headerCol = col1;
@@ -905,7 +905,7 @@ namespace TruePlanningXLBrain
                         {
                             headerCol = edPBS.ColCnt;
                             edPBS.AddColumn(headerCol);
-                            ((object[,])edPBS.Data)[pbsRow, headerCol] = ((object[,])ed.Data)[inRow, col];
+                            edPBS.Data[pbsRow, headerCol] = ed.Data[inRow, col];
                         }
                         //find the first match for the value of col 0 in PBS
                         int first = pbsRow;
@@ -920,7 +920,7 @@ namespace TruePlanningXLBrain
                             //start at the last match pbsRow
                             for (int row1 = last + 1; row1 < edPBS.RowCnt; row1++)
                             {
-                                if (Object.Equals(((object[,])ed.Data)[row, inCol], ((object[,])edPBS.Data)[row1, pbsCol]))
+                                if (Object.Equals(ed.Data[row, inCol], edPBS.Data[row1, pbsCol]))
                                 {
                                     first = row1;
                                     break;
@@ -930,7 +930,7 @@ namespace TruePlanningXLBrain
                             if (first != last)
                             {
                                 //set it
-                                ((object[,])edPBS.Data)[first, headerCol] = ((object[,])ed.Data)[row, col];
+                                edPBS.Data[first, headerCol] = ed.Data[row, col];
                                 last = first;
                             }
                         }

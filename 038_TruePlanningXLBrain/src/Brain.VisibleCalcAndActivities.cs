@@ -443,14 +443,14 @@ namespace TruePlanningXLBrain
             {
                 for (int k = 0; k < modelInputs.First().ColCnt - 1; k++)
                 {
-                    if (((object[,])modelInputs.First().Data)[i, k] != null)
+                    if (modelInputs.First().Data[i, k] != null)
                     {
                         for (int j = i + 1; j < modelInputs.First().RowCnt; j++)
                         {
-                            if (((object[,])modelInputs.First().Data)[j, k] != null)
+                            if (modelInputs.First().Data[j, k] != null)
                                 break;
                             else
-                                ((object[,])modelInputs.First().Data)[j, k] = ((object[,])modelInputs.First().Data)[j - 1, k];
+                                modelInputs.First().Data[j, k] = modelInputs.First().Data[j - 1, k];
                         }
                     }
                 }
@@ -459,12 +459,12 @@ namespace TruePlanningXLBrain
             for (int i = 0; i < modelInputs.First().RowCnt; i++)
             {
                 // Only rows where all four key columns are non-null after the fill are used.
-                if (((object[,])modelInputs.First().Data)[i, 0] != null && ((object[,])modelInputs.First().Data)[i, 1] != null && ((object[,])modelInputs.First().Data)[i, 2] != null && ((object[,])modelInputs.First().Data)[i, 3] != null)
+                if (modelInputs.First().Data[i, 0] != null && modelInputs.First().Data[i, 1] != null && modelInputs.First().Data[i, 2] != null && modelInputs.First().Data[i, 3] != null)
                 {
-                    string coName = ((object[,])modelInputs.First().Data)[i, 0].ToString();
-                    string familyName = ((object[,])modelInputs.First().Data)[i, 1].ToString();
-                    string ActName = ((object[,])modelInputs.First().Data)[i, 2].ToString();
-                    string ResName = ((object[,])modelInputs.First().Data)[i, 3].ToString();
+                    string coName = modelInputs.First().Data[i, 0].ToString();
+                    string familyName = modelInputs.First().Data[i, 1].ToString();
+                    string ActName = modelInputs.First().Data[i, 2].ToString();
+                    string ResName = modelInputs.First().Data[i, 3].ToString();
                     var currCo = coData.Where(z => z.Name == coName && z.FamilyName == familyName);
                     // Two cost objects with the same name and family cannot be merged into one, so
                     // this throws. Rows whose cost object is not in coData are skipped.

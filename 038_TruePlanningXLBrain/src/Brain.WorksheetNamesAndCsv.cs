@@ -146,8 +146,8 @@ namespace TruePlanningXLBrain {
                         }
                         // data.Data must be an object[,] with at least RowCnt rows and ColCnt
                         // columns, zero based; otherwise the cast or the indexing throws.
-                        if (((object[,])data.Data)[row, col] != null && !string.IsNullOrEmpty(((object[,])data.Data)[row, col].ToString())) {
-                            sb.Append(string.Format("\"{0}\"", ((object[,])data.Data)[row, col]));
+                        if (data.Data[row, col] != null && !string.IsNullOrEmpty(data.Data[row, col].ToString())) {
+                            sb.Append(string.Format("\"{0}\"", data.Data[row, col]));
                         }
                         else {
                             sb.Append("\"\"");

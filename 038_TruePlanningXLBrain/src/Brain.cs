@@ -269,36 +269,36 @@ namespace TruePlanningXLBrain
             {
                 for (int y = 0; y < newData.ColCnt; y++)
                 {
-                    if (((object[,])newData.Data)[x, y] == null)
+                    if (newData.Data[x, y] == null)
                     {
-                        if (((object[,])pbsStructureData.Data)[x, y] != null)
+                        if (pbsStructureData.Data[x, y] != null)
                         {
                             if (pbsFormatMisMatch == false)
                             {
                                 ret += "PBS format mismatch:";
                             }
                             pbsFormatMisMatch = true;
-                            ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:" + ((object[,])pbsStructureData.Data)[x, y] + " Actual Value:NULL ";
+                            ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:" + pbsStructureData.Data[x, y] + " Actual Value:NULL ";
                         }
                     }
-                    else if (((object[,])pbsStructureData.Data)[x, y] == null)
+                    else if (pbsStructureData.Data[x, y] == null)
                     {
                         if (pbsFormatMisMatch == false)
                         {
                             ret += "PBS format mismatch:";
                         }
                         pbsFormatMisMatch = true;
-                        ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:NULL Actual Value:" + ((object[,])newData.Data)[x, y] + " ";
+                        ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:NULL Actual Value:" + newData.Data[x, y] + " ";
 
                     }
-                    else if (((object[,])newData.Data)[x, y].Equals(((object[,])pbsStructureData.Data)[x, y]) == false)
+                    else if (newData.Data[x, y].Equals(pbsStructureData.Data[x, y]) == false)
                     {
                         if (pbsFormatMisMatch == false)
                         {
                             ret += "PBS format mismatch:";
                         }
                         pbsFormatMisMatch = true;
-                        ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:" + ((object[,])pbsStructureData.Data)[x, y] + " Actual Value:" + ((object[,])newData.Data)[x, y] + " ";
+                        ret += "\n" + "Row:" + x + " Col:" + y + " -- Expected Value:" + pbsStructureData.Data[x, y] + " Actual Value:" + newData.Data[x, y] + " ";
                     }
                 }
 
@@ -342,19 +342,19 @@ namespace TruePlanningXLBrain
             // The sheet counts as a PBS sheet only when cell [0,0] is "Cost Objects" and the four
             // fixed row 1 headers match the localized Order, Level, CO Name and Cost Object Type
             // labels.
-            if (((object[,])edHeaders.Data)[0, 0] == null) return false;
+            if (edHeaders.Data[0, 0] == null) return false;
 
-            if (((object[,])edHeaders.Data)[0, 0].ToString() != "Cost Objects")
+            if (edHeaders.Data[0, 0].ToString() != "Cost Objects")
                 return false;
 
-            if (((object[,])edHeaders.Data)[1, 0] == null || ((object[,])edHeaders.Data)[1, 1] == null ||
-                ((object[,])edHeaders.Data)[1, 2] == null || ((object[,])edHeaders.Data)[1, 3] == null)
+            if (edHeaders.Data[1, 0] == null || edHeaders.Data[1, 1] == null ||
+                edHeaders.Data[1, 2] == null || edHeaders.Data[1, 3] == null)
                 return false;
 
-            if (((object[,])edHeaders.Data)[1, 0].ToString() != LRS("XLHeader_Order")) return false;
-            if (((object[,])edHeaders.Data)[1, 1].ToString() != LRS("XLHeader_Level")) return false;
-            if (((object[,])edHeaders.Data)[1, 2].ToString() != LRS("XLHeader_COName")) return false;
-            if (((object[,])edHeaders.Data)[1, 3].ToString() != LRS("XLHeader_CostObjectType")) return false;
+            if (edHeaders.Data[1, 0].ToString() != LRS("XLHeader_Order")) return false;
+            if (edHeaders.Data[1, 1].ToString() != LRS("XLHeader_Level")) return false;
+            if (edHeaders.Data[1, 2].ToString() != LRS("XLHeader_COName")) return false;
+            if (edHeaders.Data[1, 3].ToString() != LRS("XLHeader_CostObjectType")) return false;
             return true;
         }
 
@@ -461,22 +461,22 @@ namespace TruePlanningXLBrain
                         // empty and the column is added or copied in.
                         if (colNum < edHeading.ColCnt)
                         {
-                            if (((object[,])edHeading.Data)[0, colNum] != null && ((object[,])edHeading.Data)[0, colNum].ToString() == "Metric")
+                            if (edHeading.Data[0, colNum] != null && edHeading.Data[0, colNum].ToString() == "Metric")
                             {
                                 // Metric headers carry a unit suffix that is stripped so the bare
                                 // name can be compared with the preference name.
-                                currentHeading = ExcelData.RemoveUnitFromMetric(((object[,])edHeading.Data)[1, colNum].ToString());
+                                currentHeading = ExcelData.RemoveUnitFromMetric(edHeading.Data[1, colNum].ToString());
                             }
                             else
                             {
-                                currentHeading = ((object[,])edHeading.Data)[1, colNum]?.ToString() ?? "";
+                                currentHeading = edHeading.Data[1, colNum]?.ToString() ?? "";
                             }
                         }
 
                         // A column is added or moved only when it is past the sheet end or holds a
                         // different, non-empty heading; a null heading in an existing column
                         // leaves the sheet as is.
-                        if ((colNum >= edHeading.ColCnt) || ((((object[,])edHeading.Data)[1, colNum] != null) && (currentHeading != inputName)))
+                        if ((colNum >= edHeading.ColCnt) || ((edHeading.Data[1, colNum] != null) && (currentHeading != inputName)))
                         {
                             // The lookup results are 0-based, so + 1 makes them 1-based for Excel
                             // and turns a not-found result into 0, which is tested below.
@@ -516,20 +516,20 @@ namespace TruePlanningXLBrain
             // deleting.
             for (int i = 4; i < newHeading.ColCnt; i++)
             {
-                if (((object[,])newHeading.Data)[1, i] != null)
+                if (newHeading.Data[1, i] != null)
                 {
                     string name;
                     string type = "";
                     // evaluate if input or metric
-                    if (((object[,])newHeading.Data)[0, i] == null || ((object[,])newHeading.Data)[0, i].ToString() == "")
+                    if (newHeading.Data[0, i] == null || newHeading.Data[0, i].ToString() == "")
                     {
                         type = "Input";
-                        name = ((object[,])newHeading.Data)[1, i].ToString();
+                        name = newHeading.Data[1, i].ToString();
                     }
                     else
                     {
-                        type = ((object[,])newHeading.Data)[0, i].ToString();
-                        name = ExcelData.RemoveUnitFromMetric(((object[,])newHeading.Data)[1, i].ToString());
+                        type = newHeading.Data[0, i].ToString();
+                        name = ExcelData.RemoveUnitFromMetric(newHeading.Data[1, i].ToString());
                     }
                     // is this heading still in the prefs? if not, delete
                     if (myPrefs.selectedImpMet.Where(z => z.Value.Name == name && z.Value.Type == type).Count() == 0)

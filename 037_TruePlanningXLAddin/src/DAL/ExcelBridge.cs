@@ -410,9 +410,9 @@ namespace TruePlanningXLAddin.DAL
                             {
                                 // Null cells stay null in colData. Writing null leaves the target
                                 // cell empty.
-                                if (((object[,])dat.Data)[i, j] != null)
+                                if (dat.Data[i, j] != null)
                                 {
-                                    colData[i, 0] = ((object[,])dat.Data)[i, j];
+                                    colData[i, 0] = dat.Data[i, j];
                                 }
                             }
                             

@@ -200,9 +200,9 @@ namespace TruePlanningXLAddin.Engine
 
                         for(int j = 0; j < exData.RowCnt; j++)
                         {
-                            if ((exData.Data as object[,])[j, k] != null)
+                            if (exData.Data[j, k] != null)
                             {
-                                objData[j, 0] = (exData.Data as object[,])[j, k];
+                                objData[j, 0] = exData.Data[j, k];
                             }
                         }
 

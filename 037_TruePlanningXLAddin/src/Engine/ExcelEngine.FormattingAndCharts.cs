@@ -97,7 +97,7 @@ namespace TruePlanningXLAddin.Engine
             using (StreamWriter sw = new System.IO.StreamWriter(@"c:\a\bulkExcelDump.csv", true))
             {
                 StringBuilder sb = new StringBuilder();
-                object[,] data = (object[,])si.EData.Data;
+                object[,] data = si.EData.Data;
                 // Unlike GetValuesRow, the indexing here is 0-based, from 0 to RowCnt-1 and 0 to
                 // ColCnt-1.
                 for (int rowIndex = 0; rowIndex < si.EData.RowCnt; rowIndex++)

@@ -345,7 +345,7 @@ namespace TruePlanningXLAddin.Engine
             var ROW_COLTYPENOTE = 0;
             var ROW_COLTYPE = 1;
             var ROW_COLHEADER = 2;
-            var data = (object[,])sheetData.Data;
+            var data = sheetData.Data;
             // The data is zero-based. Columns before index 4 and rows before index 2 hold labels
             // rather than values. Row 0 is the type note, row 1 is the column type, and column 2
             // is the row header.

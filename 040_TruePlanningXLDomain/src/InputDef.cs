@@ -381,10 +381,9 @@ namespace TruePlanningXLDomain
             if (ret.Contains("Weight;"))
             { ret = ret.Replace("Weight;", "Weight;lbs"); }
 
-            // These names take a Number type, but their values are text. The Component Type
-            // replacement also adds a ";" after the name.
+            // These names take a Number type, but their values are text.
             if (ret.Contains("Component Type (Number;"))
-            { ret = ret.Replace("Component Type (Number;", "Component Type; (Text;"); }
+            { ret = ret.Replace("Component Type (Number;", "Component Type (Text;"); }
             if (ret.Contains("Security Level (Number;"))
             { ret = ret.Replace("Security Level (Number;", "Security Level (Text;"); }
             if (ret.Contains("No Upgrades (Number;"))

@@ -36,7 +36,7 @@ namespace Microsoft.Office.Tools.Excel
 
 namespace Microsoft.VisualStudio.Tools.Applications.Runtime
 {
-    // Nothing uses the attribute; it holds the namespace that the add-in's ExcelEngine.2.cs names in a using.
+    // Nothing uses the attribute; it holds the namespace that the add-in's ExcelEngine.CalibrationColumns.cs names in a using.
     [AttributeUsage(AttributeTargets.Class)]
     public sealed class StartupObjectAttribute : Attribute { }
 }

@@ -164,18 +164,13 @@ Public Class Packager
                     mHeartMutex.ReleaseMutex()
                 End Try
 
-                'Am I overthinking this? What if one increment set gets suspended in the 
-                'middle of getting written, then another thread runs because of a 
-                'Thread.Sleep, increments the number, and then reads it? It won't get 
-                'the next number after it's been incremented, and won't set a unique 
-                'ID. Therefore, we need a mutex (or CompareExchange) in this scenario
-                Threading.Interlocked.Increment(mLastHeartbeatId)
+                Dim id As Integer = Threading.Interlocked.Increment(mLastHeartbeatId)
 
-                heartbeat.Register(mLastHeartbeatId)
+                heartbeat.Register(id)
 
                 AddListener(heartbeat)
 
-                Return mLastHeartbeatId
+                Return id
             Else
                 Return -1
             End If

@@ -13,7 +13,8 @@ Friend Class ProgressCatcher
         mEvents = New ZipEvents
         If (flags And EventFlags.BuildingZip) Then
             AddHandler Me.mEvents.BuildingZipByteProgression, AddressOf Me.OnBuildingZipByteProgression
-        ElseIf (flags And EventFlags.ReadingZip) Then
+        End If
+        If (flags And EventFlags.ReadingZip) Then
             AddHandler Me.mEvents.ReadingZipItemProgression, AddressOf Me.OnReadingZipItemProgression
         End If
     End Sub

@@ -166,7 +166,7 @@ Public MustInherit Class SourceBase
     End Function
 
     Protected Overridable Sub Dispose(disposing As Boolean)
-        If disposing Then
+        If disposing AndAlso mChildren IsNot Nothing Then
             'notify children
             For Each child As SourceBase In mChildren
                 Try

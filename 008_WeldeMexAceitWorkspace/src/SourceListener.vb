@@ -39,7 +39,7 @@ Public Class SourceListener
     End Sub
 
     Protected Overridable Overloads Sub Dispose(disposing As Boolean)
-        If disposing Then
+        If disposing AndAlso mSource IsNot Nothing Then
             mSource.RemoveListener(Me, mType)
             mSource = Nothing
             mBroadcastDelegate = Nothing

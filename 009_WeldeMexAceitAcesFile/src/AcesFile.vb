@@ -284,8 +284,9 @@ Imports WeldeMex.Aceit.Common
             ' SaveAs while the session is open.
             File.Copy(mOriginalFilePath, mWorkingFilePath)
             ' Read in the content information for the file
+            Dim stream As FileStream = Nothing
             Try
-                Dim stream As New FileStream(mWorkingFilePath, FileMode.Open, FileAccess.Read)
+                stream = New FileStream(mWorkingFilePath, FileMode.Open, FileAccess.Read)
                 Dim checkSumPassed As Boolean = False
 
                 ' Populate the summary information with the file
@@ -311,6 +312,9 @@ Imports WeldeMex.Aceit.Common
             Catch exc As Exception
                 ' On an exception the temp folder and lock stay in place. The caller decides
                 ' through ignoreErrors whether the session is usable.
+                If stream IsNot Nothing Then
+                    stream.Close()
+                End If
                 Return ignoreErrors
             End Try
         End If
@@ -492,6 +496,8 @@ Imports WeldeMex.Aceit.Common
                 newEntry.FileName = newFileName
                 newEntry.CatalogID = entry.CatalogID
                 newEntry.Size = entry.Size
+                newEntry.StartIndex = entry.StartIndex
+                newEntry.HasModified = True
                 newEntry.Status = FileStatusEnum.NewFile
 
                 Dim packetStream As New FileStream(mWorkingFilePath, FileMode.Open, FileAccess.Read)
@@ -505,7 +511,13 @@ Imports WeldeMex.Aceit.Common
                 packetStream.Position = mPacketOffset + entry.StartIndex
 
                 ' CreateNew throws if a modified file with the new name already exists.
-                Dim tempStream As New FileStream(GetModifiedFilePath(newFileName), FileMode.CreateNew)
+                Dim tempStream As FileStream
+                Try
+                    tempStream = New FileStream(GetModifiedFilePath(newFileName), FileMode.CreateNew)
+                Catch
+                    packetStream.Close()
+                    Throw
+                End Try
                 Dim size As Long = entry.Size
                 For idx As Long = 1 To size
                     tempStream.WriteByte(CType(packetStream.ReadByte(), Byte))
@@ -649,7 +661,7 @@ Imports WeldeMex.Aceit.Common
         ' This runs on every call, even when the packet write failed. Its timestamp is what
         ' recovery uses to detect unsaved work.
         mCatalog.SaveToDisk(GetModifiedFilePath(CATALOG_FILE_NAME))
-        Return True
+        Return size <> -1
     End Function
 
     Public Function WriteFileContent(
@@ -792,6 +804,8 @@ Imports WeldeMex.Aceit.Common
             If result = False Then
                 Return ModifyProtectionStatusEnum.FailedWithPartialUpdate
             End If
+            DeleteDirectory(backupFolderPath)
+            Return ModifyProtectionStatusEnum.Failed
         End If
 
         ' If the process was a success, then delete the backup folder
@@ -826,10 +840,15 @@ Imports WeldeMex.Aceit.Common
         ' recover. Therefore exit the function but return True because no error occured
         If IO.File.Exists(GetModifiedFilePath(CATALOG_FILE_NAME)) Then
             mCatalog = ReadCatalog(GetModifiedFilePath(CATALOG_FILE_NAME), True)
+            If mCatalog Is Nothing Then
+                Return False
+            End If
         Else
             ' Without a modified catalog no edits were recorded, so the saved catalog is used
             ' as is.
             mCatalog = oldCatalog
+            mWorkingFilePath = mOriginalFilePath
+            OpenLockFile()
             Return True
         End If
 

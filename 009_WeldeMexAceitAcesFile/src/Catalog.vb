@@ -319,7 +319,7 @@ Public Class Catalog
     Public Function SaveToDisk(ByVal filePath As String) As Boolean
 
         Dim xmlCat As String = GetCatalogString()
-        Dim data() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(xmlCat)
+        Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(xmlCat)
         Dim myPacket As New Packet(mCatalogTag)
         Return (myPacket.SetData(data, mPassword, filePath) > 0L)
     End Function
@@ -360,9 +360,9 @@ Public Class Catalog
 
     Public Function WriteXML(stream As IO.Stream) As Boolean
         Dim xmlCat As String = GetCatalogString()
-        Dim data() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(xmlCat)
+        Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(xmlCat)
 
-        mCatalogTag.PacketSize = xmlCat.Length
+        mCatalogTag.PacketSize = data.Length
         mCatalogTag.Write(stream)
         stream.Write(data, 0, data.Length)
 
@@ -376,7 +376,7 @@ Public Class Catalog
     Private Function ParseCatalogData(bytes() As Byte) As Boolean
         Try
             'Convert to string
-            Dim xmlCat As String = System.Text.ASCIIEncoding.ASCII.GetString(bytes)
+            Dim xmlCat As String = System.Text.Encoding.UTF8.GetString(bytes)
 
             Dim mySchema As New XmlDocument
             mySchema.LoadXml(xmlCat)

@@ -99,8 +99,10 @@ Public Class EncryptionFilter
         Else
             myAlg = New System.Security.Cryptography.AesCryptoServiceProvider
         End If
-        myAlg.Key = HashedKey
-        myAlg.IV = HashedKey
+        Dim keyBytes() As Byte = HashedKey
+        If Me.Method = EncryptionSchemeEnum.DES Then ReDim Preserve keyBytes(7)
+        myAlg.Key = keyBytes
+        myAlg.IV = keyBytes
 
         Return myAlg
     End Function

@@ -7,6 +7,10 @@ Public Class InvalidPasswordException
    Public Sub New(ByVal message As String)
       MyBase.New(message)
    End Sub
+
+   Public Sub New(ByVal message As String, ByVal innerException As Exception)
+      MyBase.New(message, innerException)
+   End Sub
 End Class
 
 Public Class Packet
@@ -86,7 +90,7 @@ Public Class Packet
                Dim cryptFilter As New EncryptionFilter(mTag.EncryptionScheme, password)
                content = cryptFilter.Decrypt(content)
             Catch ex As Exception
-               Throw New Exception("Invalid password.")
+               Throw New InvalidPasswordException("Invalid password.", ex)
             End Try
          End If
 
@@ -134,14 +138,15 @@ Public Class Packet
       mTag.PacketChecksum = sumFilter.GetChecksum(packetData)
       mTag.PacketSize = packetData.Length
 
-      Dim outFile As New System.IO.FileStream(filePath, FileMode.Create)
-      mTag.Write(outFile)
-      outFile.Write(packetData, 0, packetData.Length)
+      Using outFile As New System.IO.FileStream(filePath, FileMode.Create)
+         mTag.Write(outFile)
+         outFile.Write(packetData, 0, packetData.Length)
 
-      Dim result As Long = outFile.Length
-      outFile.Close()
+         Dim result As Long = outFile.Length
+         outFile.Close()
 
-      Return result
+         Return result
+      End Using
 
    End Function 'SetData
 
@@ -192,12 +197,13 @@ Public Class Packet
       mTag.PacketChecksum = sumFilter.GetChecksum(activeContent)
       mTag.PacketSize = activeContent.Length
 
-      Dim outFile As New System.IO.FileStream(filePath, FileMode.Create)
-      mTag.Write(outFile)
-      outFile.Write(activeContent, 0, activeContent.Length)
-      Dim result As Long = outFile.Length
-      outFile.Close()
-      Return result
+      Using outFile As New System.IO.FileStream(filePath, FileMode.Create)
+         mTag.Write(outFile)
+         outFile.Write(activeContent, 0, activeContent.Length)
+         Dim result As Long = outFile.Length
+         outFile.Close()
+         Return result
+      End Using
    End Function
 
 

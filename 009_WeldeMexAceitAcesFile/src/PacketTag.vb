@@ -143,6 +143,7 @@ Public Class PacketTag
    Public Function Write(ByVal target As Stream) As Boolean
       Dim tag() As Byte = BuildTag()
       target.Write(tag, 0, tag.Length)
+      Return True
    End Function
 
 

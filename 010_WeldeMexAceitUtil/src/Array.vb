@@ -31,7 +31,12 @@ Public Class Array
                     ' Only the left element's type picks the comparison. The right element is
                     ' passed to CompareTo as it is.
                     If (TypeOf array0(num) Is IComparable) Then
-                        If CType(array0(num), IComparable).CompareTo(array1(num)) <> 0 Then Return False
+                        Try
+                            If CType(array0(num), IComparable).CompareTo(array1(num)) <> 0 Then Return False
+                        Catch ex As ArgumentException
+                            ' Elements whose types cannot be compared count as unequal.
+                            Return False
+                        End Try
                     Else
                         ' Values that are not comparable fall back to reference identity, so
                         ' two Nothing elements match.

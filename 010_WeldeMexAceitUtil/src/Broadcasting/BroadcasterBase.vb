@@ -123,7 +123,9 @@ Namespace Broadcasting
             Dim d As New BroadcastDelegate(AddressOf listener.OnBroadcastReceived)
             ' Delegates are equal when target and method match. Adding the same listener twice to
             ' one group therefore throws on the duplicate Hashtable key.
-            Me.mListeners(groupId).Add(d, listener)
+            SyncLock Me.mListeners(groupId).SyncRoot
+                Me.mListeners(groupId).Add(d, listener)
+            End SyncLock
         End Sub
 
         Protected Overloads Sub RemoveListener(ByVal listener As IBroadcastListener)
@@ -185,11 +187,13 @@ Namespace Broadcasting
 
         Private Function GetDelegate(ByVal listener As IBroadcastListener, ByVal groupId As Integer) As BroadcastDelegate
             If 0 <= groupId AndAlso groupId < Me.mBroadcastGroupCount Then
-                For Each d As BroadcastDelegate In mListeners(groupId).Keys
-                    ' Each value is the listener the delegate key was built from. The comparison
-                    ' is by reference.
-                    If CType(mListeners(groupId)(d), IBroadcastListener) Is listener Then Return d
-                Next
+                SyncLock mListeners(groupId).SyncRoot
+                    For Each d As BroadcastDelegate In mListeners(groupId).Keys
+                        ' Each value is the listener the delegate key was built from. The comparison
+                        ' is by reference.
+                        If CType(mListeners(groupId)(d), IBroadcastListener) Is listener Then Return d
+                    Next
+                End SyncLock
             Else : Return Nothing
             End If
         End Function
@@ -197,7 +201,9 @@ Namespace Broadcasting
         Private Sub RemoveDelegate(ByVal [delegate] As BroadcastDelegate, ByVal groupId As Integer)
             If 0 <= groupId AndAlso groupId < Me.mBroadcastGroupCount Then
                 ' Out-of-range group ids are ignored silently.
-                mListeners(groupId).Remove([delegate])
+                SyncLock mListeners(groupId).SyncRoot
+                    mListeners(groupId).Remove([delegate])
+                End SyncLock
             End If
         End Sub
 

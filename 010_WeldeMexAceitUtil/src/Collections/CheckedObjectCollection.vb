@@ -51,7 +51,9 @@ Namespace Collections
                     Return -1
                 End If
             ElseIf Not Contains(item) Then
-                MyBase._Add(item)
+                Return MyBase._Add(item)
+            Else
+                Return -1
             End If
         End Function
 

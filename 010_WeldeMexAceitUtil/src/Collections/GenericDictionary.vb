@@ -36,6 +36,10 @@ Namespace Collections
             Set(ByVal value As T)
                 ' Assigning through the indexer skips QueryAdding and NotifyAdded. A new key set
                 ' this way raises no Adding or Added event, and its Modified event is not relayed.
+                Dim oldValue As Object = mInnerList.Item(key)
+                If TypeOf oldValue Is Events.IModificationEvents AndAlso oldValue IsNot CObj(value) Then
+                    RemoveHandler DirectCast(oldValue, Events.IModificationEvents).Modified, AddressOf Me.OnItemModified
+                End If
                 mInnerList.Item(key) = value
                 If mEvents Then
                     RaiseEvent Modified(Me, New Events.ModifiedEventArgs(Runtime.GetCallingMethod))
@@ -154,6 +158,10 @@ Namespace Collections
                         If QueryAdding(item) Then
                             ' Unlike Add, indexer assignment overwrites an existing key instead of
                             ' throwing, and the replaced value gets no Removing or Removed event.
+                            Dim oldValue As Object = mInnerList(key)
+                            If TypeOf oldValue Is Events.IModificationEvents Then
+                                RemoveHandler DirectCast(oldValue, Events.IModificationEvents).Modified, AddressOf Me.OnItemModified
+                            End If
                             mInnerList(key) = item
                             addedList.Add(item)
                         End If

@@ -268,7 +268,7 @@ Namespace Collections
             ' like a Find miss.
             If Me.QueryAdding(item) Then
                 Dim index As Integer = Me.SortedAdd(item)
-                Me.NotifyAdded(index, New T() {item})
+                If index >= 0 Then Me.NotifyAdded(index, New T() {item})
                 Return index
             Else
                 Return Not Me.mInnerList.Count
@@ -342,10 +342,10 @@ Namespace Collections
         ''' clears the sorted flag. Returns False if the item is already at index.
         ''' </summary>
         Protected Overridable Function _Move(ByVal index As Integer, ByVal item As T) As Boolean
-            If index >= 0 AndAlso index <= Me.mInnerList.Count Then
+            If index >= 0 AndAlso index < Me.mInnerList.Count Then
                 Dim pos As Integer = Me.mInnerList.IndexOf(item)
 
-                If pos <> index Then
+                If pos >= 0 AndAlso pos <> index Then
                     Me.mIsSorted = False
                     Me.mInnerList.RemoveAt(pos)
                     Me.mInnerList.Insert(index, item)
@@ -355,7 +355,7 @@ Namespace Collections
                 End If
             Else
                 If Me.mRaisesErrors Then
-                    Throw New ArgumentOutOfRangeException("index", index, String.Format("index must be between 0 and {0}", Me.mInnerList.Count))
+                    Throw New ArgumentOutOfRangeException("index", index, String.Format("index must be between 0 and {0}", Me.mInnerList.Count - 1))
                 Else
                     Return False
                 End If

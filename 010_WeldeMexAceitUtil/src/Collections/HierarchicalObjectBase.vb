@@ -316,14 +316,14 @@ Namespace Collections
 		Public Function IsAncestor(ByVal o As HierarchicalObjectBase) As Boolean
 			' The check is strict, so an object is never its own ancestor. The result is False
 			' when the parent chain ends.
-			Dim oParent As HierarchicalObjectBase = Me.Parent
+			Dim oParent As HierarchicalObjectBase = o
 
 			Do While oParent IsNot Nothing
-				If o Is oParent Then
+				oParent = oParent.Parent
+
+				If Me Is oParent Then
 					Return True
 				End If
-
-				oParent = oParent.Parent
 			Loop
 		End Function
 

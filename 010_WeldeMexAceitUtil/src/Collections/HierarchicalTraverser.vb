@@ -80,6 +80,7 @@ Namespace Collections
 			' object, and an empty root yields False.
 			If mCurrentObject Is Nothing Then
 				If mIsBeforeFirst AndAlso (mRoot IsNot Nothing) Then
+					mIsBeforeFirst = False
 					' Get first object by asking for the root object
 					If mRoot.Count > 0 Then
 						' Start with first object in given collection

@@ -73,7 +73,7 @@ Namespace Collections
 
 				Return oItem
 			ElseIf Me.mItemFactory Is Nothing Then
-				Throw New InvalidOperationException(String.Format("{0} factory not provided", TypeName(GetType(T))))
+				Throw New InvalidOperationException(String.Format("{0} factory not provided", GetType(T).Name))
 			End If
 		End Function
 

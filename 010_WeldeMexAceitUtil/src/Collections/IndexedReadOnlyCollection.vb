@@ -245,7 +245,7 @@ Namespace Collections
 		''' </summary>
 		Private Function CheckLock() As Boolean
 			If Me.mIsLocked Then
-				Throw New InvalidOperationException(String.Format("{0} collection is locked", TypeName(GetType(T))))
+				Throw New InvalidOperationException(String.Format("{0} collection is locked", GetType(T).Name))
 			Else
 				Return True
 			End If

@@ -20,10 +20,12 @@ Public Class ParametersCollection
     Public Sub New(ByVal [function] As String)
         MyBase.New()
 
-        ' Only the first '=' counts. Everything before it becomes the assignment, so "x=SUM(a,b)"
-        ' gives FunctionAssignment "x". With no '=', index stays -1 and parsing starts at position
-        ' 0.
+        ' Only the first '=' before the first '(' counts. Everything before it becomes the
+        ' assignment, so "x=SUM(a,b)" gives FunctionAssignment "x". With no such '=', index stays
+        ' -1 and parsing starts at position 0.
         Dim index As Integer = [function].IndexOf("="c)
+        Dim firstParen As Integer = [function].IndexOf("("c)
+        If firstParen >= 0 AndAlso index > firstParen Then index = -1
         If index >= 0 Then
             mHasFunctionAssignment = True
             mFunctionAssignment = [function].Substring(0, index)

@@ -22,7 +22,7 @@ Public Class ComComponent
 
         ' Option Compare Text makes this comparison case-insensitive and treats a Nothing root as
         ' empty. StartsWith is not affected by it and stays case-sensitive.
-        If rootNamespace <> String.Empty AndAlso type.Namespace.StartsWith(rootNamespace) Then
+        If rootNamespace <> String.Empty AndAlso type.Namespace.StartsWith(If(rootNamespace.EndsWith("."), rootNamespace, rootNamespace & ".")) Then
             ' Skips the root and its separating dot. For namespace "A.B.C", root "A.B" or "A.B."
             ' both give Substring(4), which is "C".
             Return type.Namespace.Substring(rootNamespace.Length + Generics.IIf(Of Integer)(rootNamespace.EndsWith("."), 0, 1))

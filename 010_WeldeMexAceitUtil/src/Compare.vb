@@ -23,7 +23,7 @@ Public Class Compare
                     If CStr(array0(i)) <> CStr(array1(i)) Then
                         Return False
                     End If
-                ElseIf array0(i) IsNot array1(i) Then
+                ElseIf Not Object.Equals(array0(i), array1(i)) Then
                     Return False
                 End If
             Next
@@ -72,8 +72,8 @@ Public Class Compare
 
         'Handle the simplest case of null or unequal counts
         If list0 IsNot Nothing AndAlso list1 IsNot Nothing AndAlso list0.Count = list1.Count Then
-            ' Whatever referencesOnly is, each pair must also pass the reference test below before
-            ' True is returned.
+            ' When referencesOnly is True, or the first element is not IComparable, each pair must
+            ' also pass the reference test below before True is returned.
             For i As Integer = 0 To list0.Count - 1
                 If Not referencesOnly Then
                     'Handle string comparisson
@@ -89,7 +89,7 @@ Public Class Compare
                         End If
                     End If
                 End If
-                If list0(i) IsNot list1(i) Then
+                If (referencesOnly OrElse Not TypeOf list0(i) Is IComparable) AndAlso list0(i) IsNot list1(i) Then
                     Return False
                 End If
             Next

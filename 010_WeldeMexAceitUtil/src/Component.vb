@@ -231,6 +231,9 @@ Public MustInherit Class Component
             'reliability and prevent possible multiple registration collisions
             If WaitForRegistration Then
                 registery.WaitForExit()
+            ElseIf Not registery.HasExited Then
+                Log.Append("Process still running; exit code not yet available")
+                Return StatusEnum.Unknown
             End If
 
             Log.Append("Process completed with exit code 0x{0:X}", registery.ExitCode)
@@ -248,12 +251,15 @@ Public MustInherit Class Component
 
             ' A declined elevation prompt is reported as NotPermitted and leaves the message
             ' unchanged.
-            If ex.Message = "The operation was canceled by the user" Then
+            If TypeOf ex Is System.ComponentModel.Win32Exception AndAlso
+               DirectCast(ex, System.ComponentModel.Win32Exception).NativeErrorCode = 1223 Then
                 Return StatusEnum.NotPermitted
             Else
                 message = ex.Message
                 Return StatusEnum.Failure
             End If
+        Finally
+            registery.Dispose()
         End Try
     End Function
 

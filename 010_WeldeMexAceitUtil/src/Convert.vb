@@ -540,7 +540,10 @@ Public Class Convert
         If Not System.IntPtr.Zero.Equals(handle) Then
             Dim icon As System.Drawing.Icon
             icon = System.Drawing.Icon.FromHandle(handle)
-            If free Then Drawing.Icons.Free(handle)
+            If free Then
+                icon = DirectCast(icon.Clone(), System.Drawing.Icon)
+                Drawing.Icons.Free(handle)
+            End If
             Return icon
         End If
     End Function
@@ -693,7 +696,7 @@ Public Class Convert
 
 #Region "GetLoWord Method"
     Public Shared Function GetLoWord(ByVal word As Integer) As Short
-        Return word And 32767
+        Return CShort((word << 16) >> 16)
     End Function
 
     ''' <summary>

@@ -27,9 +27,9 @@ Public Class DotNetComponent : Inherits ComComponent
         If TypeOf value Is String Then
           Dim path = CStr(value)
           If version IsNot Nothing Then
-            ' MajorRevision is the high 16 bits of Revision, so 4.0.30319.42000 gives
+            ' The folder is named from Major, Minor and Build, so 4.0.30319.42000 gives
             ' "v4.0.30319".
-            path = IO.Path.Combine(path, String.Format("v{0}.{1}.{2}", version.Major, version.MajorRevision, version.Build))
+            path = IO.Path.Combine(path, String.Format("v{0}.{1}.{2}", version.Major, version.Minor, version.Build))
           End If
           ' Only found paths are cached, so a failed lookup is retried on the next call.
           frameworkPath(view) = path
@@ -101,13 +101,17 @@ Public Class DotNetComponent : Inherits ComComponent
   End Function
 
   Private Function FindFile(searchPath As String, fileName As String) As String
-    For Each item In IO.Directory.GetFiles(searchPath, fileName, IO.SearchOption.AllDirectories)
-      ' GetFiles pattern matching can return more than an exact name, so the name is checked
-      ' again. Option Compare Text makes this check case-insensitive.
-      If IO.Path.GetFileName(item) = fileName Then
-        Return item
-      End If
-    Next
+    Try
+      For Each item In IO.Directory.GetFiles(searchPath, fileName, IO.SearchOption.AllDirectories)
+        ' GetFiles pattern matching can return more than an exact name, so the name is checked
+        ' again. Option Compare Text makes this check case-insensitive.
+        If IO.Path.GetFileName(item) = fileName Then
+          Return item
+        End If
+      Next
+    Catch ex As Exception
+      'Missing, invalid or unreadable search path: the file is treated as not found.
+    End Try
     Return String.Empty
   End Function
 

@@ -84,7 +84,7 @@ Public Class IconManager : Inherits ImageManager
 					' Note that we're not going to automatically dispose of the icon 
 					' when we add it. Instead, we'll keep the icon in a cache so that 
 					' we can reference the handle in the disposal of this ImageManager.
-					index = MyBase.Add(Convert.ToImage(icon, True))
+					index = MyBase.Add(Convert.ToImage(icon, False))
 					' Free=False means the caller keeps ownership: Dispose will not free this
 					' icon.
 					Me.mIconMap(icon) = New MapEntry(index, False)

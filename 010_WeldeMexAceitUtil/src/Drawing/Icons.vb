@@ -105,7 +105,11 @@ Public Class Icons
 		' The resource name is namespace.name.ico; for example, namespace "App.Res" and name
 		' "Open" give "App.Res.Open.ico". Returns Nothing when the resource is missing.
 		Dim stream As Stream = assembly.GetManifestResourceStream([namespace] & "." & name & ".ico")
-		If stream IsNot Nothing Then Return New Icon(stream, pixels, pixels)
+		If stream IsNot Nothing Then
+			Using stream
+				Return New Icon(stream, pixels, pixels)
+			End Using
+		End If
 	End Function
 	Public Shared Function LoadIcon(ByVal pixels As Integer, ByVal name As String) As Icon
 		Return LoadIcon(pixels, name, Runtime.GetCallingMethod())
@@ -205,6 +209,7 @@ Public Class Icons
 
 		' Below 32 bits per pixel there is no alpha channel, so ToBitmap is enough.
 		If Image.GetPixelFormatSize(bmp.PixelFormat) < 32 Then
+			bmp.Dispose()
 			Return icon.ToBitmap()
 		Else
 			' Create a new 32bbp bitmap in memory with the ICON's bitmap data.
@@ -230,8 +235,15 @@ Public Class Icons
 
 			' Cleanup and either return converted icon to 32bpp as new Bitmap or 
 			' fall-back on original method of converting.
+			Dim result As Bitmap = Nothing
+			If alphaUse Then result = New Bitmap(bmp32)
+			bmp32.Dispose()
 			bmp.UnlockBits(data)
-			If alphaUse Then Return New Bitmap(bmp32) Else Return New Bitmap(icon.ToBitmap())
+			bmp.Dispose()
+			If result IsNot Nothing Then Return result
+			Using fallback As Bitmap = icon.ToBitmap()
+				Return New Bitmap(fallback)
+			End Using
 		End If
 	End Function
 

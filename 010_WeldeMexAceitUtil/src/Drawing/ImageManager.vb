@@ -1,6 +1,7 @@
 Imports System
 Imports System.Windows.Forms
 Imports System.Drawing
+Imports System.Collections.Generic
 
 Namespace Drawing
 Public Class ImageManager
@@ -11,6 +12,7 @@ Public Class ImageManager
     Private mManagedImageCount As Integer
     Private mImageIndices() As Integer
     Private mImageFlagsArray() As Integer
+    Private mCompositeBitmaps As New List(Of Image)
 
     Public Sub New()
         Me.New(16, 16, ColorDepth.Depth32Bit)
@@ -97,7 +99,10 @@ Public Class ImageManager
     Public Function Add(flags As Integer, ParamArray imageArray() As Image) As Integer
         ' The layers are merged into one bitmap of the list's size, so a layered icon uses a
         ' single slot.
-        Return Add(flags, Images.GetCompositeBitmap(mWidth, mHeight, imageArray))
+        Dim composite As Image = Images.GetCompositeBitmap(mWidth, mHeight, imageArray)
+        Dim index As Integer = Add(flags, composite)
+        If index >= 0 Then mCompositeBitmaps.Add(composite)
+        Return index
     End Function
 
     Protected Overridable Overloads Sub Dispose(disposing As Boolean)
@@ -107,6 +112,10 @@ Public Class ImageManager
                     item.Dispose()
                 Next
                 mImageList.Dispose()
+                For Each composite As Image In mCompositeBitmaps
+                    composite.Dispose()
+                Next
+                mCompositeBitmaps.Clear()
                 ' Clearing the list makes later public calls throw ObjectDisposedException and
                 ' makes a second Dispose do nothing.
                 mImageList = Nothing

@@ -45,7 +45,14 @@ Public Class Images
 			info.picture = image
 			' The duration is clamped to 1..10. Example: 0 becomes 1 and 30 becomes 10.
 			info.duration = Math.LimitRange(duration, 1, 10)
-			DrawSplash(info)
+			If wait Then
+				DrawSplash(info)
+			Else
+				Dim t As New System.Threading.Thread(AddressOf DrawSplash)
+				t.SetApartmentState(System.Threading.ApartmentState.STA)
+				t.IsBackground = True
+				t.Start(info)
+			End If
 		End If
 	End Sub
 
@@ -55,6 +62,7 @@ Public Class Images
 				Dim splash As New SplashScreen(.picture, .duration)
 				' ShowDialog blocks the calling thread until the splash closes.
 				splash.ShowDialog()
+				splash.Dispose()
 			End With
 		End If
 	End Sub

@@ -286,7 +286,10 @@ Namespace Environment
             If buh Then
                 ' This joins values ending in "\" with a following "\" into a single separator.
                 ' For example, "C:\Data\" & "\ACEIT" becomes "C:\Data\ACEIT".
+                ' A leading "\\" of a network share path is kept.
+                Dim isShare As Boolean = path.StartsWith("\\", StringComparison.Ordinal)
                 path = Replace(path, "\\", "\", 1, -1, CompareMethod.Text)
+                If isShare Then path = "\" & path
                 ' A maxDepth of 1 or less means only one substitution pass is made.
                 If maxDepth > 1 Then
                     path = ExpandKeystones(path, maxDepth - 1, aceitVersion)

@@ -52,6 +52,7 @@ Namespace Events
       mModifiedAggregates.Clear()
     End Sub
     Public Sub Enable()
+      Disable()
       For Each o As Object In mEventSources
         If TypeOf o Is IModificationEvents Then
           AddHandler CType(o, IModificationEvents).Modified, New IModificationEvents.ModifiedEventHandler(AddressOf OnItemModified)

@@ -55,7 +55,11 @@ Namespace Events
       RaiseEvent Modified(Me, New ModifiedEventArgs(Runtime.GetCallingMethod()))
     End Sub
     Protected Overridable Sub OnModified(ByVal sender As Object, ByVal e As ModifiedEventArgs)
-      RaiseEvent Modified(sender, e)
+      If mIsUpdating Then
+        mPendingModificationsQueue.Enqueue(New ModifiedEventInfo(sender, e))
+      Else
+        RaiseEvent Modified(sender, e)
+      End If
     End Sub
 #End Region
 #Region "Public Methods"
@@ -79,6 +83,7 @@ Namespace Events
         End While
         mIsUpdating = False
       ElseIf mIsUpdating Then
+        mPendingModificationsQueue.Clear()
         mIsUpdating = False
       End If
     End Sub

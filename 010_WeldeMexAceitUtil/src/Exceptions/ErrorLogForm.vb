@@ -89,6 +89,7 @@ Public Class ErrorLogForm
                 Else
                     Dim log As ErrorLogForm = New ErrorLogForm(logEx)
                     log.ShowDialog()
+                    log.Dispose()
                 End If
             ElseIf TypeOf ex Is System.Exception Then
                 Exception.Display(DirectCast(ex, System.Exception))

@@ -93,7 +93,7 @@ Public Class Files
             ' Ampersands are escaped before the tokens are inserted, so the tokens' own "&" stays
             ' single.
             Return Strings.Substitute(name.Replace("&", "&amp"), sIllegalCharacterMap)
-        ElseIf HasEncodedCharacters(name, True) Then
+        ElseIf HasEncodedCharacters(name, True) OrElse (name.StartsWith("&") AndAlso name.Length > 1 AndAlso IsDosDeviceDriverName(name.Substring(1))) Then
             ' A legal name that already looks encoded only has its ampersands escaped. For
             ' example, "a&colonb" becomes "a&ampcolonb" and decodes back to itself.
             Return name.Replace("&", "&amp")
@@ -291,19 +291,19 @@ Public Class Files
         Dim namePart As String = fileName.Substring(namePartBegIdx + 1)
         Dim newPath As String = namePart
         Dim rootPartEndIdx As Integer
-        ' A drive path keeps "C:\" as root and a UNC path keeps "\\server". Any other path has an
+        ' A drive path keeps "C:\" as root and a UNC path keeps "\\server\". Any other path has an
         ' empty root.
         If fileName.Substring(1, 1) = ":" Then
             ' Subscript of colon after the drive letter (not including the possibility of leading slashes) - starts at zero
             rootPartEndIdx = 3
         ElseIf fileName.Substring(0, 2) = sSeps(0) & sSeps(0) Then
             ' For UNC paths
-            rootPartEndIdx = fileName.IndexOf(IO.Path.DirectorySeparatorChar, 3)
+            rootPartEndIdx = fileName.IndexOf(IO.Path.DirectorySeparatorChar, 3) + 1
         End If
 
         Dim rootPart As String = fileName.Substring(0, rootPartEndIdx)
 
-        If rootPartEndIdx = namePartBegIdx Then
+        If rootPartEndIdx >= namePartBegIdx Then
             Return rootPart & namePart
         Else
             ' Try to build a full path right after the root path (begins with slash)

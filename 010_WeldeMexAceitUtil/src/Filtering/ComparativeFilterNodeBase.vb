@@ -85,6 +85,10 @@ Public MustInherit Class ComparativeFilterNodeBase : Inherits FilterNodeBase
             Return ToComparativeRelationship(CType(Me, IComparer).Compare(value, refValue))
         ElseIf TypeOf value Is IComparable Then
             Return ToComparativeRelationship(CType(value, IComparable).CompareTo(refValue))
+        ElseIf TypeOf refValue Is IComparable Then
+            Return ToComparativeRelationship(-System.Math.Sign(CType(refValue, IComparable).CompareTo(value)))
+        Else
+            Throw New ArgumentException()
         End If
 
     End Function

@@ -36,10 +36,11 @@ Namespace Filtering
 		   ByVal valueProvider As IItemValueProvider _
 		   ) As DateTime
 
-			' Stays at DateTime.MinValue when GetItem returns Nothing or the returned item is not
-			' itself a DateTime.
+			' Stays at DateTime.MinValue when GetItem returns Nothing or the selected value is not
+			' a DateTime.
 			Dim dateTime As DateTime
 			Dim item As Object = GetItem(items, selectionMethod, valueProvider)
+			If valueProvider IsNot Nothing AndAlso item IsNot Nothing Then item = valueProvider.GetValue(item)
 
 			If TypeOf (item) Is DateTime Then
 				dateTime = CType(item, DateTime)

@@ -55,13 +55,15 @@ Namespace Filtering
 
 
 		''' <summary>
-		''' Read-only here, so through ILogicFilterNode the inversion can only be set by the
-		''' constructor.
+		''' Gets/Sets whether the combined result of the group is inverted.
 		''' </summary>
-		Protected Shadows ReadOnly Property Invert() As Boolean Implements ILogicFilterNode.Invert
+		Protected Shadows Property Invert() As Boolean Implements ILogicFilterNode.Invert
 			Get
 				Invert = MyBase.Invert
 			End Get
+			Set(ByVal Value As Boolean)
+				MyBase.Invert = Value
+			End Set
 		End Property
 #End Region
 

@@ -40,8 +40,8 @@ Namespace Filtering
 
 #Region "Private Static Fields"
 		''' <summary>
-		''' Types are matched by the exact runtime type, not by assignability. DateTime, TimeSpan
-		''' and Char count as numeric here.
+		''' Types are matched by the exact runtime type, not by assignability, except that any enum
+		''' value is accepted. DateTime, TimeSpan and Char count as numeric here.
 		''' </summary>
 		Private Shared sNumericTypes As ArrayList
 
@@ -74,7 +74,7 @@ Namespace Filtering
 		''' Nothing is never numeric.
 		''' </summary>
 		Protected Shared Function IsNumeric(ByVal value As Object) As Boolean
-			Return (value IsNot Nothing AndAlso sNumericTypes.IndexOf(value.GetType) >= 0)
+			Return (value IsNot Nothing AndAlso (sNumericTypes.IndexOf(value.GetType) >= 0 OrElse TypeOf value Is System.Enum))
 		End Function
 #End Region
 

@@ -51,7 +51,7 @@ Namespace Forms
             End Get
             Set(value As String)
                 Dim index As Integer
-                index = Strings.FindCaseInsensitive(mItemList, value)
+                index = Strings.FindCaseInsensitive(MyBase.Items, value)
 
                 ' An index beyond base Items means the lists disagree, so the selection is cleared
                 ' instead of throwing.

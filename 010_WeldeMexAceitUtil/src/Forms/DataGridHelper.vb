@@ -70,17 +70,19 @@ Public Class DataGridHelper
             ' During updates the e.RowIndex gets bungled up
             ' And checking the InheritedRowStyle created silly errors
 
-            Dim boldFont As Font
-            boldFont = New Font(e.InheritedRowStyle.Font, FontStyle.Bold)
+            Using boldFont As New Font(e.InheritedRowStyle.Font, FontStyle.Bold), _
+                  textBrush As New SolidBrush(mDataGrid.RowHeadersDefaultCellStyle.ForeColor)
 
-            ' The label is drawn 10 px right and 4 px down from the row's top-left corner. Any
-            ' error is swallowed, so a bad row index during updates skips the label instead of
-            ' breaking the paint.
-            e.Graphics.DrawString(mGetRowHeader.Invoke(mDataGrid.Rows(e.RowIndex)), _
-                                  boldFont, _
-                                  New SolidBrush(mDataGrid.RowHeadersDefaultCellStyle.ForeColor), _
-                                  e.RowBounds.Location.X + 10, _
-                                  e.RowBounds.Location.Y + 4)
+                ' The label is drawn 10 px right and 4 px down from the row's top-left corner. Any
+                ' error is swallowed, so a bad row index during updates skips the label instead of
+                ' breaking the paint.
+                e.Graphics.DrawString(mGetRowHeader.Invoke(mDataGrid.Rows(e.RowIndex)), _
+                                      boldFont, _
+                                      textBrush, _
+                                      e.RowBounds.Location.X + 10, _
+                                      e.RowBounds.Location.Y + 4)
+
+            End Using
 
         Catch ex As Exception
             ' Could be the header got deleted because they elected to debug

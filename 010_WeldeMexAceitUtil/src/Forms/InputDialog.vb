@@ -58,20 +58,21 @@ Public Class InputDialog
     ''' requested.
     ''' </summary>
     Public Shared Function InputBox(ByVal prompt As String, ByVal title As String, ByVal defaultResponse As String, ByVal xPosition As Integer, ByVal yPosition As Integer, ByVal characterLimit As Integer, ByVal passwordCharacter As String) As String
-        Dim dialog As InputDialog = New InputDialog
-        Dim location As System.Drawing.Point = dialog.Location
-        If Not xPosition = -1 Then
-            location.X = xPosition
-        End If
-        If Not yPosition = -1 Then
-            location.Y = yPosition
-        End If
-        dialog.Location = location
-        ' Any result other than Cancel counts as accepted. Closing the window from its title bar
-        ' also yields Cancel, so it returns Nothing too.
-        If Not dialog.ShowDialog(prompt, title, defaultResponse, characterLimit, passwordCharacter) = System.Windows.Forms.DialogResult.Cancel Then
-            Return dialog.Input
-        End If
+        Using dialog As InputDialog = New InputDialog
+            Dim location As System.Drawing.Point = dialog.Location
+            If Not xPosition = -1 Then
+                location.X = xPosition
+            End If
+            If Not yPosition = -1 Then
+                location.Y = yPosition
+            End If
+            dialog.Location = location
+            ' Any result other than Cancel counts as accepted. Closing the window from its title bar
+            ' also yields Cancel, so it returns Nothing too.
+            If Not dialog.ShowDialog(prompt, title, defaultResponse, characterLimit, passwordCharacter) = System.Windows.Forms.DialogResult.Cancel Then
+                Return dialog.Input
+            End If
+        End Using
         Return Nothing
     End Function
 

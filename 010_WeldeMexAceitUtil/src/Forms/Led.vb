@@ -111,7 +111,11 @@ Namespace Forms
 				Dim picture As Object = IIf(mIsOn, mOnPicture, mOffPicture)
 
 				If TypeOf mControl Is PictureBox Then
-					CType(mControl, PictureBox).Image = picture
+					If mControl.InvokeRequired Then
+						mControl.BeginInvoke(New Action(Of Object)(AddressOf SetPictureBoxImage), picture)
+					Else
+						CType(mControl, PictureBox).Image = picture
+					End If
 				ElseIf TypeOf mControl Is Form Then
 				End If
 
@@ -157,6 +161,14 @@ Namespace Forms
 			' With disposing False nothing is released.
 			If Not disposing Then Exit Sub
 
+			' Members check this flag and throw ObjectDisposedException.
+			mIsDisposed = True
+
+			If TypeOf mControl Is PictureBox Then
+				Dim pictureBox As PictureBox = CType(mControl, PictureBox)
+				If pictureBox.Image Is mOnPicture OrElse pictureBox.Image Is mOffPicture Then pictureBox.Image = Nothing
+			End If
+
 			If TypeOf mOnPicture Is IDisposable Then
 				CType(mOnPicture, IDisposable).Dispose()
 				mOnPicture = Nothing
@@ -176,9 +188,11 @@ Namespace Forms
 				mBlinkOffTimer.Dispose()
 				mBlinkOffTimer = Nothing
 			End If
+		End Sub
 
-			' Members check this flag and throw ObjectDisposedException.
-			mIsDisposed = True
+		Private Sub SetPictureBoxImage(ByVal picture As Object)
+			If mIsDisposed Then Return
+			CType(mControl, PictureBox).Image = CType(picture, Image)
 		End Sub
 
 		Private Sub BlinkOn(ByVal o As Object)

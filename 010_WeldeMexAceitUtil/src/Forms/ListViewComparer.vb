@@ -96,6 +96,7 @@ Public Class ListViewComparer
             Try
                 textA = listX.SubItems(Column).Text
             Catch
+                If Column < 0 OrElse Column >= listY.SubItems.Count Then Return 0
                 Return -1
             End Try
 

@@ -118,6 +118,8 @@ Namespace Forms
             ' Saved so that re-enabling restores the last committed text.
             mText = Me.Text
 
+            MyBase.OnLeave(e)
+
         End Sub
 
 

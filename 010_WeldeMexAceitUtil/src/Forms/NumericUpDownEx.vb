@@ -7,6 +7,7 @@ Namespace Forms
         Protected Overrides Sub OnValidating(e As System.ComponentModel.CancelEventArgs)
             ' Reading Value makes NumericUpDown parse the typed text before focus leaves.
             Dim value = Me.Value
+            MyBase.OnValidating(e)
         End Sub
 
     End Class

@@ -48,6 +48,8 @@ Namespace Forms
         Private mCanDisable As ButtonStateDelegate
         Private mShouldEnable As ButtonStateDelegate
 
+        Private mOwnFont As Font
+
 
         ' Constructors
         Public Sub New(caption As String, Optional canShow As ButtonStateDelegate = Nothing,
@@ -164,8 +166,18 @@ Namespace Forms
                 Me.BackColor = Me.Parent.BackColor
             End If
 
-            Me.Font = New Font(Me.Font,
+            Dim oldFont As Font = mOwnFont
+            mOwnFont = New Font(Me.Font,
                                Generics.IIf(Of FontStyle)(Checked, FontStyle.Bold, FontStyle.Regular))
+            Me.Font = mOwnFont
+            ' The Font setter keeps the font it holds when the new one is equal to it; the
+            ' unused copy is released then instead.
+            If Me.Font Is oldFont Then
+                mOwnFont.Dispose()
+                mOwnFont = oldFont
+            ElseIf oldFont IsNot Nothing Then
+                oldFont.Dispose()
+            End If
 
             ' Setting Clicky calls Update again when the value changes; that inner pass sets the
             ' same value, so the recursion stops after one level.
@@ -178,7 +190,9 @@ Namespace Forms
         Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
             ' Fills the clip with BackColor before the base paint so the highlight covers the
             ' whole area.
-            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), e.ClipRectangle)
+            Using backBrush As New SolidBrush(Me.BackColor)
+                e.Graphics.FillRectangle(backBrush, e.ClipRectangle)
+            End Using
             MyBase.OnPaint(e)
         End Sub
 

@@ -294,6 +294,8 @@ Partial Public Class TreeListControl
             Dim foreBrush As Brush = New SolidBrush(Me.ForeColor)
             Dim backBrush As Brush = New SolidBrush(Me.BackColor)
             If e.Node.IsSelected Then
+                foreBrush.Dispose()
+                backBrush.Dispose()
                 If TreeView.Focused Then
                     foreBrush = New SolidBrush(Color.FromKnownColor(KnownColor.HighlightText))
                     backBrush = New SolidBrush(Color.FromKnownColor(KnownColor.Highlight))
@@ -306,7 +308,7 @@ Partial Public Class TreeListControl
             ' With extra columns on the right, every column is drawn. Otherwise only the last
             ' column is drawn here, and it shows the node text (value 0) while LeftColumnPanel
             ' shows the rest.
-            For columnIndex As Integer = CInt(IIf(mExtraColumnsOnRight, 0, Columns.Count - 1)) To Columns.Count - 1
+            For columnIndex As Integer = CInt(IIf(mExtraColumnsOnRight, 0, Math.Max(0, Columns.Count - 1))) To Columns.Count - 1
                 Dim cellValue As String = Me.NodeValue(e.Node, CInt(IIf(mExtraColumnsOnRight, columnIndex, 0)))
                 ' Each fill runs to the tree's right edge, and the next cell paints over it from
                 ' its own left edge. The last cell's background therefore reaches the edge.
@@ -322,6 +324,8 @@ Partial Public Class TreeListControl
                     cellLeft += Columns(columnIndex).Width
                 End If
             Next
+            foreBrush.Dispose()
+            backBrush.Dispose()
         End With
     End Sub
 
@@ -452,7 +456,9 @@ Partial Public Class TreeListControl
                     Dim lastVisibleNodeIndex As Integer = firstVisibleNodeIndex + TreeView.Height \ TreeView.ItemHeight
                     Dim currentOffset As Integer = 0
                     For visibleNodeIndex As Integer = firstVisibleNodeIndex To Math.Min(lastVisibleNodeIndex, visibleNodes.Count - 1)
-                        g.DrawString(Me.NodeValue(visibleNodes(visibleNodeIndex), 1), TreeView.Font, New SolidBrush(TreeView.ForeColor), 0, currentOffset)
+                        Using foreBrush As New SolidBrush(TreeView.ForeColor)
+                            g.DrawString(Me.NodeValue(visibleNodes(visibleNodeIndex), 1), TreeView.Font, foreBrush, 0, currentOffset)
+                        End Using
                         currentOffset += TreeView.ItemHeight
                     Next
                 End If

@@ -114,7 +114,9 @@ Namespace Forms.Views
         Me.mZeroValueText = zeroValueText
 
         'Load the values from the enum...
-        Me.mValues = New Generic.List(Of E)(CType(System.Enum.GetValues(GetType(E)), E()))
+        If GetType(E).IsEnum Then
+          Me.mValues = New Generic.List(Of E)(CType(System.Enum.GetValues(GetType(E)), E()))
+        End If
 
         ' A zero entry is put first when it is forced or when zero text is given, unless the enum
         ' already has a zero value.
@@ -171,9 +173,10 @@ Namespace Forms.Views
             Dim val = Me.ToInteger(value)
             For Each ctrl As Control In Me.mItemControls
               If TypeOf ctrl Is CheckBox Then
-                ' A box is checked when any of its bits are in the value. A value of 5 checks the
+                ' A box is checked when all of its bits are in the value. A value of 5 checks the
                 ' boxes tagged 1 and 4, and also one tagged 5.
-                CType(ctrl, CheckBox).Checked = (Me.ToInteger(ctrl.Tag) And val) <> 0
+                Dim tagVal As Integer = Me.ToInteger(ctrl.Tag)
+                CType(ctrl, CheckBox).Checked = tagVal <> 0 AndAlso (tagVal And val) = tagVal
               End If
             Next
           End If

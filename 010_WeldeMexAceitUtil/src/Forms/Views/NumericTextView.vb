@@ -122,9 +122,18 @@ Namespace Forms.Views
       'Set the enabled on the new text box.
       Me.Enabled = Me.Enabled
 
-      Me.mTextBox.Minimum = CDec(Me.mMinimum)
-      Me.mTextBox.Maximum = CDec(Me.mMaximum)
+      Me.mTextBox.Minimum = ToDecimalLimit(Me.mMinimum)
+      Me.mTextBox.Maximum = ToDecimalLimit(Me.mMaximum)
     End Sub
+
+    Private Shared Function ToDecimalLimit(ByVal value As Double) As Decimal
+      If value >= CDbl(Decimal.MaxValue) Then
+        Return Decimal.MaxValue
+      ElseIf value <= CDbl(Decimal.MinValue) Then
+        Return Decimal.MinValue
+      End If
+      Return CDec(value)
+    End Function
 
     Private Sub OnTextChanged( _
       ByVal sender As Object, _

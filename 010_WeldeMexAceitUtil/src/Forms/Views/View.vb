@@ -305,6 +305,7 @@ Namespace Forms.Views
                     ' width of 40.6 gives 41.
                     result = g.MeasureString(text, control.Font).Width * Runtime.GetScreenScalingFactor(g)
                 End Using
+                If control IsNot container Then control.Dispose()
             End If
 
             Return result
@@ -406,7 +407,7 @@ Namespace Forms.Views
                 ' If the container is a Form or a Control (something that could be
                 ' a content page), then detach and reattach it from its parents
                 ' collection in order to properly initialize it.
-                If TypeOf (Container) Is Control Then
+                If TypeOf (Container) Is Control AndAlso Parent IsNot Nothing Then
                     Dim c As Control = CType(Container, Control)
                     ' The container is added to the parent's controls only when it is not there
                     ' yet, so repeated Visible changes do not add it twice.
@@ -859,7 +860,7 @@ Namespace Forms.Views
             Dim last As View
             If views IsNot Nothing Then
                 For Each view In views
-                    AddView(view)
+                    last = AddView(view)
                 Next
             End If
             Return last
@@ -982,7 +983,7 @@ Namespace Forms.Views
         End Function
 
         Protected Function CreateComboBox(ByVal textDelegate As Strings.StringConversionDelegate, ByVal top As Integer, ByVal left As Integer) As AssociativeComboBox
-            Return Me.CreateComboBox(Me.Container.Controls, textDelegate, top, left, mWorkingArea.Width - left)
+            Return Me.CreateComboBox(Me.Container.Controls, textDelegate, top, left, mWorkingArea.Width - (left - mWorkingArea.Left))
         End Function
 
         Protected Function CreateComboBox(ByVal textDelegate As Strings.StringConversionDelegate, ByVal top As Integer, ByVal left As Integer, ByVal width As Integer) As AssociativeComboBox
@@ -1140,7 +1141,7 @@ Namespace Forms.Views
         End Function
 
         Protected Function CreateStandardPanel(ByVal controls As Control.ControlCollection, ByVal top As Integer, ByVal left As Integer, ByVal width As Integer) As Panel
-            Return Me.CreateStandardPanel(controls, top, left, width, WorkingArea.Height - top)
+            Return Me.CreateStandardPanel(controls, top, left, width, WorkingArea.Height - (top - WorkingArea.Top))
         End Function
 
         Protected Function CreateStandardPanel(ByVal controls As Control.ControlCollection, ByVal top As Integer, ByVal left As Integer, ByVal width As Integer, ByVal height As Integer) As Panel
@@ -1161,7 +1162,9 @@ Namespace Forms.Views
                 For Each view As View In views
                     ' Panels are stacked with no gap; each starts at the bottom of the previous
                     ' one.
-                    top = CreateViewPanel(container, view, top).Bottom
+                    Dim panel As ViewContainerPanel = CreateViewPanel(container, view, top)
+                    results.Add(panel)
+                    top = panel.Bottom
                 Next
             End If
             Return results.ToArray

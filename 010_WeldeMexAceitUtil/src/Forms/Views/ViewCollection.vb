@@ -216,13 +216,17 @@ Namespace Forms.Views
                 ' The owner only grows to cover its children and never shrinks here.
                 SetWorkingArea(owner, GetUsedArea(owner), True, False)
                 If (owner IsNot mOwner) Then
-                    ' Pin the inner owner to top-left while the outer container grows, so its own
+                    ' Pin each inner owner to top-left while its outer container grows, so its own
                     ' anchors do not stretch or shift it; its previous anchor is restored right
-                    ' after.
-                    oldAnchor = owner.Anchor
-                    owner.Anchor = (AnchorStyles.Top Or AnchorStyles.Left)
-                    SetWorkingArea(mOwner, GetUsedArea(mOwner), True, False)
-                    owner.Anchor = oldAnchor
+                    ' after. Every level up to the top container is grown in turn.
+                    Dim inner As IViewContainer = owner
+                    Do While (inner IsNot mOwner) AndAlso (inner.Owner IsNot Nothing)
+                        oldAnchor = inner.Anchor
+                        inner.Anchor = (AnchorStyles.Top Or AnchorStyles.Left)
+                        SetWorkingArea(inner.Owner, GetUsedArea(inner.Owner), True, False)
+                        inner.Anchor = oldAnchor
+                        inner = inner.Owner
+                    Loop
                 End If
                 ' Anchors are set only after the owner has been resized, so that resize does not
                 ' stretch the new container. From here on, later width changes of the owner widen

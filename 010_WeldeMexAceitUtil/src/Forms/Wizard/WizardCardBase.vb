@@ -131,6 +131,7 @@ Namespace Forms.Wizard
 
 		Public Overloads Sub Dispose() Implements IDisposable.Dispose
 			Dispose(True)
+			MyBase.Dispose()
 		End Sub
 
 		Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)

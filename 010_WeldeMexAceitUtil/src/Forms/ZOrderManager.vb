@@ -30,6 +30,7 @@ Namespace Forms
             ' A zero handle makes these methods do nothing.
             If mhWnd <> 0 Then
                 ' Defers the call to ForceTopmostDirect by about 10 ms.
+                If mForceTopmost IsNot Nothing Then mForceTopmost.Dispose()
                 mForceTopmost = New Timer(10)
 
                 mForceTopmost.Enabled = True

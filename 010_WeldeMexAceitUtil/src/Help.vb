@@ -231,7 +231,7 @@ Public Class Help
                ' Option Compare Text makes this comparison case-insensitive.
                If Files.GetExtension(lDemoFile) = "exe" Then
                    ' Execute a Demo
-                   Shell(lDemoFile, AppWinStyle.MinimizedFocus) 'Start Aceit Demo
+                   Shell("""" & lDemoFile & """", AppWinStyle.MinimizedFocus) 'Start Aceit Demo
                ElseIf IO.File.Exists(DemoExecutable) Then
                    ' Both paths are quoted so spaces survive, for example "player.exe"
                    ' "tour.dat".

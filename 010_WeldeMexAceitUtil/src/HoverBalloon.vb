@@ -192,6 +192,7 @@ Public Class HoverBalloon
 					lpToolInfo)
 				' SendMessage is synchronous and the tooltip copies the text it is given, so the
 				' buffer can be freed right after.
+				Marshal.DestroyStructure(lpToolInfo, GetType(TOOLINFO))
 				Marshal.FreeHGlobal(lpToolInfo)
 				SendMessage(mNativeWindow.Handle, TTM_SETMAXTIPWIDTH,
 					0, New IntPtr(mMaximumWidth))

@@ -165,7 +165,7 @@ Namespace Legacy
                         End If
                      Loop
 
-                     If elapsedSeconds > timeOut Then
+                     If timeOut > 0 AndAlso elapsedSeconds > timeOut Then
                         Return False
                      Else
                         Return True

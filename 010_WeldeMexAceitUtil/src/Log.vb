@@ -107,10 +107,10 @@ Public Class Log
 
 #End Region
 
-   ' Will return log path and name if FILE mode else return nothing
+   ' Will return log path and name if FILE mode with a log name set else return nothing
    Public ReadOnly Property LogFile() As String
       Get
-         If Me.Mode = ModeEnum.File Then
+         If Me.Mode = ModeEnum.File AndAlso Not String.IsNullOrEmpty(Me.LogName) Then
             ' Combined as path then name, so "C:\Logs" and "run.log" give "C:\Logs\run.log".
             Return Path.Combine(Me.LogPath, Me.LogName)
          End If

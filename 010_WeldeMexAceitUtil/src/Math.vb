@@ -327,12 +327,20 @@ Public Class Math
                    Else
                        If lResults.Length < lVector.Length Then
                            ' extend the first vector
+                           Dim lOldLength As Integer = lResults.Length
                            ReDim Preserve lResults(lVector.Length - 1)
+                           For lExtendIndex As Integer = lOldLength To lVector.Length - 1
+                               lResults(lExtendIndex) = Double.NaN
+                           Next
                        End If
                        For lIndex As Integer = 0 To lVector.Length - 1
                            Dim lValue As Double = lVector(lIndex)
                            If Not Double.IsNaN(lValue) Then
-                               lResults(lIndex) *= lValue
+                               If Double.IsNaN(lResults(lIndex)) Then
+                                   lResults(lIndex) = lValue
+                               Else
+                                   lResults(lIndex) *= lValue
+                               End If
                            End If
                        Next
                    End If
@@ -545,6 +553,7 @@ Public Class Math
 			Dim lFactor As Double
 			' A row is swapped in only when the pivot is exactly zero.
 			If lMatrix(lIndex - 1, lIndex - 1) = 0 Then
+				lSwap = 0
 				For lInvertIndex As Integer = lIndex To lSize
 					If lMatrix(lInvertIndex - 1, lIndex - 1) <> 0 Then
 						lSwap = lInvertIndex
@@ -693,7 +702,7 @@ Public Class Math
                    lExponent = lExponent.Remove(0, 1)
                Loop
                If Not lValue = String.Empty Then
-                   Return Convert.ToDouble(lValue)
+                   Return System.Convert.ToDouble(lValue, System.Globalization.CultureInfo.InvariantCulture)
                End If
            End If
            Return lCurrentValue

@@ -224,7 +224,7 @@ Public Class Matrix(Of T)
                     Next
                 Next
             End If
-            If mColumnCount > 1 Then mColumnCount -= 1
+            If mColumnCount > 0 Then mColumnCount -= 1
         End If
         mValues = newValues
     End Sub
@@ -260,7 +260,6 @@ Public Class Matrix(Of T)
             Next
         Catch ex As XmlException
             Throw New RethrownException(ex)
-        Catch ex As Exception
         End Try
     End Sub
     Public Sub SaveData(ByVal destination As XmlDatabaseElement, ByVal o As Object) Implements IDbNode.SaveData

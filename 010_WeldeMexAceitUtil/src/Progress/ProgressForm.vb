@@ -164,6 +164,7 @@ Public Class ProgressForm
                 ' The vacated slot is the panel height plus one gap. Later panels and the button
                 ' move up by it.
                 Me.Controls.Remove(task.Panel)
+                task.Panel.Dispose()
                 ' After RemoveAt, idx already points at the task that followed the removed one.
                 For i = idx To mTasks.Count - 1
                     With Me.Task(i).Panel

@@ -269,7 +269,7 @@ Public Class RtfDocument
                     Dim FirstIndex As Integer = -1
                     For I = 0 To Sections.Count - 1
                         Dim Section As RtfSection = Sections(I)
-                        mSections.Add(Section, Index + I - 1)
+                        mSections.Add(Section, Index + I)
                         If FirstIndex < 0 Then
                             FirstIndex = Section.Index
                             mIsModified = True
@@ -523,10 +523,10 @@ Public Class RtfDocument
         Loop Until PieceType = PieceTypeEnum.rtfTypeEndOfDocument
 
         'delete last line feed from the sections collection if present
-        With SectionData.Item(SectionData.Count)
+        With SectionData.Item(SectionData.Count - 1)
             ' Drops a trailing paragraph mark so the imported text does not end in an extra empty
             ' line.
-            If .Text = vbLf And .SectionType = SectionTypeEnum.rtfSecTypeText Then SectionData.RemoveAt(SectionData.Count)
+            If .Text = vbLf And .SectionType = SectionTypeEnum.rtfSecTypeText Then SectionData.RemoveAt(SectionData.Count - 1)
         End With
 
         'Return the section collection
@@ -554,9 +554,7 @@ Public Class RtfDocument
                 If CommandText = FONTTABLE_START Then
                     StopReading = True
                     FontTableStart = BreakPos
-                End If
-            Else
-                If Left(CommandText, Len(FONT_DEFAULT)) = FONT_DEFAULT And IsNumeric(Mid(CommandText, Len(FONT_DEFAULT) + 1)) Then
+                ElseIf Left(CommandText, Len(FONT_DEFAULT)) = FONT_DEFAULT And IsNumeric(Mid(CommandText, Len(FONT_DEFAULT) + 1)) Then
                     Fonts.DefaultFont = CInt(Mid(CommandText, Len(FONT_DEFAULT) + 1))
                 End If
             End If

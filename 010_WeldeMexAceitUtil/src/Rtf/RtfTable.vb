@@ -156,8 +156,10 @@ Namespace Rtf
       ' Cells is assigned first so the counts are set before the heights and widths, whose setters
       ' check length against them.
       result.Cells = mCells
-      result.RowHeights = mRowHeights
-      result.ColumnWidths = mColumnWidths
+      result.RowCount = mRowCount
+      result.ColumnCount = mColumnCount
+      If mRowHeights IsNot Nothing Then result.RowHeights = mRowHeights
+      If mColumnWidths IsNot Nothing Then result.ColumnWidths = mColumnWidths
       Return result
     End Function
 #End Region

@@ -52,10 +52,9 @@ Namespace Settings
 
             Try
                 For Each attr As String In source.Attributes
-                    ' NameValueCollection.Add appends rather than replaces. Loading twice into one
-                    ' instance gives a name two values, and Item(i) then returns them
-                    ' comma-joined.
-                    mOptionValues.Add(attr, source.GetAttribute(attr))
+                    ' NameValueCollection.Set replaces any existing value, so loading twice into
+                    ' one instance keeps a single value per name.
+                    mOptionValues.Set(attr, source.GetAttribute(attr))
                 Next
 
                 ' Working copy, so each existing subgroup is matched at most once per load. A

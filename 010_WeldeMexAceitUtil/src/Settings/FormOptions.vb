@@ -289,9 +289,9 @@ Namespace Settings
                 destination.WriteAttribute("Location", mLocation.X.ToString() + "," + mLocation.Y.ToString())
             End If
 
-            ' A size loaded from file is written back only after a resizable form has been
+            ' A size loaded from file is written back unless a fixed-border form has been
             ' attached in this run.
-            If mCanResize AndAlso mHasSize Then
+            If mHasSize Then
                 destination.WriteAttribute("Size", mSize.Height.ToString() + "," + mSize.Width.ToString())
             End If
 

@@ -132,7 +132,6 @@ Namespace Settings
                     db.RootElement.WriteChild(Me.ElementName, Me, Me)
                 Catch ex As XmlException
                     Exceptions.Exception.Display(ex)
-                Catch ex As Exception
                 Finally
                     If db IsNot Nothing Then
                         ' The database is closed before the outer Finally closes the stream.
@@ -234,8 +233,8 @@ Namespace Settings
                     If groupName Is Nothing OrElse groupName.Length = 0 Then
                         groupName = "General"
                     End If
-                    If groupList.Count = 0 OrElse categoryName = options.Category Then
-                        categoryName = options.Category
+                    If groupList.Count = 0 OrElse categoryName = groupName Then
+                        categoryName = groupName
                         groupList.Add(options)
                     End If
                 Next

@@ -438,8 +438,8 @@ Public Class Strings
     For Each value As String In values
       If value Is Nothing Then value = String.Empty
 
-      Dim containsDelim As Boolean
-      Dim containsQuote As Boolean
+      Dim containsDelim As Boolean = False
+      Dim containsQuote As Boolean = False
       For index As Integer = 0 To value.Length - 1
         Dim ch As Char = value(index)
         If ch = quoteCharacter Then
@@ -839,10 +839,9 @@ Public Class Strings
       Dim placeMarkers() As Char = New Char() {"I"c, "X"c, "C"c, "M"c, "x"c, "c"c, "m"c}
       Dim offsetMarkers() As Char = New Char() {"V"c, "L"c, "D"c, "v"c, "l"c, "d"c}
 
-      ' This place is never below the leading digit's decimal place and may be one above it. A
-      ' factor of 0 for that extra place appends nothing: for 9 the loop starts at place 1 and
+      ' This place is the leading digit's decimal place: for 9 the loop starts at place 0 and
       ' yields "IX".
-      For place As Integer = CInt(Fix(System.Math.Log(CDbl(number))) / System.Math.Log(10.0R)) To 0 Step -1
+      For place As Integer = CInt(Fix(System.Math.Log10(CDbl(number)))) To 0 Step -1
 
         Dim basePower10 As Integer = 10 ^ place
 
@@ -965,7 +964,7 @@ Public Class Strings
       If Not item.EndsWith("y") Then
         Return String.Format(showCountFormat & "{1}s", count, item)
       Else
-        Return String.Format(showCountFormat & "{1}ies", count, item)
+        Return String.Format(showCountFormat & "{1}ies", count, item.Substring(0, item.Length - 1))
       End If
     End If
   End Function

@@ -145,9 +145,9 @@ Public Module SxSLoader
     If mLibraries IsNot Nothing Then
       For Each entry As SxSAssembly In mLibraries
         'Because DLLs have their version information appended to the end of their namespace in the ResolveAssembly
-        'event whereas in other events it is incriminently appended, we need to check if the name being passed in
-        'contains the namespace being requested. We need to check for whether it contains it because that is what
-        'CONTAINS means. (ex: "System.Windows.Forms.Version 1..2..." contains "System").
+        'event whereas in other events it is incriminently appended, we compare the simple name (the part before
+        'the first comma) of the name being passed in with the namespace being requested.
+        '(ex: "System.Windows.Forms, Version 1..2..." has the simple name "System.Windows.Forms").
         'We must check the entries to see if the linkName is valid because we can't just return our preconstructed
         'object (since it's only ever initialized once) in case we get mixed up order of entries that reference
         'different versions of a library.
@@ -156,7 +156,7 @@ Public Module SxSLoader
         'e.Name might be something bogus. (I wish .net would be more upfront about what bogus name its passing into
         'the ResolveFirst argument but I guess it might help in optimization later--when assembly names
         'are generated algorithmically.)
-        If e.Name.Contains(entry.LinkName) Then
+        If e.Name.Split(","c)(0).Trim() = entry.LinkName Then
           matchedAssembly = entry
           Log(LOG_MATCH, matchedAssembly.LinkName)
           Exit For
@@ -189,7 +189,7 @@ Public Module SxSLoader
 
     'Check that the value of the path information is correct.
     If Not IO.File.Exists(localLibraryPath) Then
-      localPath = BasePath
+      localPath = IO.Path.Combine(BasePath, IO.Path.GetFileName(libraryPath))
       If IO.File.Exists(localPath) Then
         localLibraryPath = localPath
       Else
@@ -217,16 +217,28 @@ Public Module SxSLoader
   End Function
 
   Private Sub Log(ByVal text As String)
-    ' AppendAllText creates the file if missing; IO errors propagate into the caller, including
-    ' the resolve handler.
-    If mLog Then IO.File.AppendAllText(LOG_FILE_NAME, String.Format(LOG_FORMAT, text, Now, ControlChars.NewLine))
+    ' AppendAllText creates the file if missing; write errors are ignored so logging never
+    ' interrupts the caller, including the resolve handler.
+    If mLog Then
+      Try
+        IO.File.AppendAllText(LOG_FILE_NAME, String.Format(LOG_FORMAT, text, Now, ControlChars.NewLine))
+      Catch ex As IO.IOException
+      Catch ex As UnauthorizedAccessException
+      End Try
+    End If
   End Sub
 
   Private Sub Log(ByVal text As String, ByVal ParamArray parameters() As Object)
     ' The text is formatted with its parameters first and then wrapped in LOG_FORMAT, so braces
     ' in text must be valid placeholders. The single-argument overload passes text as data, so
     ' braces there are harmless.
-    If mLog Then IO.File.AppendAllText(LOG_FILE_NAME, String.Format(LOG_FORMAT, String.Format(text, parameters), Now, ControlChars.NewLine))
+    If mLog Then
+      Try
+        IO.File.AppendAllText(LOG_FILE_NAME, String.Format(LOG_FORMAT, String.Format(text, parameters), Now, ControlChars.NewLine))
+      Catch ex As IO.IOException
+      Catch ex As UnauthorizedAccessException
+      End Try
+    End If
   End Sub
 
 #End Region

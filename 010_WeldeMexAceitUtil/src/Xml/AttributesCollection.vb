@@ -161,7 +161,7 @@ Namespace Xml
 			End If
 		End Sub
 		Public Overloads Overrides Sub [Set](ByVal name As String, ByVal value As DateTime, Optional ByVal [optional] As Boolean = False)
-			If [optional] = False OrElse (value >= DateTime.MinValue) Then
+			If [optional] = False OrElse (value > DateTime.MinValue) Then
 				MyBase.[Set](name, XmlConvert.ToString(value, XmlDateTimeSerializationMode.Local), False)
 			End If
 		End Sub

@@ -146,7 +146,10 @@ Public Class ElementReader
             Return Nothing
         End If
 
-        Return Me.mXmlReader.ReadInnerXml()
+        Dim s As String = Me.mXmlReader.ReadInnerXml()
+        Me.mHasReadOuterXml = True
+
+        Return s
     End Function
 #End Region
 

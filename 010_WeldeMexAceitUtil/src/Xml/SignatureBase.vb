@@ -62,6 +62,7 @@ Namespace Xml
 		End Property
 
 		Public Function Verify(ByVal key As Cryptography.ISigningKey, ByVal overwrite As Boolean) As Boolean
+			If overwrite AndAlso IsConsistent Then mIsValid = True
 			If Verify(key) Then
 				If overwrite Then
 					mIsValid = True

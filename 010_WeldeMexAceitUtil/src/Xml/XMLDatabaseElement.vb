@@ -633,6 +633,9 @@ Namespace Xml
                 Catch ex As XmlException
                     '   Thrown when the XML is poorly formed.  Generally, this shouldn't occur
                     Throw New RethrownException(ex)
+                Catch ex As InvalidOperationException
+                    '   Thrown when the start tag is already closed by text or a child element
+                    Throw
                 Catch ex As Exception
                     '   Thrown when the writer is in an invalid state and assures us that the block is open
                 End Try

@@ -585,7 +585,7 @@ Public Class DatabaseConverter : Implements IDisposable
         Dim definitions As New DefinitionLibrary()
 
         ' Add Cer libraries.
-        root.Libraries.AddRange(Me.GetCerLibraries(definitions.Definitions))
+        root.Libraries.AddRange(Me.GetCerLibraries(definitions.Definitions, cerLibraryNames))
 
         If definitions.Definitions.Count > 0 Then
 
@@ -626,7 +626,7 @@ Public Class DatabaseConverter : Implements IDisposable
         Dim definitions As New DefinitionLibrary()
 
         ' Add expansion libraries.
-        root.Libraries.AddRange(Me.GetExpansionLibraries(definitions.Definitions))
+        root.Libraries.AddRange(Me.GetExpansionLibraries(definitions.Definitions, wbsNames))
 
         'Add expansion sets.
         root.ExpansionSets.AddRange(Me.GetExpansionSets(definitions.Definitions))
@@ -1629,7 +1629,7 @@ Public Class DatabaseConverter : Implements IDisposable
 
         If sqlStatement Is Nothing Then
 
-            sqlStatement = BuildSelectStatement(FormSelectAllClause("CER"), FormFromClause("CERLIB", "CER"), "CERLIB.cerlibid = CER.cerlibid", "CERLIB.descriptio = '{0}'")
+            sqlStatement = BuildSelectStatement(FormSelectAllClause("CER"), FormFromClause("CERLIB", "CER"), "CERLIB.cerlibid = CER.crlibid", "CERLIB.descriptio = '{0}'")
 
         End If
 

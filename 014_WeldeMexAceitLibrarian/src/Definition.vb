@@ -98,6 +98,9 @@ Public Class Definition
 			Return mContent
 		End Get
 		Set( ByVal Value As String )
+			' Load the Source first so that a later read does not replace the assigned text
+			LoadSource( False, True )
+
 			' String.Equals compares ordinally, so a change only in letter case still counts as a
 			' modification. Assigning equal text leaves the flag as it was.
 			If Not String.Equals( mContent, Value ) Then

@@ -203,11 +203,13 @@ Namespace Inflation
             ' from is an InflationLibrary
             If (TypeOf mLibrary Is InflationLibrary) Then
                 With CType(mLibrary, InflationLibrary)
-                    ' Remove from the old Library
-                    .InflationSets.Remove(Me)
-
                     ' Save the IsSystem tag of the Library set being moved
                     _IsSystem = Util.Convert.ToTriState(.IsSystem)
+
+                    ' Remove from the old Library, unless the move into a system library is refused below
+                    If Not ((TypeOf library Is InflationLibrary) AndAlso CType(library, InflationLibrary).IsSystem AndAlso Not .IsSystem) Then
+                        .InflationSets.Remove(Me)
+                    End If
                 End With
             End If
 
@@ -229,8 +231,8 @@ Namespace Inflation
                         .InflationSets.Add(Me)
 
                     Else
-                        ' By this point the set has already been removed from the old library's
-                        ' InflationSets, and mLibrary still refers to the old library.
+                        ' The set is still in the old library's InflationSets, and mLibrary still
+                        ' refers to the old library.
                         Throw New InvalidOperationException("Appropriations cannot be moved to system libraries from non-system libraries")
                     End If
                 End With

@@ -48,7 +48,7 @@ Public Class DiscountSet
                 ' This pushes the set's key down to every table whose key is missing or has a
                 ' different Id. Tables that already hold a key with the same Id keep their own
                 ' instance. Reading DiscountTables here deep-loads the tables first.
-                If table.SigningKey Is Nothing OrElse table.SigningKey.Id <> SigningKey.Id Then
+                If table.SigningKey Is Nothing OrElse SigningKey Is Nothing OrElse table.SigningKey.Id <> SigningKey.Id Then
                     table.SigningKey = SigningKey
                 End If
             Next
@@ -615,6 +615,7 @@ Partial Public Class DiscountTable
         ' The dialog is modal, so this call blocks until the form is closed. The function then
         ' returns True whatever the user did.
         form.ShowDialog()
+        form.Dispose()
 
         Return True
     End Function

@@ -24,6 +24,7 @@ Namespace Inflation
         Friend Sub New(ByVal name As String, ByVal isSystem As Boolean)
             Me.New(name)
             mIsSystem = isSystem
+            mDefaultIsSystem = isSystem
         End Sub
 
 #End Region
@@ -48,6 +49,7 @@ Namespace Inflation
         ''' properties report Undefined or 0 in both cases.
         ''' </summary>
         Private mIsSystem As Object
+        Private mDefaultIsSystem As Object
         Private mIsFiscal As Object
         Private mStartMonth As Object
         Private mRevisions As System.Collections.ICollection
@@ -186,7 +188,7 @@ Namespace Inflation
                 mRevisions = FilterDistinct.GetValues(mInflationSets, New RevisionProvider)
                 mAppropriations = New AppropriationCollection(Me)
                 mDiscountTables = New DiscountTableCollection(Me)
-                mIsSystem = Nothing
+                mIsSystem = mDefaultIsSystem
                 mIsFiscal = Nothing
                 mStartMonth = Nothing
 

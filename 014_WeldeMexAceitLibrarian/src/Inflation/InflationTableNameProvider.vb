@@ -8,12 +8,11 @@ Namespace Inflation
 #Region " Methods "
 
         ''' <summary>
-        ''' An IDescription item is cast to IInflationTableName, so it must implement both
-        ''' interfaces or the cast throws InvalidCastException. A String is returned as it is. Any
+        ''' An IInflationTableName item gives its Value. A String is returned as it is. Any
         ''' other item gives Nothing.
         ''' </summary>
         Public Function GetValue(ByVal item As Object) As Object Implements IItemValueProvider.GetValue
-            If TypeOf item Is IDescription Then
+            If TypeOf item Is IInflationTableName Then
                 Return DirectCast(item, IInflationTableName).Value
             ElseIf TypeOf item Is String Then
                 Return DirectCast(item, String)

@@ -706,6 +706,9 @@ Partial Public Class Library : Inherits DataObjectBase
       For Each dataSource As DataObjectBase In GetSubordinantDataObjects()
           Dim subSource As SourceBase = dataSource.Source
           If subSource Is Nothing Then Continue For
+          ' An empty definition keeps no file in the folder.
+          If dataSource Is mDefinition _
+          AndAlso (mDefinition.Content Is Nothing OrElse mDefinition.Content.Length = 0) Then Continue For
           'if I don't have a source I have nothing to look at.  It's not a problem because I am not loading or modifying the value
           'so it will register as nothing changed.
 

@@ -112,7 +112,10 @@ Namespace Methodology
             If methodologyFile IsNot Nothing Then
                 ' The source is loaded first so its GetXml includes its relationships.
                 methodologyFile.LoadSource(False, True)
+                ' Reading the source's XML resets its tracker, so its modified state is kept.
+                Dim sourceModified As Boolean = methodologyFile.IsModified
                 SetXml(methodologyFile.GetXml)
+                If sourceModified Then methodologyFile.mForceModified = True
                 ' SetXml ran with tracking suspended, so nothing was tracked; this flag keeps
                 ' IsModified True for the copied content.
                 mForceModified = True

@@ -183,7 +183,7 @@ Namespace Wbs
       If Not expansions Is Nothing Then
         For Each expansion As Expansion In expansions
           ' Matches on description alone, case-insensitively; the first match wins.
-          If expansion.Description = description Then Return expansion
+          If Not expansion Is Nothing AndAlso expansion.Description = description Then Return expansion
         Next
       End If
     End Function

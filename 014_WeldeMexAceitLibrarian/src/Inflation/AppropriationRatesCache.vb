@@ -231,7 +231,7 @@ Namespace Inflation
       End If
 
       'Determine the number of years to add before the current first available year
-      yearsBefore = System.Math.Max(CShort(mFirstAvailableYear - (firstNewAvailableYear - 1)), CShort(0))
+      yearsBefore = System.Math.Max(CShort(mFirstAvailableYear - firstNewAvailableYear), CShort(0))
 
       'Determine the last year that outlays can occur based on outlay factor weights history
       'from last composite year, last available year, last defined year, ans specified years

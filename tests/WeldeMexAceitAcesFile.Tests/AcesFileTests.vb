@@ -70,4 +70,25 @@ Public Class AcesFileTests
         Assert.Equal("<v2/>", recovered.GetFileContent("estimate.xml"))
         library.Close(workingCopy)
     End Sub
+
+    <Fact>
+    Public Sub SavedFileRenamedToAnAccentedNameKeepsItsData()
+        Dim name As String = NewPath()
+        Dim library As New AcesLibrary()
+        Dim aces As AcesFile = library.Open(name, String.Empty)
+        aces.WriteFileContent("first.txt", "first", FileCategoryEnum.AttachedFiles)
+        aces.WriteFileContent("notes.txt", "notes", FileCategoryEnum.AttachedFiles)
+        aces.Save()
+        library.Close(name)
+
+        aces = library.Open(name, String.Empty)
+        Assert.True(aces.RenameFile("notes.txt", "résumé.txt"))
+        Assert.Equal("notes", aces.GetFileContent("résumé.txt"))
+        aces.Save()
+        library.Close(name)
+
+        aces = library.Open(name, String.Empty)
+        Assert.Equal("notes", aces.GetFileContent("résumé.txt"))
+        library.Close(name)
+    End Sub
 End Class

@@ -1036,21 +1036,24 @@ Imports WeldeMex.Aceit.Common
         Dim stream As New FileStream(pathName, FileMode.Open, FileAccess.Read)
         Dim result As Boolean = False
 
-        ' The tag is taken to be the last 136 bytes, and the checksum to cover everything
-        ' before it. Files of 136 bytes or less fail.
-        If stream.Length > 136 Then
-            stream.Position = stream.Length - 136
-            Dim tagAtEnd As New PacketTag(stream)
-            If tagAtEnd IsNot Nothing Then
-                ' file tag matches
-                Dim filter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
-                If tagAtEnd.ContentChecksum = filter.GetChecksum(stream, 0, _
-                                                                 stream.Length - 136) Then
-                    result = True
+        Try
+            ' The tag is taken to be the last 136 bytes, and the checksum to cover everything
+            ' before it. Files of 136 bytes or less fail.
+            If stream.Length > 136 Then
+                stream.Position = stream.Length - 136
+                Dim tagAtEnd As New PacketTag(stream)
+                If tagAtEnd IsNot Nothing Then
+                    ' file tag matches
+                    Dim filter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
+                    If tagAtEnd.ContentChecksum = filter.GetChecksum(stream, 0, _
+                                                                     stream.Length - 136) Then
+                        result = True
+                    End If
                 End If
             End If
-        End If
-        stream.Close()
+        Finally
+            stream.Close()
+        End Try
         Return result
     End Function
 
@@ -1060,15 +1063,19 @@ Imports WeldeMex.Aceit.Common
         ' NUL.
         Dim filePath As String = GetModifiedFilePath(SUMMARY_FILE_NAME)
         Dim tempStream As New FileStream(filePath, FileMode.Create)
-        Dim value As Integer = stream.ReadByte
-        While (value <> 0)
-            tempStream.WriteByte(CType(value, Byte))
-            value = stream.ReadByte
-        End While
-        tempStream.Position = 0
         Dim summary As New FileSummary
-        Dim success = summary.ReadXML(tempStream)
-        tempStream.Close()
+        Dim success As Boolean = False
+        Try
+            Dim value As Integer = stream.ReadByte
+            While (value <> 0)
+                tempStream.WriteByte(CType(value, Byte))
+                value = stream.ReadByte
+            End While
+            tempStream.Position = 0
+            success = summary.ReadXML(tempStream)
+        Finally
+            tempStream.Close()
+        End Try
         ' With mIgnoreErrors set, a summary that failed to parse is still returned.
         If success OrElse mIgnoreErrors Then
             Return summary

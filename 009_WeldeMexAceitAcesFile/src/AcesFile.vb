@@ -91,11 +91,11 @@ Imports WeldeMex.Aceit.Common
             stream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
             ' The file must be strictly longer than the 8-byte marker, so a file holding only
             ' the marker is rejected.
-            If stream.Length > Len("{@TRIO}@") Then
-                stream.Position = stream.Length - Len("{@TRIO}@")
-                Dim buffer(Len("{@TRIO}@") - 1) As Byte
-                stream.Read(buffer, 0, Len("{@TRIO}@"))
-                If Encoding.ASCII.GetString(buffer) = "{@TRIO}@" Then
+            If stream.Length > Len(PacketTag.CLOSE_TAG_INDICATOR) Then
+                stream.Position = stream.Length - Len(PacketTag.CLOSE_TAG_INDICATOR)
+                Dim buffer(Len(PacketTag.CLOSE_TAG_INDICATOR) - 1) As Byte
+                stream.Read(buffer, 0, Len(PacketTag.CLOSE_TAG_INDICATOR))
+                If Encoding.ASCII.GetString(buffer) = PacketTag.CLOSE_TAG_INDICATOR Then
                     result = True
                 End If
             End If
@@ -106,7 +106,7 @@ Imports WeldeMex.Aceit.Common
                 Dim buffer(500) As Byte
                 stream.Read(buffer, 0, 500)
                 Dim startText As String = Encoding.ASCII.GetString(buffer)
-                If startText.Contains("@{TRIO@}") Then
+                If startText.Contains(PacketTag.OPEN_TAG_INDICATOR) Then
                     Return True
                 End If
             End If
@@ -1045,14 +1045,14 @@ Imports WeldeMex.Aceit.Common
         Try
             ' The tag is taken to be the last 136 bytes, and the checksum to cover everything
             ' before it. Files of 136 bytes or less fail.
-            If stream.Length > 136 Then
-                stream.Position = stream.Length - 136
+            If stream.Length > PacketTag.TAG_SIZE Then
+                stream.Position = stream.Length - PacketTag.TAG_SIZE
                 Dim tagAtEnd As New PacketTag(stream)
                 If tagAtEnd IsNot Nothing Then
                     ' file tag matches
                     Dim filter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
                     If tagAtEnd.ContentChecksum = filter.GetChecksum(stream, 0, _
-                                                                     stream.Length - 136) Then
+                                                                     stream.Length - PacketTag.TAG_SIZE) Then
                         result = True
                     End If
                 End If

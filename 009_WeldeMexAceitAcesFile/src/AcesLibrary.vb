@@ -156,7 +156,7 @@ Public Class AcesLibrary
     '-------------------------------------------------------
 
     Private Function HasLockFileOpen(TempDirectory As String) As Boolean
-        Dim lockFile As String = IO.Path.Combine(TempDirectory, "_lockfile")
+        Dim lockFile As String = IO.Path.Combine(TempDirectory, AcesFile.LOCK_FILE_NAME)
         If IO.File.Exists(lockFile) Then
             Try
                 'Try to Delete file, if still in use, then throws error

@@ -334,7 +334,7 @@ Public Class Catalog
         Dim myResult As Boolean = False
         Try
             Dim isValid As Boolean = False
-            If stream.Position + 136 <= stream.Length Then
+            If stream.Position + PacketTag.TAG_SIZE <= stream.Length Then
                 mCatalogTag = New PacketTag(stream)
                 If mCatalogTag IsNot Nothing AndAlso stream.Position + mCatalogTag.PacketSize <= stream.Length Then
                     isValid = True

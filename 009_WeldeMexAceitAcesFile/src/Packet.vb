@@ -57,8 +57,8 @@ Public Class Packet
 
    Public Function ExtractData(ByVal bytes() As Byte, ByVal password As String, Optional ByVal ignoreErrors As Boolean = False) As Byte()
       If mTag Is Nothing Then
-         If bytes.Length < 136 Then Return Nothing
-         Dim headerBytes(135) As Byte
+         If bytes.Length < PacketTag.TAG_SIZE Then Return Nothing
+         Dim headerBytes(PacketTag.TAG_SIZE - 1) As Byte
          Array.Copy(bytes, headerBytes, headerBytes.Length)
          If Not ignoreErrors Then
             mTag = New PacketTag(headerBytes)
@@ -71,13 +71,13 @@ Public Class Packet
          End If
 
          If Not ignoreErrors Then
-            If mTag Is Nothing OrElse bytes.Length <> (mTag.PacketSize + 136) Then Return Nothing
+            If mTag Is Nothing OrElse bytes.Length <> (mTag.PacketSize + PacketTag.TAG_SIZE) Then Return Nothing
          End If
       End If
       
       If Not Tag Is Nothing AndAlso Tag.PacketSize > 0 Then
          Dim packetData(Tag.PacketSize - 1) As Byte
-         Array.Copy(bytes, 136, packetData, 0, packetData.Length)
+         Array.Copy(bytes, PacketTag.TAG_SIZE, packetData, 0, packetData.Length)
 
          Dim sumFilter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
          If Not ignoreErrors Then
@@ -161,17 +161,17 @@ Public Class Packet
    '''<param name="filePath">The path to the file containing the packet</param>
    '''<returns>The new number of bytes in the file or -1 if the operation failed.</returns>
    Public Function ResetData(ByVal bytes() As Byte, ByVal oldPassword As String, ByVal newEncryptionScheme As EncryptionSchemeEnum, ByVal newPassword As String, ByVal filePath As String) As Long
-      If bytes.Length < 136 Then Return -1
+      If bytes.Length < PacketTag.TAG_SIZE Then Return -1
       If mTag Is Nothing Then
-         Dim headerBytes(135) As Byte
+         Dim headerBytes(PacketTag.TAG_SIZE - 1) As Byte
          Array.Copy(bytes, headerBytes, headerBytes.Length)
          mTag = New PacketTag(headerBytes)
       End If
-      If mTag Is Nothing OrElse bytes.Length <> (mTag.PacketSize + 136) Then
+      If mTag Is Nothing OrElse bytes.Length <> (mTag.PacketSize + PacketTag.TAG_SIZE) Then
          Return -1
       End If
       Dim packetData(Tag.PacketSize - 1) As Byte
-      Array.Copy(bytes, 136, packetData, 0, packetData.Length)
+      Array.Copy(bytes, PacketTag.TAG_SIZE, packetData, 0, packetData.Length)
 
       Dim sumFilter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
       If sumFilter.GetChecksum(packetData) <> Tag.PacketChecksum Then

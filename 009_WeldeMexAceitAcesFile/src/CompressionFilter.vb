@@ -11,9 +11,7 @@ Public Class CompressionFilter
         cs.Write(source, 0, source.Length)
         cs.Flush()
         cs.Close()
-        Dim result() As Byte = ms.ToArray
-
-        Return result
+        Return ms.ToArray
     End Function
 
     Public Shared Function Decompress(ByVal source() As Byte, ByVal length As Long) As Byte()

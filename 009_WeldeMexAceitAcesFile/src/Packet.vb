@@ -141,11 +141,7 @@ Public Class Packet
       Using outFile As New System.IO.FileStream(filePath, FileMode.Create)
          mTag.Write(outFile)
          outFile.Write(packetData, 0, packetData.Length)
-
-         Dim result As Long = outFile.Length
-         outFile.Close()
-
-         Return result
+         Return outFile.Length
       End Using
 
    End Function 'SetData
@@ -200,9 +196,7 @@ Public Class Packet
       Using outFile As New System.IO.FileStream(filePath, FileMode.Create)
          mTag.Write(outFile)
          outFile.Write(activeContent, 0, activeContent.Length)
-         Dim result As Long = outFile.Length
-         outFile.Close()
-         Return result
+         Return outFile.Length
       End Using
    End Function
 

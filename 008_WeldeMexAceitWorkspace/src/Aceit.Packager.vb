@@ -197,18 +197,18 @@ Public Class Packager
         Dim path As String
         Dim file As FileSource
 
-        Util.Files.SplitNameAndPath(fullName, name, path)
+        Util.Files.SplitNameAndPath(fullName, path, name)
 
         ' Reusing a matching entry keeps one FileSource per file, so opening the same file
         ' twice returns the same object.
-        file = FileSource.FindFileSource(mFiles, name, path, type)
+        file = FileSource.FindFileSource(mFiles, path, name, type)
 
         If file Is Nothing Then
             ' Undefined selects the constructor that takes no type.
             If type = Nothing Then
-                file = New FileSource(name, path)
+                file = New FileSource(path, name)
             Else
-                file = New FileSource(name, path, type)
+                file = New FileSource(path, name, type)
             End If
 
             If Not file Is Nothing Then

@@ -111,15 +111,15 @@ Public MustInherit Class SourceBase
         If listener Is Nothing Then
             Throw New ArgumentNullException("listener")
         End If
-        Dim f As Integer = MyBase.AddBroadcastGroup(type)
-        If f < 0 Then
-            f = Not f
+        Dim groupId As Integer = MyBase.AddBroadcastGroup(type)
+        If groupId < 0 Then
+            groupId = Not groupId
         End If
-        MyBase.AddListener(listener, f)
+        MyBase.AddListener(listener, groupId)
         If mModificationBroadcastGroupId < 0 AndAlso type = BroadcastTypeFlags.Modify Then
-            mModificationBroadcastGroupId = f
+            mModificationBroadcastGroupId = groupId
         End If
-        Return f
+        Return groupId
     End Function
 
     Public Overridable Overloads Sub RemoveListener(listener As IBroadcastListener, type As BroadcastTypeFlags) Implements ISourceBase.RemoveListener

@@ -60,7 +60,7 @@ Public MustInherit Class SignedXmlDataObjectBase
             Return Me.Source.GetData(Me.Encoding)
         Else
             Dim unsignedXml As String = GetUnsignedXml()
-            If unsignedXml IsNot Nothing AndAlso SignATureBase.CanSignWith(mSigningKey) Then
+            If unsignedXml IsNot Nothing AndAlso SignatureBase.CanSignWith(mSigningKey) Then
                 Return EnvelopedSignature.Sign(unsignedXml, mSigningKey)
             Else
                 Return unsignedXml

@@ -91,4 +91,20 @@ Public Class AcesFileTests
         Assert.Equal("notes", aces.GetFileContent("résumé.txt"))
         library.Close(name)
     End Sub
+
+    <Fact>
+    Public Sub RemovingProtectionWithAWrongPasswordFailsAndKeepsTheLevel()
+        Dim name As String = NewPath()
+        Dim library As New AcesLibrary()
+        Dim aces As AcesFile = library.Open(name, String.Empty)
+        aces.WriteFileContent("estimate.xml", "<secret/>", FileCategoryEnum.SessionFiles)
+        aces.ModifyProtection(ProtectionLevelEnum.UserPassword, "pass1")
+        aces.SaveAs(name)
+        library.Close(name)
+
+        aces = library.Open(name, "wrong")
+        Assert.Equal(ModifyProtectionStatusEnum.Failed, aces.ModifyProtection(ProtectionLevelEnum.None, String.Empty))
+        Assert.Equal(ProtectionLevelEnum.UserPassword, aces.ProtectionLevel)
+        library.Close(name)
+    End Sub
 End Class

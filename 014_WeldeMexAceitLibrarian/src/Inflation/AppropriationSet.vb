@@ -61,7 +61,7 @@ Namespace Inflation
 
                 ' Assign the signing key to the Appropriations
                 For Each item As Appropriation In Appropriations
-                    If (item.SigningKey Is Nothing) OrElse _
+                    If (item.SigningKey Is Nothing) OrElse (SigningKey Is Nothing) OrElse _
                        (item.SigningKey.Id <> SigningKey.Id) Then
                         item.SigningKey = SigningKey
                     End If

@@ -45,6 +45,18 @@ Public Class InflationTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RefusedMoveLeavesTheSetInItsLibrary()
+        Using f As New Fixture()
+            f.Write("User\Inflation\Mine.appropriations", Fixture.Appropriations)
+            Dim user As InflationLibrary = DirectCast(f.Librarian.Libraries(1).Libraries.Find("Inflation"), InflationLibrary)
+            Dim system As InflationLibrary = DirectCast(f.Librarian.Libraries(0).Libraries.Find("Inflation"), InflationLibrary)
+            Dim mine As AppropriationSet = DirectCast(user.InflationSets(0), AppropriationSet)
+            Assert.Throws(Of InvalidOperationException)(Sub() mine.Move(system))
+            Assert.Contains(mine, user.InflationSets)
+        End Using
+    End Sub
+
     Private Shared Function LoadSigned(f As Fixture, appropriationXml As String) As Appropriation
         f.Write("System\Inflation\Signed.appropriations", "<appropriations description=""Signed"" table=""SIGNED"" revision=""2020-01-01"">" & appropriationXml & "</appropriations>")
         For Each table As InflationTable In New InflationLibrarian().GetInflationTables(f.Librarian, -1, False)

@@ -63,6 +63,16 @@ Public Class LibrarianTests
     End Sub
 
     <Fact>
+    Public Sub DefinitionClearedBeforeItIsReadStaysCleared()
+        Using f As New Fixture()
+            f.Write("User\library.rtf", "{\rtf1 Ships}")
+            f.Librarian.Libraries(1).Definition.Content = Nothing
+            f.Librarian.Libraries(1).Commit()
+            Assert.False(File.Exists(Path.Combine(f.Root, "User", "library.rtf")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LibrariesNeedAPackager()
         Assert.Throws(Of InvalidOperationException)(Function() New AceitLibrarian().Libraries)
     End Sub

@@ -73,6 +73,19 @@ Public Class LibrarianTests
     End Sub
 
     <Fact>
+    Public Sub CloneKeepsTheUnsavedEditsOfASignedMethodology()
+        Using f As New Fixture()
+            f.Write("User\Methodology\library.methodology", WeldeMex.Aceit.Util.Xml.EnvelopedSignature.Sign(
+                    "<methodology><cers><cer-item description=""Hull"" equation=""3*Length""/></cers></methodology>", New WeldeMex.Aceit.Util.Cryptography.DsaKeyPair("test")))
+            Dim methodology As Methodology.MethodologyLibrary = DirectCast(f.Librarian.Libraries(1).Libraries.Find("Methodology"), Methodology.MethodologyLibrary)
+            methodology.Cers.Add(New Methodology.Cer(methodology, "<cer-item description=""Deck"" equation=""2*Length""/>"))
+            methodology.Clone()
+            f.Librarian.Libraries(1).Commit()
+            Assert.Contains("Deck", File.ReadAllText(Path.Combine(f.Root, "User", "Methodology", "library.methodology")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LibrariesNeedAPackager()
         Assert.Throws(Of InvalidOperationException)(Function() New AceitLibrarian().Libraries)
     End Sub

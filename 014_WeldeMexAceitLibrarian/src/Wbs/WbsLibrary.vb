@@ -273,11 +273,11 @@ Public Class WbsLibrary
         xArrayList.Add(mWbsFile)
         xArrayList.AddRange(mExpansionSets.Values)
 
-        Dim xSouce As SourceBase = Source
+        Dim xSource As SourceBase = Source
         ' Only folder and archive file sources get per-item files opened. For any other source,
         ' the existing item sources are kept.
-        If TypeOf xSouce Is FileSource AndAlso (xSouce.Type = SourceTypeEnum.Folder OrElse xSouce.Type = SourceTypeEnum.Archive) Then
-            Dim xFileSource As FileSource = DirectCast(xSouce, FileSource)
+        If TypeOf xSource Is FileSource AndAlso (xSource.Type = SourceTypeEnum.Folder OrElse xSource.Type = SourceTypeEnum.Archive) Then
+            Dim xFileSource As FileSource = DirectCast(xSource, FileSource)
             If mWbsFile IsNot Nothing Then
                 ' A source is reopened only when it is missing or IsFileLibraryDifferent reports
                 ' it. The file names match those that SubordinateSource recognizes.

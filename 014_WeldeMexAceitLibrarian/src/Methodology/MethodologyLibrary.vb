@@ -167,7 +167,7 @@ Namespace Methodology
     Protected Overrides Function SubordinateSource(ByVal source As Workspace.SourceBase) As Boolean
       If MyBase.SubordinateSource(source) Then
         Return True
-      ElseIf CObj(source) IsNot Nothing AndAlso source.Name = "library.methodology" Then
+      ElseIf source IsNot Nothing AndAlso source.Name = "library.methodology" Then
         Me.mMethodologyFile.Source = source
         Return True
       Else

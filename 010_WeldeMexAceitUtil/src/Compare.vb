@@ -83,9 +83,14 @@ Public Class Compare
                         End If
                     Else
                         If TypeOf list0(i) Is IComparable Then
-                            If DirectCast(list0(i), IComparable).CompareTo(list1(i)) <> 0 Then
+                            Try
+                                If DirectCast(list0(i), IComparable).CompareTo(list1(i)) <> 0 Then
+                                    Return False
+                                End If
+                            Catch ex As ArgumentException
+                                ' Elements whose types cannot be compared count as unequal.
                                 Return False
-                            End If
+                            End Try
                         End If
                     End If
                 End If

@@ -99,4 +99,19 @@ Public Class CollectionsAndFilteringTests
         Assert.False(source.Send("again"))
     End Sub
 
+    <Fact>
+    Public Sub SortedCollectionReportsOnlyTheItemsItAddsAndMoves()
+        Dim names As New GenericCollection(Of String)("b", "a")
+        names.Sort()
+        Dim added As Integer = 0
+        AddHandler names.Added, Sub(sender, e) added += 1
+        Assert.True(names.Add("a") < 0)
+        Assert.Equal(0, added)
+        names.Move(names.Count, "a")
+        names.Move(0, "missing")
+        Assert.Equal({"a", "b"}, names.ToArray())
+        names.Move(1, "a")
+        Assert.Equal({"b", "a"}, names.ToArray())
+    End Sub
+
 End Class

@@ -114,4 +114,12 @@ Public Class CollectionsAndFilteringTests
         Assert.Equal({"b", "a"}, names.ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ParametersSplitAConditionalFunctionWithAComparison()
+        Dim parameters As New ParametersCollection("IF(a=b,1,2)")
+        Assert.False(parameters.HasFunctionAssignment)
+        Assert.Equal("IF(", parameters.FunctionName)
+        Assert.Equal({"a=b", "1", "2"}, parameters.ToArray())
+    End Sub
+
 End Class

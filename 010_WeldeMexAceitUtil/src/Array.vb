@@ -19,20 +19,20 @@ Public Class Array
         ' Two Nothing arrays, or arrays of different length, compare as unequal. Two empty
         ' arrays compare as equal.
         If (Not array0 Is Nothing AndAlso Not array1 Is Nothing AndAlso array0.Length = array1.Length) Then
-            Dim num As Integer
-            For num = 0 To array0.Length - 1 Step 1
-                If (TypeOf array0(num) Is String AndAlso TypeOf array1(num) Is String) Then
+            Dim index As Integer
+            For index = 0 To array0.Length - 1 Step 1
+                If (TypeOf array0(index) Is String AndAlso TypeOf array1(index) Is String) Then
                     ' This ignores case because of Option Compare Text, so "abc" and "ABC"
                     ' count as equal.
-                    If DirectCast(array0(num), String) <> DirectCast(array1(num), String) Then
+                    If DirectCast(array0(index), String) <> DirectCast(array1(index), String) Then
                         Return False
                     End If
                 Else
                     ' Only the left element's type picks the comparison. The right element is
                     ' passed to CompareTo as it is.
-                    If (TypeOf array0(num) Is IComparable) Then
+                    If (TypeOf array0(index) Is IComparable) Then
                         Try
-                            If CType(array0(num), IComparable).CompareTo(array1(num)) <> 0 Then Return False
+                            If CType(array0(index), IComparable).CompareTo(array1(index)) <> 0 Then Return False
                         Catch ex As ArgumentException
                             ' Elements whose types cannot be compared count as unequal.
                             Return False
@@ -40,7 +40,7 @@ Public Class Array
                     Else
                         ' Values that are not comparable fall back to reference identity, so
                         ' two Nothing elements match.
-                        If array0(num) IsNot array1(num) Then Return False
+                        If array0(index) IsNot array1(index) Then Return False
                     End If
                 End If
             Next
@@ -58,14 +58,14 @@ Public Class Array
     ''' <remarks>The object values are compared so the values are equal, not necessarily the references.</remarks>
     Public Shared Function CompareArrays(Of T As IComparable)(ByVal array0() As T, ByVal array1() As T) As Boolean
         If (Not array0 Is Nothing AndAlso Not array1 Is Nothing AndAlso array0.Length = array1.Length) Then
-            Dim num As Integer
-            For num = 0 To array0.Length - 1 Step 1
+            Dim index As Integer
+            For index = 0 To array0.Length - 1 Step 1
                 ' A Nothing on the left matches only a Nothing on the right. CompareTo is
                 ' never called on Nothing.
-                If (Not array0(num) Is Nothing) Then
-                    If array0(num).CompareTo(array1(num)) <> 0 Then Return False
+                If (Not array0(index) Is Nothing) Then
+                    If array0(index).CompareTo(array1(index)) <> 0 Then Return False
                 Else
-                    If (Not array1(num) Is Nothing) Then Return False
+                    If (Not array1(index) Is Nothing) Then Return False
                 End If
             Next
         Else : Return False
@@ -195,11 +195,11 @@ Public Class Array
         If (Not indices Is Nothing AndAlso indices.Length > 0) Then
             Dim results(indices.Length - 1) As Integer
 
-            Dim num As Integer
-            For num = 0 To indices.Length - 1 Step 1
+            Dim index As Integer
+            For index = 0 To indices.Length - 1 Step 1
                 ' For example, {2, 0, 1} gives {1, 2, 0}. Remapping with the indices and then
                 ' with this result restores the original order.
-                results(indices(num)) = num
+                results(indices(index)) = index
             Next
 
             Return results
@@ -220,9 +220,9 @@ Public Class Array
         ' For example, values {a, b, c} with indices {2, 2} gives {c, c}.
         Dim results(indices.Length - 1) As T
 
-        Dim num As Integer
-        For num = 0 To indices.Length - 1 Step 1
-            results(num) = values(indices(num))
+        Dim index As Integer
+        For index = 0 To indices.Length - 1 Step 1
+            results(index) = values(indices(index))
         Next
 
         Return results
@@ -243,12 +243,12 @@ Public Class Array
         ' the result can be any size.
         Dim results(indices1.Length - 1, indices2.Length - 1) As T
 
-        Dim num1 As Integer
-        For num1 = 0 To indices1.Length - 1 Step 1
-            Dim index1 As Integer = indices1(num1)
-            Dim num2 As Integer
-            For num2 = 0 To indices2.Length - 1 Step 1
-                results(num1, num2) = values(index1, indices2(num2))
+        Dim rowIndex As Integer
+        For rowIndex = 0 To indices1.Length - 1 Step 1
+            Dim index1 As Integer = indices1(rowIndex)
+            Dim colIndex As Integer
+            For colIndex = 0 To indices2.Length - 1 Step 1
+                results(rowIndex, colIndex) = values(index1, indices2(colIndex))
             Next
         Next
 

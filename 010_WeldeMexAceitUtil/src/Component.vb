@@ -212,8 +212,8 @@ Public MustInherit Class Component
         Dim asAdmin As Boolean = (privilege = PrivilegeEnum.Admin) AndAlso (Not adminUser)
 
         'Create and start the process
-        Dim registery As New Process
-        With registery.StartInfo
+        Dim registrarProcess As New Process
+        With registrarProcess.StartInfo
             .FileName = registrar
             .Arguments = parameters
             .CreateNoWindow = True
@@ -225,25 +225,25 @@ Public MustInherit Class Component
         End With
 
         Try
-            registery.Start()
+            registrarProcess.Start()
 
             'Registry operations are very fast. Wait for completion to improve
             'reliability and prevent possible multiple registration collisions
             If WaitForRegistration Then
-                registery.WaitForExit()
-            ElseIf Not registery.HasExited Then
+                registrarProcess.WaitForExit()
+            ElseIf Not registrarProcess.HasExited Then
                 Log.Append("Process still running; exit code not yet available")
                 Return StatusEnum.Unknown
             End If
 
-            Log.Append("Process completed with exit code 0x{0:X}", registery.ExitCode)
+            Log.Append("Process completed with exit code 0x{0:X}", registrarProcess.ExitCode)
 
-            If registery.ExitCode = 0 Then
+            If registrarProcess.ExitCode = 0 Then
                 Return StatusEnum.Success
             Else
                 ' The exit code is passed back as decimal text, so exit code 26 gives "26"
                 ' here while the log above shows 0x1A.
-                message = registery.ExitCode
+                message = registrarProcess.ExitCode
                 Return StatusEnum.Failure
             End If
         Catch ex As Exception
@@ -259,7 +259,7 @@ Public MustInherit Class Component
                 Return StatusEnum.Failure
             End If
         Finally
-            registery.Dispose()
+            registrarProcess.Dispose()
         End Try
     End Function
 

@@ -311,20 +311,20 @@ Public Class Convert
     ''' apart from a real zero.
     ''' </summary>
     Public Shared Function ToDecimalArray(ByVal stringValues() As String) As System.decimal()
-        Dim doubleValues(stringValues.Length - 1) As System.decimal
+        Dim decimalValues(stringValues.Length - 1) As System.decimal
         For i As Integer = 0 To stringValues.Length - 1
             Dim Value As String = stringValues(i)
             If VB.IsNumeric(Value) Then
                 Try
-                    doubleValues(i) = System.decimal.Parse(Value)
+                    decimalValues(i) = System.decimal.Parse(Value)
                 Catch ex As Exception
-                    doubleValues(i) = Nothing
+                    decimalValues(i) = Nothing
                 End Try
             Else
-                doubleValues(i) = Nothing
+                decimalValues(i) = Nothing
             End If
         Next
-        Return doubleValues
+        Return decimalValues
     End Function
 #End Region
 

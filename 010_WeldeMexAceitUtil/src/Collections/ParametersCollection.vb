@@ -35,8 +35,8 @@ Public Class ParametersCollection
         ' that parenthesis, so "x=SUM(a,b)" gives FunctionName "SUM(".
         Dim nextChar As Integer = [function].IndexOf("("c, index + 1) + 1
         Me.mFunctionName = [function].Substring(index + 1, nextChar - index - 1)
-        Dim startIndex As Integer
         Dim length As Integer
+        Dim depth As Integer
         Dim literal As Boolean
         Dim quoted As Boolean
         With [function]
@@ -44,14 +44,14 @@ Public Class ParametersCollection
             ' parameter.
             Dim final As Integer = .Length - 1
             Do While nextChar < final
-                startIndex = 0
                 length = 0
+                depth = 0
                 literal = False
                 quoted = False
                 index = nextChar
                 ' Scans up to the first top-level comma. Text in single or double quotes is
-                ' skipped, and length holds the depth of nested parentheses.
-                Do While index < final AndAlso startIndex = 0
+                ' skipped, and depth counts the nested parentheses.
+                Do While index < final AndAlso length = 0
                     Dim c As Char = .Chars(index)
                     If quoted Then
                         If c = "'"c Then quoted = False
@@ -62,17 +62,16 @@ Public Class ParametersCollection
                     ElseIf c = """"c Then
                         literal = True
                     ElseIf c = "("c Then
-                        length += 1
+                        depth += 1
                     ElseIf c = ")"c Then
-                        length -= 1
-                    ElseIf c = ","c AndAlso length = 0 Then
-                        ' startIndex is reused as the length of the parameter text.
-                        startIndex = index - nextChar
+                        depth -= 1
+                    ElseIf c = ","c AndAlso depth = 0 Then
+                        length = index - nextChar
                     End If
                     index += 1
                 Loop
-                If startIndex > 0 Then
-                    MyBase.Add(.Substring(nextChar, startIndex))
+                If length > 0 Then
+                    MyBase.Add(.Substring(nextChar, length))
                 Else
                     ' The last parameter runs to just before final.
                     MyBase.Add(.Substring(nextChar, final - nextChar))

@@ -28,7 +28,7 @@ Namespace Filtering
     ''' <summary>
     ''' When true, inverts the relationship comparison between the result of the root Operation between Nodes and this Operation.
     ''' </summary>
-    ReadOnly Property [Invert]() As Boolean
+    Property [Invert]() As Boolean
 
 #End Region
 

@@ -195,6 +195,7 @@ Namespace Exceptions
 
           Dim frm As New ErrorLogForm(lex)
           frm.ShowDialog()
+          frm.Dispose()
 
           Return
 
@@ -215,6 +216,7 @@ Namespace Exceptions
       If info IsNot Nothing Then
         Dim frm As New ErrorTraceForm(exInfo.Message, info, exInfo.Title, exInfo.Severity)
         frm.ShowDialog()
+        frm.Dispose()
 
       Else
         ' Any severity not listed below gets OK only, with no icon.

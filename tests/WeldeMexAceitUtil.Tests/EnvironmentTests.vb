@@ -47,6 +47,8 @@ Public Class EnvironmentTests : Implements IDisposable
         Assert.Equal("<User Data Root>\Mine", FileLocations.Keystone(FileLocationEnum.Sessions).ToString(True))
         Assert.Equal(Files.GetLocalPath() & "\Help", FileLocations.Path(FileLocationEnum.Help))
         Assert.Null(FileLocations.Keystone(FileLocationEnum.Sessions, "7.0", TriState.False))
+        KeystonePath.KeystonePath(KeystoneEnum.UserDataRoot, "8.1") = "\\server\share\"
+        Assert.Equal("\\server\share\Mine", KeystonePath.ExpandKeystones("<User Data Root>\Mine", "8.1"))
     End Sub
 
     <Fact>

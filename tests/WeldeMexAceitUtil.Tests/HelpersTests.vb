@@ -78,6 +78,7 @@ Public Class HelpersTests
         Assert.True(Strings.StartsWith("WeldeMex.Aceit.Util", "weldemex."))
         Assert.Equal("Util", Strings.TrimFromFirst(Strings.TrimPrefix("WeldeMex.Util(x)", "WeldeMex."), "("))
         Assert.Equal("ab", Files.StripIllegalCharacters("a<>b"))
+        Assert.Equal("&con", Files.DecodeName(Files.EncodeName("&con")))
         Dim name As String = Nothing, folder As String = Nothing
         Files.SplitNameAndPath(Path.Combine("data", "rates.xml"), folder, name)
         Assert.Equal("rates.xml", name)

@@ -122,4 +122,19 @@ Public Class CollectionsAndFilteringTests
         Assert.Equal({"a=b", "1", "2"}, parameters.ToArray())
     End Sub
 
+    Private Class ValueFilter : Inherits NumericFilterNode : Implements IItemValueProvider
+        Public Sub New(ByVal number As Object)
+            MyBase.New(number, NumericRelationshipEnum.EqualTo)
+        End Sub
+        Public Function GetValue(ByVal item As Object) As Object Implements IItemValueProvider.GetValue
+            Return item
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub NumericNodeTakesEnumNumbersAndFailsMissingValues()
+        Dim items() As Object = {LogicOperationsEnum.And, Nothing, LogicOperationsEnum.Or}
+        Assert.Equal(Of Object)(LogicOperationsEnum.Or, Assert.Single(New ValueFilter(LogicOperationsEnum.Or).Filter(items)))
+    End Sub
+
 End Class

@@ -161,6 +161,13 @@ Public Class DialogsTests
             list.Panel("Material").Buttons(0).Checked = True
             Assert.Equal({"Material"}, list.SelectedItems)
         End Using
+
+        Using combo As New AssociativeComboBox(Function(year) "Year " & CStr(year))
+            combo.Refill({2020, 2024}, False)
+            combo.Item = 2024
+            combo.Refill()
+            Assert.Equal(Of Object)(2024, combo.Item)
+        End Using
     End Sub
 
 End Class

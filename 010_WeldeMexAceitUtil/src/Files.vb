@@ -205,7 +205,7 @@ Public Class Files
 #Region " File Name Extensions "
     Shared Function GetExtension(ByVal fileName As String) As String
         If fileName IsNot Nothing Then
-            Dim extensionSepIndex As Integer = fileName.LastIndexOf(System.Convert.ToChar(String.Format(".")))
+            Dim extensionSepIndex As Integer = fileName.LastIndexOf("."c)
 
             ' The index must be greater than zero, so a leading dot as in ".config" is not an
             ' extension. Example: "report.v2.txt" gives "txt". Nothing gives Nothing.
@@ -218,7 +218,7 @@ Public Class Files
     End Function
     Shared Function TrimExtension(ByVal fileName As String) As String
         If fileName IsNot Nothing Then
-            Dim extensionSepIndex As Integer = fileName.LastIndexOf(System.Convert.ToChar(String.Format(".")))
+            Dim extensionSepIndex As Integer = fileName.LastIndexOf("."c)
 
             If extensionSepIndex > 0 Then
                 Return fileName.Substring(0, extensionSepIndex)

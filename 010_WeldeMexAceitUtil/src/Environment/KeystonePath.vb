@@ -266,7 +266,7 @@ Namespace Environment
         ''' <param name="path">the string to use as a source</param>
         ''' -----------------------------------------------------------------------------
         Public Shared Function ExpandKeystones(ByVal path As String, ByVal maxDepth As Integer, ByVal aceitVersion As String) As String
-            Dim buh As Boolean = False
+            Dim substituted As Boolean = False
 
             For Each v As Integer In System.Enum.GetValues(GetType(KeystoneEnum))
                 Dim key As KeystoneEnum = CType(v, KeystoneEnum)
@@ -279,11 +279,11 @@ Namespace Environment
                     ' A substituted value may itself contain keystone names, such as the
                     ' AppFilesRoot default "<Program Data>\ACEIT\<version>", so another pass is
                     ' needed.
-                    buh = True
+                    substituted = True
                 End If
             Next
 
-            If buh Then
+            If substituted Then
                 ' This joins values ending in "\" with a following "\" into a single separator.
                 ' For example, "C:\Data\" & "\ACEIT" becomes "C:\Data\ACEIT".
                 ' A leading "\\" of a network share path is kept.

@@ -314,7 +314,7 @@ Public Class Files
 
             Dim prevPath As String = newPath
             Dim dirLen As Integer = directories.Length
-            Dim param As String
+            Dim directory As String
             ' Even steps take directories from the end: (dirIdx + 2) \ 2 is 1, 2, 3 for dirIdx 0,
             ' 2, 4. Odd steps take them from the start: dirIdx \ 2 is 0, 1, 2 for dirIdx 1, 3, 5.
             For dirIdx As Integer = 0 To dirLen - 1
@@ -322,9 +322,9 @@ Public Class Files
                 ' attempt to add the root directory; otherwise, try adding the preceeding directory
                 If dirIdx Mod 2 = 0 Then
                     ' Call the directory order by adding 1 + 2 since dirIdx starts at zero
-                    param = directories(dirLen - (dirIdx + 2) \ 2)
+                    directory = directories(dirLen - (dirIdx + 2) \ 2)
 
-                    namePart = param & IO.Path.DirectorySeparatorChar & namePart
+                    namePart = directory & IO.Path.DirectorySeparatorChar & namePart
                 Else
                     ' Concatenate this directory's path to the root path
                     rootPart &= directories(dirIdx \ 2) & IO.Path.DirectorySeparatorChar

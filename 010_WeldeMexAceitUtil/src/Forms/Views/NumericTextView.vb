@@ -68,7 +68,7 @@ Namespace Forms.Views
         If Me.mTextBox Is Nothing Then
           Me.mMinimum = value
         Else
-          Me.mTextBox.Minimum = CDec(value)
+          Me.mTextBox.Minimum = ToDecimalLimit(value)
         End If
       End Set
 
@@ -87,7 +87,7 @@ Namespace Forms.Views
         If Me.mTextBox Is Nothing Then
           Me.mMaximum = value
         Else
-          Me.mTextBox.Maximum = CDec(value)
+          Me.mTextBox.Maximum = ToDecimalLimit(value)
         End If
       End Set
     End Property

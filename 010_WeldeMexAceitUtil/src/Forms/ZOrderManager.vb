@@ -50,6 +50,7 @@ Namespace Forms
                 SetWindowPos(mhWnd, HWND_TOPMOST, 0, 0, 0, 0, SWP_NOMOVE Or SWP_NOSIZE)
                 ' About 10 ms later the window leaves the topmost band but stays in front of
                 ' ordinary windows, so it does not remain always-on-top.
+                If mClearTopmost IsNot Nothing Then mClearTopmost.Dispose()
                 mClearTopmost = New Timer(10)
 
                 mClearTopmost.Enabled = True

@@ -361,7 +361,7 @@ Namespace Forms.Views
       Dim text As String
       If Me.mTextDelegate IsNot Nothing Then
         text = Me.mTextDelegate(o)
-      ElseIf System.Enum.IsDefined(GetType(E), o) Then
+      ElseIf GetType(E).IsEnum AndAlso System.Enum.IsDefined(GetType(E), o) Then
         text = o.ToString
       End If
 

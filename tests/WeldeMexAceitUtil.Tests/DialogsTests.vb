@@ -170,4 +170,15 @@ Public Class DialogsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ViewsRenderWithDefaultLimitsAndGiveBackTheFlagsSet()
+        Using form As New Views.SinglePanelViewForm("Rates", "rates", "", Nothing)
+            Dim rate As New Views.NumericTextView("Rate")
+            Dim share As New Views.EnumView(Of IO.FileShare)("Share", Views.EnumView(Of IO.FileShare).DisplayAsEnum.CheckBoxes)
+            form.ViewContainerPanel.Views.AddRange(rate, share)
+            share.Value = IO.FileShare.Read
+            Assert.Equal(IO.FileShare.Read, share.Value)
+        End Using
+    End Sub
+
 End Class

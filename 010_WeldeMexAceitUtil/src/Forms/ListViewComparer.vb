@@ -128,7 +128,7 @@ Public Class ListViewComparer
             If Order = SortOrder.Ascending Then
                 Return intResult
             ElseIf Order = SortOrder.Descending Then
-                Return CInt(-intResult)
+                Return -intResult
             Else
                 Return 0
             End If

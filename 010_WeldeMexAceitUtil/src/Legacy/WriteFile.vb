@@ -104,7 +104,7 @@ Namespace Legacy
                '  the time the database was installed.
                If File.Exists(writeFile) Then
 
-                  Dim removeWriteFile As Boolean = False
+                  Dim keepWriteFile As Boolean = False
                   If Not forceCreation Then
                      Dim creationTime As New System.Text.StringBuilder(255)
                      ' An empty or unparseable InstallDateTime makes DateTime.Parse throw. That
@@ -112,11 +112,11 @@ Namespace Legacy
                      GetPrivateProfileString("Installation", "InstallDateTime", "", creationTime, creationTime.Capacity, databases)
                      Dim installDateTime = DateTime.Parse(creationTime.ToString)
                      If DateDiff("s", IO.File.GetCreationTime(writeFile), installDateTime) < 0 Then
-                        removeWriteFile = True
+                        keepWriteFile = True
                      End If
                   End If
 
-                  If Not removeWriteFile Then
+                  If Not keepWriteFile Then
                      ' Clears read-only and other attributes so the delete cannot fail on them.
                      File.SetAttributes(writeFile, FileAttributes.Normal)
                      File.Delete(writeFile)

@@ -396,13 +396,13 @@ Public Class KeyedValueCollection(Of K)
     Overridable Overloads Sub [Set](ByVal key As K, ByVal value As DateTime, _
                           Optional ByVal [optional] As Boolean = False)
         ' Delegates to the culture overload using the current culture.
-        [Set](key, value, System.Globalization.CultureInfo.CurrentCulture, False)
+        [Set](key, value, System.Globalization.CultureInfo.CurrentCulture, [optional])
     End Sub
 
     Overridable Overloads Sub [Set](ByVal key As K, ByVal value As DateTime, culture As System.Globalization.CultureInfo, _
                           Optional ByVal [optional] As Boolean = False)
         Dim isSet As Boolean = True
-        If [optional] AndAlso value < DateTime.MinValue Then isSet = False
+        If [optional] AndAlso value <= DateTime.MinValue Then isSet = False
         ' Read this back through the Item overload that takes the same culture.
         If isSet Then MyBase.Set(key.ToString, Convert.ToString(value, culture))
     End Sub

@@ -81,6 +81,7 @@ Namespace Xml
 		End Function
 		Public Function Verify(ByVal keys As ICollection, ByVal overwrite As Boolean) As Boolean
 			If IsConsistent Then
+				If overwrite Then mIsValid = True
 				For Each signingKey As Cryptography.ISigningKey In keys
 					If Verify(signingKey) Then
 						If overwrite Then

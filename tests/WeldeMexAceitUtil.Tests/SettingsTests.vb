@@ -10,7 +10,7 @@ Public Class SettingsTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "user.xml"),
-            "<Options Version=""8.0""><Inflation><Forms><Main Location=""10,20""/></Forms>" &
+            "<Options Version=""8.0""><Inflation><Forms><Main Location=""10,20"" Size=""300,400""/></Forms>" &
             "<Tools><Grid><Data Width=""5""/></Grid></Tools></Inflation></Options>")
 
         Dim options As New OptionsCollection(folder) With {.ElementName = "Inflation", .CurrentVersion = "8.1"}
@@ -26,6 +26,7 @@ Public Class SettingsTests
         Dim saved As FormOptions = OptionsBase.FindOptions(Of FormOptions)(reloaded, FormOptions.CategoryName, "Main")
         Assert.Equal(New System.Drawing.Point(30, 40), saved.Location)
         Assert.Contains("Width=""5""", File.ReadAllText(Path.Combine(folder, "user.xml")))
+        Assert.Contains("Size=""300,400""", File.ReadAllText(Path.Combine(folder, "user.xml")))
     End Sub
 
 End Class

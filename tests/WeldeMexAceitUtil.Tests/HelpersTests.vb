@@ -51,6 +51,10 @@ Public Class HelpersTests
             Assert.Contains("Labor", box.Text)
             Assert.Contains("1200", box.Text)
         End Using
+        Dim imported As New RtfDocument()
+        imported.AddText("Title")
+        imported.AddRichText("{\rtf1\ansi\deff0{\fonttbl{\f0 Arial;}}\f0 Labor\par}", TranslationModeEnum.rtfTranslateAll, 0)
+        Assert.Equal({"Labor", "Title"}, imported.Sections.Select(Function(section) section.Text))
     End Sub
 
     <Fact>

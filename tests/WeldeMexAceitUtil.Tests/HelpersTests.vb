@@ -97,6 +97,8 @@ Public Class HelpersTests
         Assert.Throws(Of InvalidOperationException)(Function() Math.Prorate({2.0, -2.0}, 1))
         Dim inverse As Double(,) = Math.Inverse(New Double(,) {{2, 0}, {0, 4}})
         Assert.Equal(0.25, inverse(1, 1))
+        Assert.Throws(Of UserException)(Function() Math.Inverse(New Double(,) {{0, 1, 1}, {1, 0, 0}, {0, 1, 1}}))
+        Assert.Equal({4.0, 5.0}, Math.Multiply({Double.NaN}, {4.0, 5.0}))
         Assert.Equal(5, Math.LimitRange(9, 1, 5))
         Dim grid As New Matrix(Of String)("-")
         grid.RowCount = 2

@@ -819,7 +819,7 @@ Public Class RtfDocument
     End Sub
 
     Private Sub WriteRowDefinition(ByRef Table As RtfTable, ByVal RowIndex As Integer, ByRef RtfList As List(Of String), Optional ByVal NestedLevel As Integer = 0)
-        Dim Shader As String
+        Dim CellAlignment As String
 
         RtfList.Add(ROW_START)
 
@@ -834,16 +834,16 @@ Public Class RtfDocument
             With Table(RowIndex, col)
                 Select Case .Alignment
                     Case VerticalAlignmentEnum.rtfVAlignTop
-                        Shader = CELL_ALIGN_TOP
+                        CellAlignment = CELL_ALIGN_TOP
                     Case VerticalAlignmentEnum.rtfVAlignCenter
-                        Shader = CELL_ALIGN_CENTER
+                        CellAlignment = CELL_ALIGN_CENTER
                     Case VerticalAlignmentEnum.rtfVAlignBottom
-                        Shader = CELL_ALIGN_BOTTOM
+                        CellAlignment = CELL_ALIGN_BOTTOM
                     Case Else
-                        Shader = Nothing
+                        CellAlignment = Nothing
                 End Select
 
-                RtfList.Add(Shader)
+                RtfList.Add(CellAlignment)
 
                 'Top
                 If .TopBorder = BorderTypeEnum.rtfBorderNotSet Then

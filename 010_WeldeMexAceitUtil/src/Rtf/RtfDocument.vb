@@ -241,7 +241,7 @@ Public Class RtfDocument
             ' No section is added when nothing is left after the line breaks are removed. The
             ' empty raw-text path above adds nothing either and returns the function's default 0.
             If Len(CleanRTF) = 0 Then
-                AddRichText = -1
+                AddRichText = VALUE_NOT_SET
             Else
                 'Read the header information (font table)
                 ReadHeaderInfo(CleanRTF, FontTable)
@@ -429,10 +429,10 @@ Public Class RtfDocument
         End If
 
         HAlign = HorizontalAlignmentEnum.rtfAlignNone
-        FontSize = -1
-        FontNumber = -1
-        LeftIndent = -1
-        RightIndent = -1
+        FontSize = VALUE_NOT_SET
+        FontNumber = VALUE_NOT_SET
+        LeftIndent = VALUE_NOT_SET
+        RightIndent = VALUE_NOT_SET
 
         Do
             'Get the next piece

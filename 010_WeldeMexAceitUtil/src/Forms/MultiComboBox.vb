@@ -215,7 +215,9 @@ Public Class MultiComboBox
             mHelperWindow.LastFocused = e.Index
         End If
 
-        e.Graphics.FillRectangle(New SolidBrush(e.BackColor), e.Bounds)
+        Using backBrush As New SolidBrush(e.BackColor)
+            e.Graphics.FillRectangle(backBrush, e.Bounds)
+        End Using
 
         Dim itemText As String = String.Empty
         Dim textBounds As Rectangle = e.Bounds
@@ -257,9 +259,9 @@ Public Class MultiComboBox
 
         End If
 
-        e.Graphics.DrawString(itemText, e.Font, _
-                              New SolidBrush(Generics.IIf(Of Color)(Me.Enabled, e.ForeColor, SystemColors.InactiveCaptionText)), _
-                              textBounds.Location)
+        Using textBrush As New SolidBrush(Generics.IIf(Of Color)(Me.Enabled, e.ForeColor, SystemColors.InactiveCaptionText))
+            e.Graphics.DrawString(itemText, e.Font, textBrush, textBounds.Location)
+        End Using
 
     End Sub
 

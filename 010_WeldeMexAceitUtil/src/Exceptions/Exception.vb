@@ -251,24 +251,24 @@ Namespace Exceptions
       Dim levels As New List(Of String)(stackTrace.Split(vbLf))
       For Each level As String In levels
 
-        Dim function1 As String = Strings.TrimFromFirst(Strings.TrimPrefix(level, "   at "), "(")
+        Dim stackFunction As String = Strings.TrimFromFirst(Strings.TrimPrefix(level, "   at "), "(")
 
-        If Strings.StartsWith(function1, "Microsoft.Office.Interop.") Then
+        If Strings.StartsWith(stackFunction, "Microsoft.Office.Interop.") Then
 
           ' For example, "Microsoft.Office.Interop.Excel.Range.get_Value" gives "Excel".
-          Return ParseFunctionSource(function1, "Microsoft.Office.Interop.")
+          Return ParseFunctionSource(stackFunction, "Microsoft.Office.Interop.")
 
-        ElseIf Strings.StartsWith(function1, "WeldeMex.Aceit.") Then
+        ElseIf Strings.StartsWith(stackFunction, "WeldeMex.Aceit.") Then
 
           Return Strings.AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, "ACEIT")
 
-        ElseIf Strings.StartsWith(function1, "WeldeMex.") Then
+        ElseIf Strings.StartsWith(stackFunction, "WeldeMex.") Then
 
-          Return Strings.AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, ParseFunctionSource(function1, "WeldeMex."))
+          Return Strings.AutoSelect(callerTitle, Environment.Application.GetVersionedTitle, ParseFunctionSource(stackFunction, "WeldeMex."))
 
-        ElseIf Not Strings.StartsWith(function1, "System.") Then
+        ElseIf Not Strings.StartsWith(stackFunction, "System.") Then
 
-          Return ParseFunctionSource(function1, Nothing)
+          Return ParseFunctionSource(stackFunction, Nothing)
 
         End If
       Next

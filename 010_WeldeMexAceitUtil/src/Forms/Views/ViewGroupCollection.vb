@@ -115,11 +115,11 @@ Namespace Forms.Views
                         ' Without combining, same-named groups remain separate entries.
                         Insert(GetMergePosition(source.Priority), source)
                     Else
-                        Dim find_index = Find(source.Name)
-                        If find_index >= 0 Then
+                        Dim index = Find(source.Name)
+                        If index >= 0 Then
                             ' Views are appended to the existing group, and that group keeps its
                             ' own Priority.
-                            Item(find_index).Views.AddRange(source.Views)
+                            Item(index).Views.AddRange(source.Views)
                         Else
                             ' A new ViewGroup is built from the source's name, priority and views
                             ' and inserted, not the source object itself.

@@ -42,20 +42,20 @@ Public Class LogInfo
    ''' deleted.
    ''' </summary>
    Public Shared Function Delete(ByVal ParamArray logFiles() As String) As Boolean
-      Dim dFailed As Boolean = False
+      Dim failed As Boolean = False
       For Each logFile As String In logFiles
          Try
             If IO.File.Exists(logFile) Then
                IO.File.Delete(logFile)
             End If
             If IO.File.Exists(logFile) Then
-               dFailed = True
+               failed = True
             End If
          Catch e As Exception
-            dFailed = True
+            failed = True
          End Try
       Next
-      Return Not dFailed
+      Return Not failed
    End Function
 
    Public Shared Sub Delete(ByVal ParamArray logs() As LogInfo)

@@ -37,9 +37,9 @@ Namespace Collections
                         ' Values pushed as an array are indexed. A single value is returned
                         ' whatever the index.
                         If TypeOf values Is System.Array Then
-                            Dim values_array As System.Array = CType(values, System.Array)
-                            If 0 <= index AndAlso index < values_array.Length Then
-                                Return values_array.GetValue(index)
+                            Dim valuesArray As System.Array = CType(values, System.Array)
+                            If 0 <= index AndAlso index < valuesArray.Length Then
+                                Return valuesArray.GetValue(index)
                             Else : Throw New ArgumentOutOfRangeException("index")
                             End If
                         Else : Return values

@@ -32,9 +32,7 @@ Namespace Collections
 
 		Public ReadOnly Property Index() As Integer
 			Get
-				Dim nIndex As Integer = Me.mIndex
-
-				Return nIndex
+				Return Me.mIndex
 			End Get
 		End Property
 

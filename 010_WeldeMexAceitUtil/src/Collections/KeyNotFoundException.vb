@@ -39,7 +39,7 @@ Public Class KeyNotFoundException
     ''' for the exception message</remarks>
     Public Sub New(ByVal paramName As String, ByVal key As String, ByVal index As Integer, ByVal message As String)
 
-        MyBase.New(paramName, CObj(key), message)
+        MyBase.New(paramName, key, message)
         Me.mIndex = index
 
     End Sub

@@ -131,8 +131,8 @@ Public Class MultiPageViewForm
 
     End Sub
 
-    Protected Function ScalePoint(ByVal referencePpoint As Point, ByVal factor As Double) As Point
-        Return ScalePoint(referencePpoint.X, referencePpoint.Y, factor)
+    Protected Function ScalePoint(ByVal referencePoint As Point, ByVal factor As Double) As Point
+        Return ScalePoint(referencePoint.X, referencePoint.Y, factor)
     End Function
 
     ''' <summary>

@@ -172,10 +172,10 @@ Public Class FileLocations
             Log.Indent()
             Log.Append("Begin FileLocations.Path({0}, {1})", location.ToString(), aceitVersion)
             Dim sResult As String = Nothing
-            Dim mKeystonePath As KeystonePath = Keystone(location, aceitVersion, TriState.Default)
-            If mKeystonePath IsNot Nothing Then
+            Dim locationPath As KeystonePath = Keystone(location, aceitVersion, TriState.Default)
+            If locationPath IsNot Nothing Then
                 Log.Append("    Value = KeystonePath.ToString")
-                sResult = mKeystonePath.ToString()
+                sResult = locationPath.ToString()
             Else
                 Log.Append("    KeystonePath Is Nothing")
             End If
@@ -229,20 +229,20 @@ Public Class FileLocations
         Get
             Log.Indent()
             Log.Append("Begin FileLocations.Keystone({0}, {1})", location.ToString(), aceitVersion)
-            Dim mKeystonePath As KeystonePath = Nothing
+            Dim result As KeystonePath = Nothing
             Dim sPath As String = WeldeMex.Aceit.Util.Environment.Registry.GetFileLocation(Registry.GetRootKeys(localMachine), mFileLocationKeyName(location), aceitVersion)
             If sPath IsNot Nothing Then
                 Log.Append("    KeystonePath = New KeystonePath(""{0}"", {1})", sPath, aceitVersion)
-                mKeystonePath = New KeystonePath(sPath, aceitVersion)
+                result = New KeystonePath(sPath, aceitVersion)
             ElseIf aceitVersion = Runtime.GetAssemblyVersion Then
                 Log.Append("    KeystonePath = DefaultFileLocation({0}, {1})", location.ToString(), aceitVersion)
-                mKeystonePath = DefaultFileLocation(location, aceitVersion)
+                result = DefaultFileLocation(location, aceitVersion)
             Else
                 Log.Append("    KeystonePath = Nothing [version = '{0}']", aceitVersion)
             End If
             Log.Append("Return FileLocations.Keystone({0})", location.ToString)
             Log.Unindent()
-            Return mKeystonePath
+            Return result
         End Get
         Set(ByVal value As KeystonePath)
             ' Assigning Nothing writes an empty string rather than removing the value; what a

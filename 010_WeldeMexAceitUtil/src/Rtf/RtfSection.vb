@@ -19,12 +19,12 @@ Namespace Rtf
     Public Italic As ValueSettingEnum
     Public Underline As ValueSettingEnum
     ''' <summary>
-    ''' These four start at -1 and keep that value until set; Clone copies them as they are.
+    ''' These four start at VALUE_NOT_SET and keep that value until set; Clone copies them as they are.
     ''' </summary>
-    Public FontSize As Single = -1
-    Public FontNumber As Integer = -1
-    Public LeftIndent As Integer = -1
-    Public RightIndent As Integer = -1
+    Public FontSize As Single = RtfDocument.VALUE_NOT_SET
+    Public FontNumber As Integer = RtfDocument.VALUE_NOT_SET
+    Public LeftIndent As Integer = RtfDocument.VALUE_NOT_SET
+    Public RightIndent As Integer = RtfDocument.VALUE_NOT_SET
 #End Region
 #Region "Private Member Variables"
     Private mIndex As Integer
@@ -72,7 +72,7 @@ Namespace Rtf
     ''' A negative Index appends, and Insert throws if Index exceeds Count. A passed section goes in
     ''' as the same instance, so adding it twice puts it in the list twice.
     ''' </summary>
-    Public Overloads Function Add(Optional ByRef Section As RtfSection = Nothing, Optional ByVal Index As Integer = -1) As RtfSection
+    Public Overloads Function Add(Optional ByRef Section As RtfSection = Nothing, Optional ByVal Index As Integer = RtfDocument.VALUE_NOT_SET) As RtfSection
       If Index < 0 Then Index = Count
       Dim Result As RtfSection
       If Section Is Nothing Then

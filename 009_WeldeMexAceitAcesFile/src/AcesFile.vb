@@ -519,14 +519,11 @@ Imports WeldeMex.Aceit.Common
                     Throw
                 End Try
                 Dim size As Long = entry.Size
-                Try
-                    For idx As Long = 1 To size
-                        tempStream.WriteByte(CType(packetStream.ReadByte(), Byte))
-                    Next
-                Finally
-                    packetStream.Close()
-                    tempStream.Close()
-                End Try
+                For idx As Long = 1 To size
+                    tempStream.WriteByte(CType(packetStream.ReadByte(), Byte))
+                Next
+                packetStream.Close()
+                tempStream.Close()
 
                 mCatalog.AddEntry(newEntry)
                 entry.Status = FileStatusEnum.Deleted
@@ -932,75 +929,72 @@ Imports WeldeMex.Aceit.Common
 
         ' Write the Catalog and packets to the file
         Dim stream As New FileStream(tempFilePath, FileMode.OpenOrCreate, FileAccess.ReadWrite)
-        Try
-            stream.Position = stream.Length
-            ' ReadSummary stops at the first zero byte, so this separator marks where the summary
-            ' ends and the catalog begins.
-            Dim tempArr() As Byte = System.Text.Encoding.ASCII.GetBytes(ControlChars.NullChar)
-            stream.Write(tempArr, 0, tempArr.Length)
-            ' The copy gets the new StartIndex values. mCatalog keeps the offsets into the current
-            ' working file, which are needed to read Original packets below.
-            Dim tempCatalog As New Catalog(mCatalog)
+        stream.Position = stream.Length
+        ' ReadSummary stops at the first zero byte, so this separator marks where the summary
+        ' ends and the catalog begins.
+        Dim tempArr() As Byte = System.Text.Encoding.ASCII.GetBytes(ControlChars.NullChar)
+        stream.Write(tempArr, 0, tempArr.Length)
+        ' The copy gets the new StartIndex values. mCatalog keeps the offsets into the current
+        ' working file, which are needed to read Original packets below.
+        Dim tempCatalog As New Catalog(mCatalog)
 
-            ' Update Catalog entries for comfortable saving.
-            PrepareCatalogForSaving(tempCatalog, isAutoSave)
+        ' Update Catalog entries for comfortable saving.
+        PrepareCatalogForSaving(tempCatalog, isAutoSave)
 
-            ' Write the catalog to disk.
-            Dim result As Boolean = True
-            result = tempCatalog.WriteXML(stream)
+        ' Write the catalog to disk.
+        Dim result As Boolean = True
+        result = tempCatalog.WriteXML(stream)
 
-            ' Assuming its a success, write all the packets to disk
-            Dim packetsWritten As Integer
-            If result Then
-                packetsWritten = 0
-                Try
-                    For Each entry As CatalogEntry In tempCatalog.PacketList
-                        ' get the context for the packet dumping
-                        If entry.Status = FileStatusEnum.Original Then
-                            ' Original packets are copied from the working file using mCatalog's
-                            ' entry, whose StartIndex addresses that file and not the new layout.
-                            Dim origEntry As CatalogEntry = mCatalog.GetEntry(entry.FileName)
-                            If origEntry Is Nothing Then
-                                result = False
-                            Else
-                                result = WritePacket(stream, origEntry, isAutoSave)
-                            End If
+        ' Assuming its a success, write all the packets to disk
+        Dim packetsWritten As Integer
+        If result Then
+            packetsWritten = 0
+            Try
+                For Each entry As CatalogEntry In tempCatalog.PacketList
+                    ' get the context for the packet dumping
+                    If entry.Status = FileStatusEnum.Original Then
+                        ' Original packets are copied from the working file using mCatalog's
+                        ' entry, whose StartIndex addresses that file and not the new layout.
+                        Dim origEntry As CatalogEntry = mCatalog.GetEntry(entry.FileName)
+                        If origEntry Is Nothing Then
+                            result = False
                         Else
-                            result = WritePacket(stream, entry, isAutoSave)
+                            result = WritePacket(stream, origEntry, isAutoSave)
                         End If
+                    Else
+                        result = WritePacket(stream, entry, isAutoSave)
+                    End If
 
-                        ' Write packets if we havent failed.
-                        ' Break the loop once we have failed.
-                        If result = False Then
-                            Exit For
-                        End If
-                        packetsWritten += 1
-                    Next
-                Catch exc As Exception
-                    result = False
-                End Try
+                    ' Write packets if we havent failed.
+                    ' Break the loop once we have failed.
+                    If result = False Then
+                        Exit For
+                    End If
+                    packetsWritten += 1
+                Next
+            Catch exc As Exception
+                result = False
+            End Try
 
-                ' make sure that we wrote out all packets in the session
-                If packetsWritten <> tempCatalog.PacketCount Then
-                    result = False
-                End If
+            ' make sure that we wrote out all packets in the session
+            If packetsWritten <> tempCatalog.PacketCount Then
+                result = False
             End If
+        End If
 
-            ' If success, then write the File Tag
-            If result Then
-                Dim packetTag As New PacketTag(mCatalog.ID)
-                ' ContentSize and the checksum cover every byte written so far, from the summary
-                ' to the last packet. CheckSumFile checks the same range.
-                packetTag.ContentSize = stream.Position
-                Dim filter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
-                packetTag.ContentChecksum = filter.GetChecksum(stream, 0, stream.Length)
-                packetTag.Write(stream)
-            End If
+        ' If success, then write the File Tag
+        If result Then
+            Dim packetTag As New PacketTag(mCatalog.ID)
+            ' ContentSize and the checksum cover every byte written so far, from the summary
+            ' to the last packet. CheckSumFile checks the same range.
+            packetTag.ContentSize = stream.Position
+            Dim filter As New ChecksumFilter(CheckSumSchemeEnum.ThirtyTwoBitCRC)
+            packetTag.ContentChecksum = filter.GetChecksum(stream, 0, stream.Length)
+            packetTag.Write(stream)
+        End If
+        stream.Close()
 
-            Return result
-        Finally
-            stream.Close()
-        End Try
+        Return result
     End Function
 
     '' Initializes the folders that will be used to manage the files.

@@ -85,34 +85,34 @@ Public Class FileSummary
 
    Public Sub WriteXML(ByVal targetFileName As String)
 
-      Using file As XmlWriter = XmlWriter.Create(targetFileName)
+      Dim file As XmlWriter = XmlWriter.Create(targetFileName)
 
-         file.WriteStartElement("ace_session_file")
+      file.WriteStartElement("ace_session_file")
 
-         file.WriteElementString("file_version", FileVersion)
+      file.WriteElementString("file_version", FileVersion)
 
-         file.WriteElementString("ace_version", AceVersion)
+      file.WriteElementString("ace_version", AceVersion)
 
-         file.WriteElementString("subject", Subject)
+      file.WriteElementString("subject", Subject)
 
-         file.WriteElementString("author", Author)
+      file.WriteElementString("author", Author)
 
-         file.WriteElementString("keywords", Keywords)
+      file.WriteElementString("keywords", Keywords)
 
-         file.WriteStartElement("time_created")
-         file.WriteValue(TimeCreated)
-         file.WriteEndElement()
+      file.WriteStartElement("time_created")
+      file.WriteValue(TimeCreated)
+      file.WriteEndElement()
 
-         file.WriteStartElement("last_modified")
-         file.WriteValue(LastModified)
-         file.WriteEndElement()
+      file.WriteStartElement("last_modified")
+      file.WriteValue(LastModified)
+      file.WriteEndElement()
 
-         file.WriteElementString("comments", Comments)
+      file.WriteElementString("comments", Comments)
 
-         file.WriteEndElement()
+      file.WriteEndElement()
 
 
-      End Using
+      file.Close()
    End Sub
 
    Public Function ReadXML(ByVal stream As System.IO.Stream) As Boolean

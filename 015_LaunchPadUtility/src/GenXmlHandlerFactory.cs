@@ -272,7 +272,7 @@ namespace LaunchPadUtility
 
             testStr = sr.ReadLine();
 
-            if (testStr.Contains("TPWbs.xsd"))
+            if (testStr != null && testStr.Contains("TPWbs.xsd"))
             {
                 doFix = true;
             }

@@ -140,7 +140,7 @@ namespace LaunchPadUtility
         }
 
         /// <summary>
-        /// If the second line of the file does not already name TPWbsV1_0.xsd, writes a copy with
+        /// If the file has a second line that does not already name TPWbsV1_0.xsd, writes a copy with
         /// TPWbs.xsd replaced by it and returns the copy's path; otherwise returns the original
         /// path. The first line, normally the XML declaration, is left out of the copy.
         /// </summary>
@@ -154,11 +154,11 @@ namespace LaunchPadUtility
 
             reader.ReadLine();
 
-            // A file with fewer than two lines gives null here and throws on Contains.
+            // A file with fewer than two lines gives null here and is read as it is.
             String line = reader.ReadLine();
 
             // check id line has proper xml schema number;
-            if (line.Contains("TPWbsV1_0.xsd"))
+            if (line == null || line.Contains("TPWbsV1_0.xsd"))
             {
                 reader.Close();
 

@@ -117,7 +117,7 @@ namespace LaunchPadUtility
         private string FixBadXmlSchemaId(string fileName)
         {
             // Assumes the schema reference is on the second line; a file with fewer than two lines
-            // makes line null and Contains throws.
+            // makes line null and is read as it is.
             StreamReader sr = new StreamReader(fileName);
 
             // line 1 xml tag, skipped.
@@ -126,7 +126,7 @@ namespace LaunchPadUtility
             string line = sr.ReadLine();
             // Returning the input name tells the caller no temp file was made and nothing must be
             // deleted.
-            if (line.Contains("TPWbsV1_1.xsd"))
+            if (line == null || line.Contains("TPWbsV1_1.xsd"))
             {
                 sr.Close();
                 return fileName;

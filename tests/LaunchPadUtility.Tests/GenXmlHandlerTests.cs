@@ -152,6 +152,18 @@ namespace LaunchPadUtility.Tests
         }
 
         [Fact]
+        public void MapsWrittenOnOneLine_Load()
+        {
+            string v1_0 = Temp(File.ReadAllText(Data("v1_0.tpmap")).Replace("\n", ""));
+            Assert.False(GenXmlHandlerFactory.FileContainsBadEncodingLabel(v1_0));
+            Assert.Equal(new[] { "1", "Site", Site.ToString() }, GenXmlHandlerFactory.GetXmlHandler(v1_0).GetWBSMapFromMapFile(v1_0, AppPath)[1]);
+
+            string v1_1 = Temp(File.ReadAllText(Data("v1_1.tpmap")).Replace("\n", ""));
+            Assert.Equal(3, GenXmlHandlerFactory.GetXmlHandler(v1_1).GetWBSMapFromMapFile(v1_1, AppPath).Count);
+            Assert.Equal(3, new GenXmlHandlerV1_2().GetWBSMapFromMapFile(v1_1, AppPath).Count);
+        }
+
+        [Fact]
         public void InvalidMaps_AreRefused()
         {
             string badOrder = Temp(File.ReadAllText(Data("v1_3.tpmap")).Replace("<Order>2</Order>", "<Order>two</Order>"));

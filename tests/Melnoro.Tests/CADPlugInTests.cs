@@ -172,6 +172,22 @@ public class CADPlugInTests : IClassFixture<RemoteCADServiceFixture>
     }
 
     [Fact]
+    public void TheClientsFinalizerDoesNotThrowOnceTheServiceIsGone()
+    {
+        var service = new RemoteCADServiceFixture();
+        System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+        var settings = new PHXCADPlugInSettings("RemoteCAD", new LANVEMEXVersion("1.0.0", ReleaseType.FINAL, "", 1));
+        settings.remoteServer = "127.0.0.1";
+        settings.remotePort = service.Port;
+        var client = new LANVEMEXRemoteCADClient(0, settings);
+        Assert.Equal("RemoteCAD", client.toolName);
+        service.Dispose();
+
+        typeof(LANVEMEXRemoteCADClient).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(client, null);
+        GC.SuppressFinalize(client);
+    }
+
+    [Fact]
     public void TheVariablePickerListsThePartsParametersAndAddsThePickedOnesToTheComponent()
     {
         string model = Model();

@@ -371,7 +371,7 @@ Friend Class FileWrapper
     End If
   End Sub ' OpenZipArchive
 
-  ' THROWS UnrecoverableFileException
+  ' THROWS RethrownException
   Friend Function SaveZipArchive(ByVal broadcaster As IBroadcastsProgress) As Boolean
 
     ' Commit changes to contained zip file.
@@ -393,7 +393,8 @@ Friend Class FileWrapper
             mZipArchive.EndUpdate()
           End If
         Catch ex As Exception
-          ' Proceed as is.
+          ' A failed write ends the save here, so the containing file is not updated and no success is reported.
+          Throw New RethrownException(ex)
         Finally
           If broadcast IsNot Nothing Then broadcast.Dispose()
         End Try

@@ -36,6 +36,20 @@ Public Class SourceTests
     End Sub
 
     <Fact>
+    Public Sub ArchiveCommitThatCannotWriteTheFileFails()
+        Dim name As String = Path.Combine(mFolder, "held.aceit")
+        Dim archive As FileSource = New Packager().Open(name, SourceTypeEnum.Archive)
+        archive.Open("session.xml", SourceTypeEnum.File).SetData("<session/>", TextEncodingEnum.UTF8)
+        archive.Commit(False)
+        archive.Open("session.xml", SourceTypeEnum.File).SetData("<session v=""2""/>", TextEncodingEnum.UTF8)
+        Using held As New FileStream(name, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Throws(Of WeldeMex.Aceit.Util.RethrownException)(Sub() archive.Commit(False))
+        End Using
+        archive.Commit(False)
+        Assert.Equal("<session v=""2""/>", New Packager().Open(name).Open("session.xml", SourceTypeEnum.File).GetData(TextEncodingEnum.UTF8))
+    End Sub
+
+    <Fact>
     Public Sub FolderAndFileSourcesWriteTheDisk()
         Dim folder As FileSource = New Packager().Open(Path.Combine(mFolder, "Work"), SourceTypeEnum.Folder)
         folder.Open("a.txt", SourceTypeEnum.File).SetData(Encoding.ASCII.GetBytes("alpha"))

@@ -46,6 +46,7 @@ Public Class EnvironmentTests : Implements IDisposable
         Assert.Equal(Files.JoinNameAndPath(mRoot, "Mine"), FileLocations.Path(FileLocationEnum.Sessions).Replace("\", Path.DirectorySeparatorChar))
         Assert.Equal("<User Data Root>\Mine", FileLocations.Keystone(FileLocationEnum.Sessions).ToString(True))
         Assert.Equal(Files.GetLocalPath() & "\Help", FileLocations.Path(FileLocationEnum.Help))
+        Assert.Null(FileLocations.Path(FileLocationEnum.Office))
         Assert.Null(FileLocations.Keystone(FileLocationEnum.Sessions, "7.0", TriState.False))
         KeystonePath.KeystonePath(KeystoneEnum.UserDataRoot, "8.1") = "\\server\share\"
         Assert.Equal("\\server\share\Mine", KeystonePath.ExpandKeystones("<User Data Root>\Mine", "8.1"))

@@ -77,11 +77,12 @@ Public Class FileLocations
         'Missing Default Values [Can Only be Set in the Registry]
         '--------------------------------------------------------
         mDefaultFileLocations.Add(FileLocationEnum.CustomSharedDb, Nothing)
+        mDefaultFileLocations.Add(FileLocationEnum.Office, Nothing)
 
         'Web Site Locations
         '------------------
         mDefaultFileLocations.Add(FileLocationEnum.SupportUrl, Nothing)
-        ' CustomSharedDb, SupportUrl and UpdatesUrl have no default; without a registry value,
+        ' CustomSharedDb, Office, SupportUrl and UpdatesUrl have no default; without a registry value,
         ' DefaultFileLocation passes Nothing to KeystonePath.
         mDefaultFileLocations.Add(FileLocationEnum.UpdatesUrl, Nothing)
 
@@ -112,6 +113,7 @@ Public Class FileLocations
         mFileLocationKeyName.Add(FileLocationEnum.SupportUrl, "SupportUrl")
         mFileLocationKeyName.Add(FileLocationEnum.UpdatesUrl, "UpdatesUrl")
         mFileLocationKeyName.Add(FileLocationEnum.CommonRoot, "CommonPath")
+        mFileLocationKeyName.Add(FileLocationEnum.Office, "OfficePath")
 
     End Sub
 

@@ -451,34 +451,52 @@ namespace VelvoMex
             }            
             else if (e.ChangedItem.Label == "Show Finding Data")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingData = _chartPropertyGrid.ShowFindingData;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingData = _chartPropertyGrid.ShowFindingData;
+                }
                 // Toggling an overlay changes what is plotted, so the axis scale of the first
                 // chart area is recalculated before the redraw.
                 this.ResetAxisMaxandMin();
             }
             else if (e.ChangedItem.Label == "Show Finding Range")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingRange = _chartPropertyGrid.ShowFindingRange;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingRange = _chartPropertyGrid.ShowFindingRange;
+                }
                 this.ResetAxisMaxandMin();
             }
             else if (e.ChangedItem.Label == "Show Finding Mean")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingMean = _chartPropertyGrid.ShowFindingMean;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingMean = _chartPropertyGrid.ShowFindingMean;
+                }
                 this.ResetAxisMaxandMin();
             }
             else if (e.ChangedItem.Label == "Show Finding Median")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingMedian = _chartPropertyGrid.ShowFindingMedian;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowFindingMedian = _chartPropertyGrid.ShowFindingMedian;
+                }
                 this.ResetAxisMaxandMin();
             }
             else if (e.ChangedItem.Label == "Show Input Current Value")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowInputCurrentValue = _chartPropertyGrid.ShowInputCurrentValue;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowInputCurrentValue = _chartPropertyGrid.ShowInputCurrentValue;
+                }
                 this.ResetAxisMaxandMin();
             }
             else if (e.ChangedItem.Label == "Show Input Uncertainty")
             {
-                ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowInputUncertainty = _chartPropertyGrid.ShowInputUncertainty;
+                if (ChartControl.ChartModel.m_chartRoot.ChartConfiguration != null)
+                {
+                    ChartControl.ChartModel.m_chartRoot.ChartConfiguration.ShowDataAndStatistics.ShowInputUncertainty = _chartPropertyGrid.ShowInputUncertainty;
+                }
                 this.ResetAxisMaxandMin();
             }
             //Show Trendline Equation

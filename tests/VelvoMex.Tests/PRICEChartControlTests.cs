@@ -157,6 +157,21 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void ConfigurationGrid_TogglingAnOverlayOnALegacyChartRedraws()
+        {
+            var control = new PRICEChartControl();
+            string legacyXml = System.Text.RegularExpressions.Regex.Replace(ChartXml, @"\s*<ChartConfiguration>.*</ChartConfiguration>", "",
+                System.Text.RegularExpressions.RegexOptions.Singleline);
+            Assert.Equal(0, control.CreateChart(legacyXml, false, false));
+            GridItem root = ((ChartAndConfigControl)control.Controls[0]).PropertyGridControl.SelectedGridItem;
+            while (root.Parent != null) root = root.Parent;
+            GridItem showFindingData = root.GridItems["Data and Statistics"].GridItems["Show Finding Data"];
+            // A double click on a Yes/No entry toggles it, which raises the grid's PropertyValueChanged.
+            showFindingData.GetType().GetMethod("ToggleValue").Invoke(showFindingData, null);
+            Assert.Contains("Finding Data", ChartOf(control).Chart.Series.Select(s => s.Name));
+        }
+
+        [Fact]
         public void TrendlineTypes_ConvertBothWays()
         {
             Assert.Equal(TrendlineTypeEnum.Linear | TrendlineTypeEnum.Power, Globals.TrendlineTypeConvertFrom("Power;Linear"));

@@ -699,8 +699,8 @@ namespace Trendline
         }
 
         /// <summary>
-        /// With two or fewer points the degrees of freedom would be zero or negative. In that case
-        /// standardError is left unchanged.
+        /// With two or fewer points, or three or fewer for a polynomial, the degrees of freedom
+        /// would be zero or negative. In that case standardError is left unchanged.
         /// </summary>
         public static void ComputeStandardError(double[] y, double avgY,
             double rSquare, TrendLineType trendLineType,
@@ -708,7 +708,7 @@ namespace Trendline
         {
             double yMeanSqResiduals = 0;
 
-            if (y.Count() <= 2)
+            if (y.Count() <= 2 || (trendLineType == TrendLineType.Polynomial && y.Count() <= 3))
                 return;
 
             for (int i = 0; i < y.Count(); i++)

@@ -32,6 +32,15 @@ public class TrendlineTests
     }
 
     [Fact]
+    public void PolynomialThroughThreePointsLeavesStandardErrorAtZero()
+    {
+        var t = new TrendLineClass(new List<double> { 1, 2, 3 }, new List<double> { 1, 4, 10 }, TrendLineType.Polynomial);
+        t.Compute();
+        Assert.Equal(1.5, t.Coefficients[0], 6);
+        Assert.Equal(0, t.StandardError);
+    }
+
+    [Fact]
     public void CalculateTrendlineDropsMissingPairsAndRejectsMismatchedLists()
     {
         Assert.Null(TrendlineEngine.CalculateTrendline(new List<double> { 1, 2 }, new List<double> { 1 }, 2));

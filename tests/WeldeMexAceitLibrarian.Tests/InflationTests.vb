@@ -1,7 +1,9 @@
+Imports System.IO
 Imports System.Reflection
 Imports WeldeMex.Aceit.Librarian
 Imports WeldeMex.Aceit.Librarian.Inflation
 Imports WeldeMex.Aceit.Util.Cryptography
+Imports WeldeMex.Aceit.Workspace
 Imports Xunit
 
 Public Class InflationTests
@@ -42,6 +44,17 @@ Public Class InflationTests
             Assert.Throws(Of InflationFailureException)(Function() cache.InflateByTerm("APAF", 100, 2020, 2025, InflationMethodEnum.TyToTy))
             Assert.Throws(Of AppropriationNotFoundException)(Function() cache.InflateByCode(1, 100, 2020, 2021, InflationMethodEnum.ByToBy))
             Assert.Throws(Of ArgumentException)(Function() cache.InflateByTerm("", 100, 2020, 2021, InflationMethodEnum.ByToBy))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisposingTheCacheReleasesItsSource()
+        Using f As New Fixture()
+            f.Write("User\Inflation\Cache.appropriations", Fixture.Appropriations)
+            Dim cache As New AppropriationCache(New FileSource(Path.Combine(f.Root, "User", "Inflation", "Cache.appropriations")))
+            Assert.NotNull(cache.Source)
+            cache.Dispose()
+            Assert.Null(cache.Source)
         End Using
     End Sub
 

@@ -470,6 +470,7 @@ Namespace Inflation
         ' through this cache afterwards.
         m_ActiveTables.Dispose()
       End If
+      MyBase.Dispose(disposing)
     End Sub
 
     Private Function GetActiveAppropriation(ByVal code As Integer) As Appropriation

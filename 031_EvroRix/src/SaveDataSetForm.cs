@@ -147,11 +147,26 @@ namespace EvroRix
         {
             // The file's existing record is deleted under the id resolved when the path was set,
             // before SaveDataSetToDB writes it again, so re-saving an existing file replaces its
-            // entry rather than adding a second one with the same id.
+            // entry rather than adding a second one with the same id. A copy of the old file is
+            // kept until the save succeeds, and put back if it fails.
+            string oldFileCopyPath = null;
+            if (File.Exists(kryptonTextBoxFile.Text))
+            {
+                oldFileCopyPath = Path.GetTempFileName();
+                File.Copy(kryptonTextBoxFile.Text, oldFileCopyPath, true);
+            }
             ApplicationSpace.Workspace.DatabaseEngine.DeleteDatabase(_curDataSetDBInfo.DataSetId, kryptonTextBoxFile.Text);
             // Any exception from the save is caught and shown inside SaveDataSetToDB, so the form
             // closes whether or not the save succeeded.
-            SaveDataSetToDB();
+            bool saved = SaveDataSetToDB();
+            if (oldFileCopyPath != null)
+            {
+                if (!saved)
+                {
+                    File.Copy(oldFileCopyPath, kryptonTextBoxFile.Text, true);
+                }
+                File.Delete(oldFileCopyPath);
+            }
             Close();
         }
         private void kryptonButtonCancel_Click(object sender, EventArgs e)
@@ -454,11 +469,12 @@ namespace EvroRix
                 }
             }
         }
-        private void SaveDataSetToDB()
+        private bool SaveDataSetToDB()
         {
             // The cursor is reset after the try/catch, so it returns to normal whether the save
             // succeeds or fails.
             Cursor.Current = Cursors.WaitCursor;
+            bool saved = false;
             try
             {
                 _curDataSetDBInfo.Description = kryptonTextBoxDescription.Text.Trim();
@@ -471,12 +487,14 @@ namespace EvroRix
                 _curDataSetDBInfo.FilterConditions = ApplicationSpace.Workspace.TreeViewFilterConditions.ToDatabaseString();
                 _curDataSetDBInfo.Calibrations = ApplicationSpace.Workspace.Calibrations.ToDatabaseString();
                 ApplicationSpace.Workspace.SaveDataSetToDatabase(_curDataSetDBInfo, ApplicationSpace.Workspace.DataGridDataTable, ApplicationSpace.Workspace.ProjectFindings, ApplicationSpace.Workspace.Categories, kryptonCheckBoxAddToTruePlanningDB.Checked);
+                saved = true;
             }
             catch (Exception ex)
             {
                 ApplicationSpace.EvroRixMessageBox.Show(ex.Message, "Save data set failed", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
             Cursor.Current = Cursors.Default;
+            return saved;
         }
         private Guid GetDataSetId(string dataSetFilePath)
         {

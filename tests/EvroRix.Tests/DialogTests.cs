@@ -64,5 +64,30 @@ namespace EvroRix.Tests
             using (var adapter = new System.Data.SQLite.SQLiteDataAdapter("SELECT * FROM DataSetInfo", connection)) adapter.Fill(info);
             Assert.Equal("{\"Keywords\":[\"Hardware\"]}", info.Rows[0]["Tags"]);
         }
+
+        [Fact]
+        public void ResavingADataSetKeepsTheOldFileWhenTheSaveFails()
+        {
+            JobTests.ImportParts();
+            string file = Path.Combine(TestEnvironment.NewFolder("resavedataset"), "parts.tpds");
+            // Saved first without the cost tool; the second save, with one more tag, asks for the cost tool, which isn't installed.
+            // OK closes the form, which is never shown here, so each save has a form of its own.
+            foreach (string tag in new[] { "Hardware", "Software" })
+            {
+                var form = new SaveDataSetForm();
+                form.ShowDialog();
+                form.Controls.Find("kryptonTextBoxFile", true)[0].Text = file;
+                form.Controls.Find("kryptonTextBoxTag", true)[0].Text = tag;
+                Click(form, "kryptonButtonAdd_Click");
+                ((CheckBox)form.Controls.Find("kryptonCheckBoxAddToTruePlanningDB", true)[0]).Checked = tag == "Software";
+                Click(form, "kryptonButtonOK_Click");
+            }
+
+            Assert.Equal("Can't find 'InstallDir' in registry.", ApplicationSpace.EvroRixMessageBox.Text);
+            var info = new DataTable();
+            using (var connection = new System.Data.SQLite.SQLiteConnection("DataSource = " + file))
+            using (var adapter = new System.Data.SQLite.SQLiteDataAdapter("SELECT * FROM DataSetInfo", connection)) adapter.Fill(info);
+            Assert.Equal("{\"Keywords\":[\"Hardware\"]}", info.Rows[0]["Tags"]);
+        }
     }
 }

@@ -4748,6 +4748,11 @@ namespace EvroRix
                 return TPRangeCheckEnum.Unknown;
             }
 
+            if (value.Value < columnInfo.TPCompliantMin || value.Value > columnInfo.TPCompliantMax)
+            {
+                return TPRangeCheckEnum.Failed;
+            }
+
             return TPRangeCheckEnum.Pass;
         }
 

@@ -283,6 +283,21 @@ namespace EvroRix.Tests
         }
 
         [Fact]
+        public void AFindingValueOutsideTheCostToolsRangeOfItsColumnFails()
+        {
+            ImportParts();
+            // The range the import gives a column that one of the cost tool's inputs matches: Weight, 0 to 100000 lbs.
+            ColumnInfo weight = ApplicationSpace.Workspace.Project.GetColumnInfoByColumnName("Weight");
+            weight.DefaultCostObjectInputDefinitionId = "I1";
+            Tuple<double, double> range = ApplicationSpace.Workspace.GetTPCompliantMinMaxTuple(weight);
+            weight.TPCompliantMin = range.Item1;
+            weight.TPCompliantMax = range.Item2;
+
+            Assert.Equal(GlobalDefinitions.TPRangeCheckEnum.Pass, ApplicationSpace.Workspace.GetTPRangeCompliant("Weight", 25.0));
+            Assert.Equal(GlobalDefinitions.TPRangeCheckEnum.Failed, ApplicationSpace.Workspace.GetTPRangeCompliant("Weight", 200000.0));
+        }
+
+        [Fact]
         public void FindingsPageEditsAndDeletesAFinding()
         {
             ImportParts();

@@ -56,8 +56,8 @@ namespace EvroRix
 
         /// <summary>
         /// Only curve-fit content is handled. mnuCreateDataFinding_Click uses the grid's single
-        /// selected cell, not the finding passed as sender. It returns without opening the dialog
-        /// unless exactly one cell is selected.
+        /// selected cell, not the finding passed as sender. Unless exactly one cell is selected
+        /// nothing is created, so the dialog's OK handler never runs on its earlier contents.
         /// </summary>
         public void AddFindingEquation(object sender, EventArgs e)
         {
@@ -67,7 +67,7 @@ namespace EvroRix
             }
 
             Finding finding = ApplicationSpace.Workspace.ProjectFindings.GetFinding(ApplicationSpace.Workspace.FindingContent.FindingId);
-            if (finding == null)
+            if (finding == null || this.kryptonDataGridViewCurveEquation.SelectedCells.Count != 1)
             {
                 return;
             }

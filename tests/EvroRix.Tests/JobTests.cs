@@ -200,6 +200,28 @@ namespace EvroRix.Tests
         }
     
         [Fact]
+        public void AddingACurveEquationWithNoCellSelectedLeavesTheFindingAsItIs()
+        {
+            ImportParts();
+            ClickDataCell(0, "Cost");
+            ApplicationSpace.MainForm.SelectPage("Curve Finder");
+            // Cost solved for a Weight of 50, and the first fit's solved value made a finding.
+            CurveEquationUserControl curve = ApplicationSpace.CurveFinderUserControl.GetCurveEquationCurveUserControl();
+            curve.GetDefineIndepentVariableTextBox().Text = "50";
+            curve.kryptonTextBoxDefineIndepentVariable_KeyDown(null, new KeyEventArgs(Keys.Enter));
+            DataGridView grid = curve.GetCurveEquationDataGridView();
+            curve.kryptonDataGridViewCurveEquation_CellMouseDown(grid, new DataGridViewCellMouseEventArgs(grid.Columns["Solved [Cost]"].Index, 0, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)));
+            ApplicationSpace.MainForm.CreateFinding();
+            ApplicationSpace.SaveFindingForm.kryptonButtonOK_Click(null, null);
+            // Then described on the findings page, as Edit Finding does.
+            ApplicationSpace.Workspace.ProjectFindings.Single().Description = "Fitted on four parts";
+
+            grid.ClearSelection();
+            curve.AddFindingEquation(null, null);
+            Assert.Equal("Fitted on four parts", ApplicationSpace.Workspace.ProjectFindings.Single().Description);
+        }
+
+        [Fact]
         public void MultiCurveFinderRegressesWithAnova()
         {
             ImportParts();

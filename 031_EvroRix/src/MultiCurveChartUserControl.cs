@@ -78,8 +78,10 @@ namespace EvroRix
                 return;
             } //if
 
+            // Without exactly one selected cell nothing is created, so the dialog's OK handler
+            // never runs on its earlier contents.
             Finding findingToAdd = ApplicationSpace.Workspace.ProjectFindings.GetFinding(ApplicationSpace.Workspace.FindingContent.FindingId);
-            if (findingToAdd == null)
+            if (findingToAdd == null || kryptonDataGridViewDependentVariable.SelectedCells.Count != 1)
             {
                 return;
             } //if

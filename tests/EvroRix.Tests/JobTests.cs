@@ -238,6 +238,27 @@ namespace EvroRix.Tests
         }
 
         [Fact]
+        public void AddingAMultiCurveEquationWithNoCellSelectedLeavesTheFindingAsItIs()
+        {
+            ImportParts();
+            ClickDataCell(0, "Cost");
+            ApplicationSpace.MainForm.SelectPage("MultiCurve Finder");
+            ApplicationSpace.MultiCurveFinderUserControl.GetSIVCheckedListControl().SetItemChecked(0, true);
+            MultiCurveChartUserControl chart = ApplicationSpace.MultiCurveFinderUserControl.GetMultiCurveChartUserControl();
+            DataGridView grid = chart.GetDependentVariableDataGridView();
+            // The predicted Cost made a finding, then described on the findings page, as Edit Finding does.
+            grid.ClearSelection();
+            grid.Rows[0].Cells["Value"].Selected = true;
+            ApplicationSpace.MainForm.CreateFinding();
+            ApplicationSpace.SaveFindingForm.kryptonButtonOK_Click(null, null);
+            ApplicationSpace.Workspace.ProjectFindings.Single().Description = "Fitted on four parts";
+
+            grid.ClearSelection();
+            chart.AddFindingEquation(null, null);
+            Assert.Equal("Fitted on four parts", ApplicationSpace.Workspace.ProjectFindings.Single().Description);
+        }
+
+        [Fact]
         public void DependencyFinderVariablesStayLockedWithoutALicence()
         {
             ImportParts();

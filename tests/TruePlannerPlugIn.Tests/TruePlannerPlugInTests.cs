@@ -89,6 +89,20 @@ public class TruePlannerPlugInTests
     }
 
     [Fact]
+    public void AnOldWorkbooksPasswordIsNotSavedAgain()
+    {
+        XElement setup = XElement.Parse(Setup(Project()));
+        setup.Add(new XAttribute("User", "ann"), new XAttribute("Password", "Tiger42"));
+        ModelCenterApplication app;
+        IComponentPlugIn plugIn = PlugIn(setup.ToString(), out app);
+
+        XElement saved = XElement.Parse(plugIn.toString());
+
+        Assert.Equal("ann", (string)saved.Attribute("User"));
+        Assert.Equal("", (string)saved.Attribute("Password"));
+    }
+
+    [Fact]
     public void AMissingProjectFileFailsTheRun()
     {
         ModelCenterApplication app;

@@ -139,7 +139,8 @@ namespace TruePlannerPlugIn
                                 writer.WriteStartElement(XML_ROOT_NODE);
                                 writer.WriteAttributeString(XML_SERVER_ATT, _login.ConnectionName);
 				writer.WriteAttributeString(XML_USER_ATT, _login.UserName);
-				writer.WriteAttributeString(XML_PASSWORD_ATT, _login.Password);
+				// The password is not kept in the workbook: the connection logs in without it.
+				writer.WriteAttributeString(XML_PASSWORD_ATT, "");
 				writer.WriteAttributeString(XML_PROJECT_ATT, _projectRecord.ProjectName);
 				writer.WriteAttributeString(XML_OWNER_ATT, _projectRecord.Owner);
 				writer.WriteAttributeString(XML_VARIABLE_STRUCTURE_ATT, _variableStructure.ToString());

@@ -819,10 +819,12 @@ namespace TruePlanningXLBrain
             string ret = string.Empty;
             // Get resource not found message
             eb.myCmd.GetResource(resId);
+            ret = ResourceValue;
             //If Error message is not found then throw exception to show improper resource usage
             if (string.IsNullOrEmpty(ret))
             {
                 eb.myCmd.GetResource("Err_ResourceValueNotFound");
+                ret = ResourceValue;
                 throw new Exception(ret);
             }
             return ret;

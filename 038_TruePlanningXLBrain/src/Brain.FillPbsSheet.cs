@@ -558,6 +558,14 @@ namespace TruePlanningXLBrain
 
             List<ExcelData> newInputEDList = eb.myTP.GetInputSubsetData(TPFileName, tpInputList);
 
+            if (newInputEDList.Count() == 0)
+            {
+                LogMsg("FillTemporalCOs - no data returned for temporals - stop processing");
+                LogMsg("FillTemporalCOs - complete");
+                SendStatus("Filling Temporal COs: Complete");
+                return ;
+            }
+
             // After this swap, the four leading columns are relabeled with the hierarchy headers
             // below.
             newInputEDList.First().FlipTwoColumns(0, 1);
@@ -567,14 +575,6 @@ namespace TruePlanningXLBrain
             newInputEDList.First().SetCell(1, 1, myLevelHeader);
             newInputEDList.First().SetCell(1, 2, myCONameHeader);
             newInputEDList.First().SetCell(1, 3, myCOTypeHeader);
-
-            if (newInputEDList.Count() == 0)
-            {
-                LogMsg("FillTemporalCOs - no data returned for temporals - stop processing");
-                LogMsg("FillTemporalCOs - complete");
-                SendStatus("Filling Temporal COs: Complete");
-                return ;
-            }
 
             LogMsg("FillTemporalCOs - Building list of yearly temporal inputs");
 

@@ -293,7 +293,7 @@ namespace TruePlanningXLVM.ViewModels
                 myBrain.UpdatePreferences(myBrain.GetPreferences());
           
   
-                myBrain.SetExcelScreenUpdating(true);
+                myBrain.SetExcelScreenUpdating(false);
   
                 // this deletes all cataloages in the PBS model
                 // which resets the node ID count to 0
@@ -325,8 +325,8 @@ namespace TruePlanningXLVM.ViewModels
             }
             finally
             {
-                // Screen updating is turned off again even after a failure.
-                myBrain.SetExcelScreenUpdating(false);
+                // Screen updating is turned back on even after a failure.
+                myBrain.SetExcelScreenUpdating(true);
             }
         }
 

@@ -122,6 +122,8 @@ namespace TruePlanningXLAddin.Tests
                 host.Api.SelectInputsMetrics_OK();
 
                 Assert.Equal(new object[] { "Manufacturing Complexity", "Estimated Cost" }, new object[] { pbs.Cells[2, 5].Value2, pbs.Cells[2, 6].Value2 });
+                // The sheets are rebuilt with the screen frozen, and Excel shows them again afterwards.
+                Assert.True(host.Excel.ScreenUpdating);
             }
             finally
             {

@@ -13,7 +13,7 @@ namespace TruePlanningXLVM.ViewModels
     /// </summary>
     public class InputMetricSelectViewModel
     {
-        public List<TruePlanningXLDomain.CostObjectDef> fullCOList { get; private set; }
+        public List<TruePlanningXLDomain.CostObjectDef> fullCOList { get; set; }
         public SortedDictionary<int, TruePlanningXLDomain.InputMetricSelection> selectedInpMet { get; private set; }
         public SortedDictionary<int, TruePlanningXLDomain.InputMetricSelection> selectTemporalInputs { get; private set; }
         public bool Canceled { get; private set; }
@@ -34,9 +34,12 @@ namespace TruePlanningXLVM.ViewModels
         {
             myform = infrm;
 
-            // The list is always empty when the form is set up, so the cost object list starts
-            // empty and SelectedCOChanged finds nothing until fullCOList is filled.
-            fullCOList = new List<TruePlanningXLDomain.CostObjectDef>();
+            // The caller sets fullCOList before the form is set up; without it the cost object
+            // list starts empty.
+            if (fullCOList == null)
+            {
+                fullCOList = new List<TruePlanningXLDomain.CostObjectDef>();
+            }
 
             //// Fill in the CO list
             myform.SetCostObjectList(GetCOListfromInputData());

@@ -89,6 +89,20 @@ namespace TruePlanningXL.Tests
         }
 
         [Fact]
+        public void InputMetricSelect_OffersTheToolsCostObjectsWithTheirInputsAndMetrics()
+        {
+            var form = new SelectionForm();
+            var selection = new TruePlanningXLVM.ViewModels.InputMetricSelectViewModel(ExcelHost.TPVersion) { fullCOList = host.Brain.GetCOList() };
+
+            selection.InitalizeForm(form);
+            selection.SelectedCOChanged("Hardware Component");
+
+            Assert.Contains("Hardware Component", form.CostObjects);
+            Assert.Contains("Manufacturing Complexity", form.Inputs);
+            Assert.Contains("Estimated Cost", form.Metrics);
+        }
+
+        [Fact]
         public void FlipAutoCalc_IsSavedWithThePreferences()
         {
             bool before = host.VM.AutoCalcOn();

@@ -250,9 +250,15 @@ namespace TruePlanningXL.Tests
     }
 
     /// <summary>The add-in's selection and calibration forms, not shown: they keep what the view models set.</summary>
-    public class SelectionForm : ISelInputsMetricsForm, ICailbSetup, ISelTemporals, ISelCalculator
+    public class SelectionForm : ISelInputsMetricsForm, ICailbSetup, ISelTemporals, ISelCalculator, IinputMetricSelectionForm
     {
         public List<CatalogDef> ToBeSelected, Selected;
+        public List<string> CostObjects, Inputs, Metrics;
+        public void SetCostObjectList(List<string> coList) => CostObjects = coList;
+        public void SetInputList(List<string> inputList) => Inputs = inputList;
+        public void SetMetricList(List<string> metricList) => Metrics = metricList;
+        public void SetSelectedElementsDataGrid(System.Data.DataTable dt) { }
+        public void SetSelectedTemporalInputsDataGrid(System.Data.DataTable dt) { }
         public void SetToBeSelectedTree(List<CatalogDef> data) => ToBeSelected = data;
         public void SetSelectedTree(List<CatalogDef> data) => Selected = data;
         public void SetCalibInputAList(List<string> inputList) { }

@@ -982,9 +982,10 @@ namespace VelvoMex
 
             object v = value;
 
-            // The text is parsed with the invariant culture for double, int and DateTime
-            // properties only; "1.5" means one and a half whatever the user's locale. Any other
-            // property type gets the raw string unchanged.
+            // The text is parsed with the invariant culture for double, int, long and DateTime
+            // properties; "1.5" means one and a half whatever the user's locale. Bool and enum
+            // properties take the names that GetChartConfiguration gives, such as "True" or
+            // "Linear, Power". Any other property type gets the raw string unchanged.
             if (gridItem.PropertyDescriptor.PropertyType == typeof(double))
             {
                 v = Convert.ToDouble(value, CultureInfo.InvariantCulture);
@@ -996,6 +997,18 @@ namespace VelvoMex
             else if (gridItem.PropertyDescriptor.PropertyType == typeof(DateTime))
             {
                 v = Convert.ToDateTime(value, CultureInfo.InvariantCulture);
+            }
+            else if (gridItem.PropertyDescriptor.PropertyType == typeof(long))
+            {
+                v = Convert.ToInt64(value, CultureInfo.InvariantCulture);
+            }
+            else if (gridItem.PropertyDescriptor.PropertyType == typeof(bool))
+            {
+                v = Convert.ToBoolean(value, CultureInfo.InvariantCulture);
+            }
+            else if (gridItem.PropertyDescriptor.PropertyType.IsEnum)
+            {
+                v = Enum.Parse(gridItem.PropertyDescriptor.PropertyType, value);
             }
 
             // The value goes onto the grid's selected object, which is _chartPropertyGrid. The

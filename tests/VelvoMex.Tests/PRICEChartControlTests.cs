@@ -126,6 +126,19 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void SetChartConfiguration_TakesBoolNumberAndEnumSettings()
+        {
+            var control = CreateChart();
+            control.SetChartConfiguration("Legend.Show", "False");
+            Assert.Equal("", control.GetErrorMessage());
+            control.SetChartConfiguration("Chart Appearance.ColorPalette", "Pastel");
+            control.SetChartConfiguration("Title.Font Size", "14");
+            Assert.Equal("", control.GetErrorMessage());
+            Assert.False(ChartOf(control).Chart.Legends[0].Enabled);
+            Assert.Equal(ChartColorPalette.Pastel, ChartOf(control).Chart.Palette);
+        }
+
+        [Fact]
         public void ChartConfiguration_ErrorPaths()
         {
             var control = CreateChart();

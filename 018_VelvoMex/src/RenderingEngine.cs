@@ -1540,17 +1540,19 @@ namespace VelvoMex
                 {
                     // Each point's total is the sum of absolute Y values across all series at that
                     // index. For series values 3 and -1, the total is 4, giving shares of 75% and
-                    // -25%. Every series is read up to the point count of series 0.
+                    // -25%. Every series is read up to the largest point count, and a series
+                    // without a point at that index adds nothing.
                     var pointYValueList = new List<double>();
                     double minYValue = double.MaxValue, maxYValue = double.MinValue;
-                    int pointCount = chart.Series[0].Points.Count;
+                    int pointCount = chart.Series.Max(series => series.Points.Count);
                     for ( int pointIndex = 0; pointIndex < pointCount; pointIndex++)
                     {
                         double yValue = 0;
                         for (int seriesIndex = 0; seriesIndex < chart.Series.Count; seriesIndex++)
                         {
                             System.Windows.Forms.DataVisualization.Charting.Series dataSeries = chart.Series[seriesIndex];
-                            yValue += Math.Abs(dataSeries.Points[pointIndex].YValues[0]);
+                            if (pointIndex < dataSeries.Points.Count)
+                                yValue += Math.Abs(dataSeries.Points[pointIndex].YValues[0]);
                         }
 
                         pointYValueList.Add(yValue);
@@ -1674,6 +1676,8 @@ namespace VelvoMex
 
                                 for (int seriesIndex2 = 0; seriesIndex2 < seriesIndex; seriesIndex2++)
                                 {
+                                    if (pointIndex >= chart.Series[seriesIndex2].Points.Count)
+                                        continue;
                                     DataPoint dataPoint2 = chart.Series[seriesIndex2].Points[pointIndex];
                                     dataPoint.YValues[0] = dataPoint.YValues[0] + dataPoint2.YValues[0];
                                 }

@@ -62,6 +62,21 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void CreateChart_Stacks100PercentSeriesOfDifferentLengths()
+        {
+            string point = "<DataPoint YValue=\"2\" AxisLable=\"2020\"/>";
+            string series = "<DataSeries RenderAs=\"Line\" SubChartType=\"100% Stacked Line\" SeriesName=\"{0}\" DataType=\"Number\"><DataPoints>{1}</DataPoints></DataSeries>";
+            string xml = System.Text.RegularExpressions.Regex.Replace(ChartXml, "<DataSeries .*</DataSeries>", string.Format(series, "Labor", point + point + point)
+                + string.Format(series, "Material", point + point), System.Text.RegularExpressions.RegexOptions.Singleline);
+            // A failed drawing shows its error in a message box, which is closed here.
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) => Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList().ForEach(f => f.Close());
+            timer.Start();
+            Assert.Equal(0, new PRICEChartControl().CreateChart(xml, false, false));
+            timer.Stop();
+        }
+
+        [Fact]
         public void CreateChart_FailsWithReason()
         {
             var control = new PRICEChartControl();

@@ -766,8 +766,8 @@ namespace VelvoMex
             List<string> xObjOriginalValue = new List<string>();
             foreach (CDataPoint dataPointInModel in dataSeriesInModel.m_dataPoints.m_vDataPoint)
             {
-                // A point with neither value still adds a label to xObjOriginalValue below. A
-                // point dropped as out of range adds no label.
+                // A point with neither value, like a point dropped as out of range, adds no label
+                // to xObjOriginalValue below, so the labels keep step with the values.
                 if (dataPointInModel.m_xValue != null && dataPointInModel.m_yValue != null)
                 {
                     #region All values in this point are valid
@@ -834,6 +834,8 @@ namespace VelvoMex
                         return false;
                     }
                 }
+                else
+                    continue;
 
                 // save raw x axis values for tooltips and point labels
                 xObjOriginalValue.Add(dataPointInModel.m_axisXLabel);
@@ -861,20 +863,22 @@ namespace VelvoMex
                     }
 
                     string confidenceSeriesName = Globals.GetDisplayName(25805u, "Confidence");
+                    // With other points hidden, the one point shown is the middle one, and so is its label.
+                    int labelOffset = chartModel.m_currentValue.m_hideOtherPoints ? xFloatConvertedValue.Count / 2 : 0;
                     for (int i = 0; i < dataSeries.Points.Count; i++)
                     {
                         System.Windows.Forms.DataVisualization.Charting.DataPoint dataPoint = dataSeries.Points[i];
 
                         // Confidence and "Actual Value" series whose label contains '%' show Y as
                         // a percentage. For example, 0.1234 is shown as 12.34%.
-                        if ((dataSeries.Name == confidenceSeriesName || dataSeries.Name == "Actual Value") && xObjOriginalValue[i].Contains("%"))
+                        if ((dataSeries.Name == confidenceSeriesName || dataSeries.Name == "Actual Value") && xObjOriginalValue[i + labelOffset].Contains("%"))
                         {
                             string percentValueString = dataPoint.YValues[0].ToString("P2");
-                            dataPoint.ToolTip = dataSeries.Name + " - " + xObjOriginalValue[i] + "\n(X: #VALX{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "}; Y: " + percentValueString + ")";
+                            dataPoint.ToolTip = dataSeries.Name + " - " + xObjOriginalValue[i + labelOffset] + "\n(X: #VALX{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "}; Y: " + percentValueString + ")";
                         }
                         else
                         {
-                            dataPoint.ToolTip = dataSeries.Name + " - " + xObjOriginalValue[i] + "\n(X: #VALX{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "}; Y: #VALY{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "})";
+                            dataPoint.ToolTip = dataSeries.Name + " - " + xObjOriginalValue[i + labelOffset] + "\n(X: #VALX{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "}; Y: #VALY{" + this.GetNumberFormat(dataSeriesInModel.m_dataType, dataSeriesInModel.m_decimals) + "})";
                         }
 
                         // The format string is kept in Tag. AdjustChart reads it back to format

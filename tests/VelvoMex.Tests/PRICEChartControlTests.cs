@@ -77,6 +77,15 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void CreateChart_HidingOtherPointsKeepsTheShownPointsLabel()
+        {
+            var control = new PRICEChartControl();
+            Assert.Equal(0, control.CreateChart(ChartXml.Replace("<HideOtherPoints>False", "<HideOtherPoints>True").Replace("<DataPoints>", "<DataPoints><DataPoint AxisXLabel=\"Blank\"/>")
+                .Replace("YValue=\"330\"", "YValue=\"330\" AxisXLabel=\"Middle\""), false, false));
+            Assert.StartsWith("Weight - Middle", ChartOf(control).Chart.Series["Weight"].Points.Single().ToolTip);
+        }
+
+        [Fact]
         public void CreateChart_FailsWithReason()
         {
             var control = new PRICEChartControl();

@@ -1433,17 +1433,12 @@ namespace VelvoMex
             }
             else
             {
-                // Without finding data, both axes return to automatic scaling with margins and
-                // start at zero.
+                // Without finding data, both axes keep the bounds that SetXAxis and SetYAxis gave
+                // them (automatic ones include the axis margin), with margins, starting at zero.
                 xAxis.IsStartedFromZero = true;
                 yAxis.IsStartedFromZero = true;
                 xAxis.IsMarginVisible = true;
                 yAxis.IsMarginVisible = true;
-                // auto maximum and minmum consist axis margin
-                xAxis.Minimum = double.NaN;
-                xAxis.Maximum = double.NaN;
-                yAxis.Minimum = double.NaN;
-                yAxis.Maximum = double.NaN;
             }
             if (showDataAndStatistics != null)
             {

@@ -62,6 +62,17 @@ namespace VelvoMex.Tests
         }
 
         [Fact]
+        public void CreateChart_KeepsFixedAxisBoundsWithoutStatistics()
+        {
+            var control = new PRICEChartControl();
+            string xml = System.Text.RegularExpressions.Regex.Replace(ChartXml.Replace(">True</Auto", ">False</Auto"), @"\s*<ChartConfiguration>.*</ChartConfiguration>", "",
+                System.Text.RegularExpressions.RegexOptions.Singleline);
+            Assert.Equal(0, control.CreateChart(xml, false, false));
+            Assert.Equal(100, ChartOf(control).Chart.ChartAreas[0].AxisX.Maximum);
+            Assert.Equal(100, ChartOf(control).Chart.ChartAreas[0].AxisY.Maximum);
+        }
+
+        [Fact]
         public void CreateChart_Stacks100PercentSeriesOfDifferentLengths()
         {
             string point = "<DataPoint YValue=\"2\" AxisLable=\"2020\"/>";

@@ -709,20 +709,17 @@ namespace EvroRix {
             removeBtnFactory.AddHandler(System.Windows.Controls.Button.MouseLeftButtonDownEvent, new System.Windows.Input.MouseButtonEventHandler(button_MouseLeftButtonDown), true);
             stackPanelFactory.AppendChild(removeBtnFactory);
 
-            //add grid
+            //add grid; a template can't give a Grid its column definitions, so these are not appended to it
             System.Windows.FrameworkElementFactory gridFactory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.Grid));
 
             System.Windows.FrameworkElementFactory col1Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col1Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 80);
-            gridFactory.AppendChild(col1Factory);
+            col1Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(80));
 
             System.Windows.FrameworkElementFactory col2Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col2Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 30);
-            gridFactory.AppendChild(col2Factory);
+            col2Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(30));
 
             System.Windows.FrameworkElementFactory col3Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col3Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 80);
-            gridFactory.AppendChild(col3Factory);
+            col3Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(80));
 
             stackPanelFactory.AppendChild(gridFactory);
 
@@ -785,20 +782,17 @@ namespace EvroRix {
             removeBtnFactory.AddHandler(System.Windows.Controls.Button.MouseLeftButtonDownEvent, new System.Windows.Input.MouseButtonEventHandler(button_MouseLeftButtonDown), true);
             stackPanelFactory.AppendChild(removeBtnFactory);
 
-            //add grid
+            //add grid; a template can't give a Grid its column definitions, so these are not appended to it
             System.Windows.FrameworkElementFactory gridFactory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.Grid));
 
             System.Windows.FrameworkElementFactory col1Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col1Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 70);
-            gridFactory.AppendChild(col1Factory);
+            col1Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(70));
 
             System.Windows.FrameworkElementFactory col2Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col2Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 30);
-            gridFactory.AppendChild(col2Factory);
+            col2Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(30));
 
             System.Windows.FrameworkElementFactory col3Factory = new System.Windows.FrameworkElementFactory(typeof(System.Windows.Controls.ColumnDefinition));
-            col3Factory.SetValue(System.Windows.Controls.Grid.ColumnProperty, 70);
-            gridFactory.AppendChild(col3Factory);
+            col3Factory.SetValue(System.Windows.Controls.ColumnDefinition.WidthProperty, new System.Windows.GridLength(70));
 
             stackPanelFactory.AppendChild(gridFactory);
 

@@ -611,6 +611,7 @@ namespace EvroRix
             m_equation.Clear();
             m_distributionDataTable = null;
             m_correlation.SetDefault();
+            m_regressionEquation.SetDefault();
             m_dataGridViewControlDict.Clear();
 
             // A null or blank string leaves the content in the cleared state that was just set up.

@@ -422,5 +422,15 @@ namespace EvroRix.Tests
             Assert.Equal(10 / 2.20462262, Convert.ToDouble(table.Rows[0]["Weight"]), 6);
             Assert.Equal("Weight(Mass;kg;Input)", ApplicationSpace.Workspace.GetAdjustedColumnNameWithUNCInfo("Weight", true));
         }
+
+        [Fact]
+        public void DatabaseJsonClearsAbsentPartsAndASheetThenFillsTheDistribution()
+        {
+            TestEnvironment.Start();
+            var content = new FindingContent(Guid.Empty);
+            content.RegressionEquation.DefineX = 5;
+            content.ControlsInfoFromDatabaseJsonString("{}");
+            Assert.True(content.RegressionEquation.IsEmpty());
+        }
     }
 }

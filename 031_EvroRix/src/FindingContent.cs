@@ -749,7 +749,7 @@ namespace EvroRix
                 return;
             }
 
-            m_distributionDataTable.Clear();
+            m_distributionDataTable?.Clear();
             // The table from the sheet is copied, so the new table does not stay attached to the
             // DataSet that GetDataSet created.
             m_distributionDataTable = dataSet.Tables[0].Copy();

@@ -427,10 +427,20 @@ namespace EvroRix.Tests
         public void DatabaseJsonClearsAbsentPartsAndASheetThenFillsTheDistribution()
         {
             TestEnvironment.Start();
+            var sheet = SpreadsheetGear.Factory.GetWorkbook().Worksheets["Sheet1"];
+            var written = new FindingContent(Guid.Empty);
+            written.DistributionDataTable.Columns.Add("Statistics");
+            written.DistributionDataTable.Columns.Add("Data");
+            written.DistributionDataTable.Rows.Add("Mean", "25");
+            written.Method = "Curve Fit";
+            written.ToExcelWorksheet(sheet, 1);
+
             var content = new FindingContent(Guid.Empty);
             content.RegressionEquation.DefineX = 5;
             content.ControlsInfoFromDatabaseJsonString("{}");
             Assert.True(content.RegressionEquation.IsEmpty());
+            content.FromExcelWorksheet(sheet, new Finding());
+            Assert.Equal("25", content.DistributionDataTable.Rows[0]["Data"]);
         }
     }
 }

@@ -294,8 +294,7 @@ namespace EvroRix
 
         /// <summary>
         /// Merges everything in the temp containers into the main ones and does not clear the temp
-        /// side. Cost objects are added without a duplicate check; every other container only takes
-        /// keys it lacks.
+        /// side. Every container only takes keys it lacks.
         /// </summary>
         public void AddTempConatainersToMainContainers()
         {
@@ -324,10 +323,12 @@ namespace EvroRix
             var tempCostObjectsEnumerator = m_tempCostObjects.GetEnumerator();
             while (tempCostObjectsEnumerator.MoveNext())
             {
-                // OrderedDictionary.Add throws ArgumentException on a key it already holds, so a
-                // temp cost object whose Guid is already in the main project stops the merge
-                // partway. Temp entries keep their order and go after the existing ones.
-                m_costObjects.Add((Guid)tempCostObjectsEnumerator.Key, (CostObject)tempCostObjectsEnumerator.Value);
+                // A temp cost object whose Guid is already in the main project is skipped, and the
+                // one in main is kept. Temp entries keep their order and go after the existing ones.
+                if (!m_costObjects.Contains(tempCostObjectsEnumerator.Key))
+                {
+                    m_costObjects.Add((Guid)tempCostObjectsEnumerator.Key, (CostObject)tempCostObjectsEnumerator.Value);
+                }
             }
 
             // add temp attribute definitions

@@ -442,5 +442,17 @@ namespace EvroRix.Tests
             content.FromExcelWorksheet(sheet, new Finding());
             Assert.Equal("25", content.DistributionDataTable.Rows[0]["Data"]);
         }
+
+        [Fact]
+        public void MergingACostObjectTheProjectAlreadyHoldsStillMergesTheRest()
+        {
+            var project = new Project();
+            var costObject = new CostObject();
+            project.CostObjects.Add(costObject.Id, costObject);
+            project.TempCostObjects.Add(costObject.Id, costObject);
+            project.TempAttributeDefinitions.Add("Weight", new AttributeDefinition());
+            project.AddTempConatainersToMainContainers();
+            Assert.True(project.AttributeDefinitions.Contains("Weight"));
+        }
     }
 }

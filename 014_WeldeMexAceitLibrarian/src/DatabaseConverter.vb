@@ -976,28 +976,9 @@ Public Class DatabaseConverter : Implements IDisposable
         SetProgressStatus(ProgressEventEnum.Inner, String.Empty)
         InitiateProgress(ProgressEventEnum.Outer, String.Empty)
 
-        ' Read WBSITEMS csv data into memory and work with that.
-        Dim tempWbsItems As Recordset = New Recordset
-        ' In-memory recordset whose fields are appended in WBSITEMS enum order and named after
-        ' the members. The enum ordinals used below therefore address these fields, so CSV
-        ' columns must appear in that same order.
-        For Each item As DBA.WBSITEMS In [Enum].GetValues(GetType(DBA.WBSITEMS))
-            tempWbsItems.Fields.Append(item.ToString(), DataTypeEnum.adBSTR)
-        Next
-        tempWbsItems.Open()
-        Dim reader As StreamReader = New StreamReader(New FileStream("c:\temp\wbsitems.csv", FileMode.Open))
-        While Not reader.EndOfStream
-            Dim csvFields() As String = ParseCsvString(reader.ReadLine, """"c)
-            If Not csvFields Is Nothing AndAlso csvFields.Length > 0 Then
-                tempWbsItems.AddNew()
-                ' A short CSV line leaves the trailing fields empty, and columns beyond the
-                ' field count are dropped. Lines that parse to no fields are skipped.
-                For i As Integer = 0 To Math.Min(csvFields.Length, tempWbsItems.Fields.Count) - 1
-                    tempWbsItems.Fields(i).Value = csvFields(i)
-                Next
-            End If
-        End While
-        reader.Close()
+        ' Read the WBSITEMS table of this database into memory and work with that. Its fields
+        ' come in column order, which the WBSITEMS enum ordinals used below address.
+        Dim tempWbsItems As Recordset = OpenTableRecordset(DatabaseEnum.Ace, DBA.TABLES.WBSITEMS)
 
         Dim [set] As Recordset = OpenDistinctWbsItemsRecordset()
 

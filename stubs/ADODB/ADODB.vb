@@ -1,13 +1,9 @@
 ' Stand-in for the ADODB interop assembly (Microsoft ActiveX Data Objects), which no registry serves.
-' Only the members 014's DatabaseConverter calls: a connection and a client-side, read-only or in-memory
-' recordset. The work is handed on to System.Data.Odbc; rows are held in a DataTable.
+' Only the members 014's DatabaseConverter calls: a connection and a client-side, read-only recordset.
+' The work is handed on to System.Data.Odbc; rows are held in a DataTable.
 Imports System.Data.Odbc
 
 Namespace ADODB
-
-    Public Enum DataTypeEnum
-        adBSTR = 8
-    End Enum
 
     Public Enum CursorLocationEnum
         adUseServer = 2
@@ -72,13 +68,10 @@ Namespace ADODB
             End Get
         End Property
 
-        Public Property Value() As Object
+        Public ReadOnly Property Value() As Object
             Get
                 Return mOwner.CurrentRow.Row(mColumn)
             End Get
-            Set(ByVal value As Object)
-                mOwner.CurrentRow.Row(mColumn) = value
-            End Set
         End Property
 
     End Class
@@ -90,10 +83,6 @@ Namespace ADODB
 
         Friend Sub New(ByVal owner As Recordset)
             mOwner = owner
-        End Sub
-
-        Public Sub Append(ByVal name As String, ByVal type As DataTypeEnum)
-            mOwner.Table.Columns.Add(name, GetType(String))
         End Sub
 
         Public ReadOnly Property Count() As Integer
@@ -111,7 +100,7 @@ Namespace ADODB
 
     End Class
 
-    ''' <summary>A client-side set of rows: read from a query, or built in memory.</summary>
+    ''' <summary>A client-side set of rows, read from a query.</summary>
     Public Class Recordset
 
         Friend Table As New DataTable()
@@ -126,7 +115,7 @@ Namespace ADODB
             End Get
         End Property
 
-        ''' <summary>Opens an empty in-memory set over the appended fields.</summary>
+        ''' <summary>Opens a view over the rows held.</summary>
         Public Sub Open()
             mView = New DataView(Table)
             mPosition = 0
@@ -138,11 +127,6 @@ Namespace ADODB
                 adapter.Fill(Table)
             End Using
             Open()
-        End Sub
-
-        Public Sub AddNew()
-            Table.Rows.Add(Table.NewRow())
-            mPosition = mView.Count - 1
         End Sub
 
         Public Sub MoveFirst()

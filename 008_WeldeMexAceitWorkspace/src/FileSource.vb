@@ -707,13 +707,16 @@ End Enum
           'Put the current empty (containing) archive folder on call stack
           callStack.Push(Me)
         End If
+        Dim childError As Exception = Nothing
         For Each item As SourceBase In MyBase.Children
           Try
             item.Commit(force, Me)
           Catch ex As Exception
-            'Continue to commit files in case of error
+            'Continue to commit files in case of error; the first error is rethrown after them
+            If childError Is Nothing Then childError = ex
           End Try
         Next
+        If Not childError Is Nothing Then Throw New RethrownException(childError)
       End If
     Finally
       ' Runs even when a commit step throws, so every batch update begun here is closed.

@@ -50,6 +50,16 @@ Public Class SourceTests
     End Sub
 
     <Fact>
+    Public Sub FolderCommitWithAChildThatCannotBeWrittenFails()
+        Dim folder As FileSource = New Packager().Open(Path.Combine(mFolder, "Work"), SourceTypeEnum.Folder)
+        folder.Open("a.txt", SourceTypeEnum.File).SetData("alpha", TextEncodingEnum.ASCII)
+        folder.Open("b.txt", SourceTypeEnum.File).SetData("beta", TextEncodingEnum.ASCII)
+        Directory.CreateDirectory(Path.Combine(mFolder, "Work", "a.txt"))
+        Assert.Throws(Of WeldeMex.Aceit.Util.RethrownException)(Sub() folder.Commit(False))
+        Assert.Equal("beta", File.ReadAllText(Path.Combine(mFolder, "Work", "b.txt")))
+    End Sub
+
+    <Fact>
     Public Sub FolderAndFileSourcesWriteTheDisk()
         Dim folder As FileSource = New Packager().Open(Path.Combine(mFolder, "Work"), SourceTypeEnum.Folder)
         folder.Open("a.txt", SourceTypeEnum.File).SetData(Encoding.ASCII.GetBytes("alpha"))

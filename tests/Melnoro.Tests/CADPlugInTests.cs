@@ -188,6 +188,26 @@ public class CADPlugInTests : IClassFixture<RemoteCADServiceFixture>
     }
 
     [Fact]
+    public void ABoundTypedForANumericArrayVariableIsStored()
+    {
+        var doubles = new LANVEMEXVarInfo { type = LANVEMEXType.DOUBLE_ARRAY };
+        var ints = new LANVEMEXVarInfo { type = LANVEMEXType.INT_ARRAY };
+        var props = new Melnoro.PlugIn.Forms.LANVEMEXPropsCtl { varInfo = doubles };
+        // An error box, if one is shown, is closed so that the test ends.
+        var timer = new Timer { Interval = 200 };
+        timer.Tick += (s, e) => { foreach (Form f in Application.OpenForms.OfType<Form>().ToList()) f.Close(); };
+        timer.Start();
+
+        props.Controls.Find("lbTextBox", true).Single().Text = "1.5";
+        props.varInfo = ints;
+        props.Controls.Find("ubTextBox", true).Single().Text = "7";
+
+        timer.Stop();
+        Assert.Equal("1.5", doubles.lowerBound);
+        Assert.Equal("7", ints.upperBound);
+    }
+
+    [Fact]
     public void TheVariablePickerListsThePartsParametersAndAddsThePickedOnesToTheComponent()
     {
         string model = Model();

@@ -342,6 +342,7 @@ namespace Melnoro.PlugIn.Forms
           //
           switch (_varInfo.type) {
             case LANVEMEXType.DOUBLE:
+            case LANVEMEXType.DOUBLE_ARRAY:
               try {
                 double.Parse(lbTextBox.Text);
               } catch (FormatException) {
@@ -354,6 +355,7 @@ namespace Melnoro.PlugIn.Forms
               _varInfo.lowerBound   = double.Parse(lbTextBox.Text).ToString();
               break;
             case LANVEMEXType.INT:
+            case LANVEMEXType.INT_ARRAY:
               try {
                 int.Parse(lbTextBox.Text);
               } catch (FormatException) {
@@ -400,6 +402,7 @@ namespace Melnoro.PlugIn.Forms
         } else {
           switch (_varInfo.type) {
             case LANVEMEXType.DOUBLE:
+            case LANVEMEXType.DOUBLE_ARRAY:
               try {
                 double.Parse(ubTextBox.Text);
               } catch (FormatException) {
@@ -410,6 +413,7 @@ namespace Melnoro.PlugIn.Forms
               _varInfo.upperBound   = double.Parse(ubTextBox.Text).ToString();
               break;
             case LANVEMEXType.INT:
+            case LANVEMEXType.INT_ARRAY:
               try {
                 int.Parse(ubTextBox.Text);
               } catch (FormatException) {

@@ -172,6 +172,22 @@ public class CADPlugInTests : IClassFixture<RemoteCADServiceFixture>
     }
 
     [Fact]
+    public void SettingConnectedFirstOpensTheConnection()
+    {
+        System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+        var settings = new PHXCADPlugInSettings("RemoteCAD", new LANVEMEXVersion("1.0.0", ReleaseType.FINAL, "", 1));
+        settings.remoteServer = "127.0.0.1";
+        settings.remotePort = Port;
+        var client = new LANVEMEXRemoteCADClient(0, settings);
+
+        client.connected = true;
+
+        Assert.True(client.connected);
+        client.connected = false;
+        GC.SuppressFinalize(client);
+    }
+
+    [Fact]
     public void TheClientsFinalizerDoesNotThrowOnceTheServiceIsGone()
     {
         var service = new RemoteCADServiceFixture();

@@ -156,6 +156,7 @@ namespace Melnoro.CAD {
 				}
 			}
 			set {
+				_checkConnection();
 				try {
 					_cadService.connected = value;
 				} catch(Exception e) {

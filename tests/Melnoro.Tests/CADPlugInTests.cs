@@ -188,6 +188,27 @@ public class CADPlugInTests : IClassFixture<RemoteCADServiceFixture>
     }
 
     [Fact]
+    public void AFailedConnectionReleasesItsChannelAndTheNextCallConnectsAgain()
+    {
+        System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+        var settings = new PHXCADPlugInSettings("RemoteCAD", new LANVEMEXVersion("1.0.0", ReleaseType.FINAL, "", 1));
+        settings.remoteServer = "127.0.0.1";
+        var listener = new TcpListener(IPAddress.Loopback, 0);
+        listener.Start();
+        settings.remotePort = ((IPEndPoint)listener.LocalEndpoint).Port;
+        listener.Stop();
+        var client = new LANVEMEXRemoteCADClient(0, settings);
+        int channels = System.Runtime.Remoting.Channels.ChannelServices.RegisteredChannels.Length;
+
+        Assert.ThrowsAny<Exception>(() => client.toolName);
+        Assert.Equal(channels, System.Runtime.Remoting.Channels.ChannelServices.RegisteredChannels.Length);
+        settings.remotePort = Port;
+
+        Assert.Equal("RemoteCAD", client.toolName);
+        GC.SuppressFinalize(client);
+    }
+
+    [Fact]
     public void TheClientsFinalizerDoesNotThrowOnceTheServiceIsGone()
     {
         var service = new RemoteCADServiceFixture();

@@ -55,9 +55,16 @@ namespace Melnoro.CAD {
 		private void _createRemoteCADConnection() {
 			_channel = new TcpClientChannel("lanvemex_remote_" + _tcpName++, null);
 			ChannelServices.RegisterChannel(_channel, false);
-			_cadService = (IPHXRemoteCADTool)Activator.GetObject(typeof(IPHXRemoteCADTool), "tcp://" + _settings.remoteServer + ":" + _settings.remotePort + "/PHXCADService");
+			IPHXRemoteCADTool cadService = (IPHXRemoteCADTool)Activator.GetObject(typeof(IPHXRemoteCADTool), "tcp://" + _settings.remoteServer + ":" + _settings.remotePort + "/PHXCADService");
 			PHXCADPlugInSettings _clientSettings = _settings.cloneForRemote();
-			_cadService.create((int)_cadSystem, _clientSettings);
+			try {
+				cadService.create((int)_cadSystem, _clientSettings);
+			} catch(Exception) {
+				// The service is kept only once it is created, so the next call connects again.
+				_cleanup();
+				throw;
+			}
+			_cadService = cadService;
 			_heartBeatThread = new LANVEMEXRemoteHeartBeatThread(ref _cadService);
 			_heartBeatThread.start();
 		}
